@@ -1,0 +1,9 @@
+Imports TallaTra.Drawing
+
+'*** UniversalBeamSection ***
+
+Public Class UniversalBeamSection
+
+    Inherits UniversalSection
+
+End Class

@@ -1,0 +1,29 @@
+Public Class ChildFormBase
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+    End Sub
+
+    ''' <summary>
+    ''' Shows the form as a borderless child that fills parent; the parent's existing controls are
+    ''' removed first.
+    ''' </summary>
+    Public Overloads Sub Show(ByVal parent As Control)
+
+        Me.TopLevel = False
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
+
+        With parent.Controls
+            .Clear()
+            .Add(Me)
+        End With
+
+        Me.Show()
+        Me.Dock = System.Windows.Forms.DockStyle.Fill
+    End Sub
+
+End Class
