@@ -177,52 +177,42 @@ namespace BreCpX1 {
     }
     
     /// <summary>IBreCpXEvents_OnErrorEventHandler</summary>
-    [System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(16)))]
     [System.Runtime.InteropServices.ComVisibleAttribute(false)]
     public delegate void IBreCpXEvents_OnErrorEventHandler();
     
     /// <summary>IBreCpXEvents_OnWarningEventHandler</summary>
-    [System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(16)))]
     [System.Runtime.InteropServices.ComVisibleAttribute(false)]
     public delegate void IBreCpXEvents_OnWarningEventHandler();
     
     /// <summary>IBreCpXEvents_OnCaveatEventHandler</summary>
-    [System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(16)))]
     [System.Runtime.InteropServices.ComVisibleAttribute(false)]
     public delegate void IBreCpXEvents_OnCaveatEventHandler();
     
     /// <summary>IBreCpXEvents_OnValidatedEventHandler</summary>
-    [System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(16)))]
     [System.Runtime.InteropServices.ComVisibleAttribute(false)]
     public delegate void IBreCpXEvents_OnValidatedEventHandler();
     
     /// <summary>IBreCpXEvents_OnInvalidatedEventHandler</summary>
-    [System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(16)))]
     [System.Runtime.InteropServices.ComVisibleAttribute(false)]
     public delegate void IBreCpXEvents_OnInvalidatedEventHandler();
     
     /// <summary>IBreCpXEvents_OnAccessDeniedEventHandler</summary>
-    [System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(16)))]
     [System.Runtime.InteropServices.ComVisibleAttribute(false)]
     public delegate void IBreCpXEvents_OnAccessDeniedEventHandler();
     
     /// <summary>IBreCpXEvents_OnLicenseCheckEventHandler</summary>
-    [System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(16)))]
     [System.Runtime.InteropServices.ComVisibleAttribute(false)]
     public delegate void IBreCpXEvents_OnLicenseCheckEventHandler();
     
     /// <summary>IBreCpXEvents_OnAuthorizedEventHandler</summary>
-    [System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(16)))]
     [System.Runtime.InteropServices.ComVisibleAttribute(false)]
     public delegate void IBreCpXEvents_OnAuthorizedEventHandler();
     
     /// <summary>IBreCpXEvents_OnClickEventHandler</summary>
-    [System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(16)))]
     [System.Runtime.InteropServices.ComVisibleAttribute(false)]
     public delegate void IBreCpXEvents_OnClickEventHandler();
     
     /// <summary>IBreCpXEvents_OnKeyPressEventHandler</summary>
-    [System.Runtime.InteropServices.TypeLibTypeAttribute(((short)(16)))]
     [System.Runtime.InteropServices.ComVisibleAttribute(false)]
     public delegate void IBreCpXEvents_OnKeyPressEventHandler([System.Runtime.InteropServices.InAttribute()] [System.Runtime.InteropServices.OutAttribute()] ref short Key);
 }

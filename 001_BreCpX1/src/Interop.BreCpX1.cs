@@ -577,7 +577,6 @@ namespace BreCpX1
         #region IDisposable Members
         public void Dispose()
         {
-            Finalize();
             System.GC.SuppressFinalize(this);
         }
         #endregion

@@ -346,7 +346,7 @@ Public NotInheritable Class BreApps
 
             ' Make sure the CP 'Method' is working in the code compliant mode...
             '
-            .Method = BreCpX1.TxtCpMethod.txtcpCode
+            .Method = BreCpX1.TxtCpMethod.CpStandard
 
             ' Ensure the BreCp AutoBreadth is set to TRUE...
             '

@@ -29,7 +29,7 @@ Public Class ExternalPressureCoefficientFaces
 #End Region
 
 #Region "Collection Members"
-	Public ReadOnly Property Item(ByVal index As Integer) As ExternalPressureCoefficientFace
+	Default Public ReadOnly Property Item(ByVal index As Integer) As ExternalPressureCoefficientFace
 		Get
 			Return CType(List(index), ExternalPressureCoefficientFace)
 		End Get

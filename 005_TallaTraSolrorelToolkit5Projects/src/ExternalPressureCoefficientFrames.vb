@@ -44,7 +44,7 @@ Public Class ExternalPressureCoefficientFrames
 #End Region
 
 #Region "Collection Members"
-	Public ReadOnly Property Item(ByVal index As Integer) As ExternalPressureCoefficientFrame
+	Default Public ReadOnly Property Item(ByVal index As Integer) As ExternalPressureCoefficientFrame
 		Get
 			Return CType(List(index), ExternalPressureCoefficientFrame)
 		End Get

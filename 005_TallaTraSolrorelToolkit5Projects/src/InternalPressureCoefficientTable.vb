@@ -222,10 +222,10 @@ Public Class InternalPressureCoefficientFaces
 
                 With parentProject.DynamicPressures
                     For Each dynamicPressureWindDirection As DynamicPressureWindDirection In .RoofDynamicPressureWindDirections
-                        ' Ca is taken through the direction's default indexed property at this
+                        ' Ca is taken through the direction's SizeEffectFactor_Ca(a) at this
                         ' frame's diagonal dimension a, not from its stored
                         ' SizeEffectFactor_Ca.
-                        sizeEffectFactor_Ca = dynamicPressureWindDirection(calculatedDiagonalDimension_a_m)
+                        sizeEffectFactor_Ca = dynamicPressureWindDirection.SizeEffectFactor_Ca(calculatedDiagonalDimension_a_m)
                         windLoad = dynamicPressureWindDirection.DynamicPressure_q * sizeEffectFactor_Ca
                         If windLoad > maximumWindLoad Then
                             maximumWindLoad = windLoad
@@ -257,7 +257,7 @@ Public Class InternalPressureCoefficientFaces
 
                     For angle_degrees As Integer = startAngle_degrees To endAngle_degrees Step 30
                         Dim windDirection As DynamicPressureWindDirection = .RoofDynamicPressureWindDirections(AngleToIndex(angle_degrees))
-                        sizeEffectFactor_Ca = windDirection(calculatedDiagonalDimension_a_m)
+                        sizeEffectFactor_Ca = windDirection.SizeEffectFactor_Ca(calculatedDiagonalDimension_a_m)
                         windLoad = windDirection.DynamicPressure_q * sizeEffectFactor_Ca
                         If windLoad > maximumWindLoad Then
                             maximumWindLoad = windLoad
@@ -273,7 +273,7 @@ Public Class InternalPressureCoefficientFaces
                         dynamicPressure_q = ValueForIntermediateAngle(lowerIndexAngle_degrees, higherIndexAngle_degrees, .RoofDynamicPressureWindDirections(lowerIndex).DynamicPressure_q, .RoofDynamicPressureWindDirections(higherIndex).DynamicPressure_q, lowerAngle_degrees)
                         ' Both end Ca values are evaluated at dimension a before
                         ' interpolating.
-                        sizeEffectFactor_Ca = ValueForIntermediateAngle(lowerIndexAngle_degrees, higherIndexAngle_degrees, .RoofDynamicPressureWindDirections(lowerIndex)(calculatedDiagonalDimension_a_m), .RoofDynamicPressureWindDirections(higherIndex)(calculatedDiagonalDimension_a_m), lowerAngle_degrees)
+                        sizeEffectFactor_Ca = ValueForIntermediateAngle(lowerIndexAngle_degrees, higherIndexAngle_degrees, .RoofDynamicPressureWindDirections(lowerIndex).SizeEffectFactor_Ca(calculatedDiagonalDimension_a_m), .RoofDynamicPressureWindDirections(higherIndex).SizeEffectFactor_Ca(calculatedDiagonalDimension_a_m), lowerAngle_degrees)
                         windLoad = dynamicPressure_q * sizeEffectFactor_Ca
                         If windLoad > maximumWindLoad Then
                             maximumWindLoad = windLoad
@@ -287,7 +287,7 @@ Public Class InternalPressureCoefficientFaces
                         lowerIndexAngle_degrees = CInt(IndexToAngle_degrees(lowerIndex))
                         higherIndexAngle_degrees = CInt(IndexToAngle_degrees(higherIndex))
                         dynamicPressure_q = ValueForIntermediateAngle(lowerIndexAngle_degrees, higherIndexAngle_degrees, .RoofDynamicPressureWindDirections(lowerIndex).DynamicPressure_q, .RoofDynamicPressureWindDirections(higherIndex).DynamicPressure_q, upperAngle_degrees)
-                        sizeEffectFactor_Ca = ValueForIntermediateAngle(lowerIndexAngle_degrees, higherIndexAngle_degrees, .RoofDynamicPressureWindDirections(lowerIndex)(calculatedDiagonalDimension_a_m), .RoofDynamicPressureWindDirections(higherIndex)(calculatedDiagonalDimension_a_m), upperAngle_degrees)
+                        sizeEffectFactor_Ca = ValueForIntermediateAngle(lowerIndexAngle_degrees, higherIndexAngle_degrees, .RoofDynamicPressureWindDirections(lowerIndex).SizeEffectFactor_Ca(calculatedDiagonalDimension_a_m), .RoofDynamicPressureWindDirections(higherIndex).SizeEffectFactor_Ca(calculatedDiagonalDimension_a_m), upperAngle_degrees)
                         windLoad = dynamicPressure_q * sizeEffectFactor_Ca
                         If windLoad > maximumWindLoad Then
                             maximumWindLoad = windLoad

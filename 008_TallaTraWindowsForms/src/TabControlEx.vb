@@ -4,3 +4,11 @@ Public Delegate Sub TabPressedEventHandler(ByVal sender As Object, ByVal e As Ta
 ''' raising.
 ''' </summary>
 Public Delegate Sub SelectedIndexChangingEventHandler(ByVal sender As Object, ByRef e As SelectedIndexChangingEventArgs)
+
+Public Class TabPressedEventArgs
+    Inherits EventArgs
+End Class
+
+Public Class SelectedIndexChangingEventArgs
+    Inherits EventArgs
+End Class

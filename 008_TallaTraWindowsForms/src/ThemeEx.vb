@@ -45,3 +45,20 @@ Public Enum ThemeColors
 	TMT_MENUHILIGHT
 	TMT_MENUBAR
 End Enum
+
+''' <summary>
+''' Values match the theme edit-text states.
+''' </summary>
+Public Enum ThemeEditState
+	ETS_FOCUSED = 5
+End Enum
+
+''' <summary>
+''' Values match the theme scroll-bar arrow-button states.
+''' </summary>
+Public Enum ThemeScrollButton
+	ABS_DOWNNORMAL = 5
+	ABS_DOWNPRESSED = 7
+	ABS_LEFTNORMAL = 9
+	ABS_LEFTPRESSED = 11
+End Enum
