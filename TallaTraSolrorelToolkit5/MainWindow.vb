@@ -1,0 +1,487 @@
+Imports System.ComponentModel
+Imports System.Data
+Imports System.IO
+Imports TallaTra.Configuration
+Imports TallaTra.Solrorel.Sections
+Imports TallaTra.Solrorel.Toolkit5.Projects
+Imports TallaTra.Windows.Forms
+
+''' <summary>
+''' The main window: the open project's parts in the tree, the selected part in the content panel
+''' (a property view, or a grid for the bound lists), messages in the Output tab and the project
+''' commands on the toolbar. Fields set by the Initialize hooks have no initializers, because the
+''' hooks run inside the base constructor, before this class's initializers.
+''' </summary>
+Public Class MainWindow
+  Inherits ExplorerFormBase
+
+  Private _output As OutputList
+  Private _recent As ContextMenu
+  Private _projects As Projects.Projects
+  Private _projectsPath As String
+  Private _project As Project
+  Private WithEvents _site As Site
+  Private _calculating As Boolean
+
+  Public Sub New()
+    MyBase.New()
+    Me.Text = "Solrorel Toolkit 5"
+    Me.ClientSize = New Size(900, 650)
+    Dim settingsFolder As String = ApplicationSettings.SharedInstance("SettingsFolder", _
+      Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Solrorel Toolkit 5")).Value
+    Directory.CreateDirectory(settingsFolder)
+    _projectsPath = Path.Combine(settingsFolder, "Projects.xml")
+    _projects = New Projects.Projects
+    _projects.Load(_projectsPath)
+    FillRecent()
+    AddHandler Project.StatusUpdate, AddressOf ProjectStatusUpdate
+    AddHandler Project.LoadStatusUpdate, AddressOf FileStatusUpdate
+    AddHandler Project.SaveStatusUpdate, AddressOf FileStatusUpdate
+    AddHandler Project.IsDesignDirtyChanged, AddressOf DesignDirtyChanged
+    RefreshTree()
+  End Sub
+
+  Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+    ' The project's events are Shared, so a closed window must leave them.
+    RemoveHandler Project.StatusUpdate, AddressOf ProjectStatusUpdate
+    RemoveHandler Project.LoadStatusUpdate, AddressOf FileStatusUpdate
+    RemoveHandler Project.SaveStatusUpdate, AddressOf FileStatusUpdate
+    RemoveHandler Project.IsDesignDirtyChanged, AddressOf DesignDirtyChanged
+    MyBase.Dispose(disposing)
+  End Sub
+
+  Protected Overrides Sub InitializeToolbar()
+    For Each command As String In New String() {"New", "Open", "Save", "Save As", "Recent", "Calculate", "Add Purlin Run", "Re-select Sections"}
+      tbr.Buttons.Add(command)
+    Next
+    _recent = New ContextMenu
+    tbr.Buttons(4).Style = ToolBarButtonStyle.DropDownButton
+    tbr.Buttons(4).DropDownMenu = _recent
+  End Sub
+
+  Protected Overrides Sub InitializeTabControl()
+    Dim page As New TabPage("Output")
+    tab.TabPages.Add(page)
+    _output = New OutputList
+    _output.Show(page)
+  End Sub
+
+  Protected Overrides Sub InitializeStatusBar()
+    stb.Text = ""
+    pbr.Dock = DockStyle.Right
+    stb.Controls.Add(pbr)
+  End Sub
+
+  Public ReadOnly Property Project() As Project
+    Get
+      Return _project
+    End Get
+  End Property
+
+#Region " Commands "
+
+  Private Sub tbr_ButtonClick(ByVal sender As Object, ByVal e As ToolBarButtonClickEventArgs) Handles tbr.ButtonClick
+    Try
+      Select Case e.Button.Text
+        Case "New" : NewProject()
+        Case "Open" : OpenProject(AskPath(New OpenFileDialog))
+        Case "Save" : SaveProject(If(_project.ProjectPath = "", AskPath(New SaveFileDialog), _project.ProjectPath))
+        Case "Save As" : SaveProject(AskPath(New SaveFileDialog))
+        Case "Calculate" : Calculate(False)
+        Case "Add Purlin Run" : AskPurlinRun()
+        Case "Re-select Sections" : Calculate(True)
+      End Select
+    Catch ex As Exception
+      ReportError(ex)
+    End Try
+  End Sub
+
+  Private Sub RecentClick(ByVal sender As Object, ByVal e As EventArgs)
+    Try
+      OpenProject(CType(sender, MenuItem).Text)
+    Catch ex As Exception
+      ReportError(ex)
+    End Try
+  End Sub
+
+  ''' <summary>
+  ''' A new project with the defaults the code sets: its frames, bays and supports laid out and the
+  ''' default load factors and combinations. Making the project starts the BRE components, so this
+  ''' is where their licence check stands.
+  ''' </summary>
+  Public Sub NewProject()
+    Dim newProject As New Project
+    Project.SharedInstance = newProject
+    With newProject.BuildingDimensions
+      .UpdateFrames()
+      .UpdateAndDuplicateGeneralBays()
+      .UpdateBaySupports()
+    End With
+    newProject.LoadFactors.SetDefaults()
+    newProject.LoadCombinations.SetDefaults()
+    ShowProject(newProject)
+  End Sub
+
+  Public Sub OpenProject(ByVal projectPath As String)
+    If projectPath = "" Then Return
+    ' Snow load cases read the shared project while a file is read, so one must exist first.
+    If Project.SharedInstance Is Nothing Then Project.SharedInstance = New Project
+    ShowProject(Project.Load(projectPath))
+    AddRecent()
+  End Sub
+
+  Public Sub SaveProject(ByVal projectPath As String)
+    If projectPath = "" Then Return
+    _project.Save(projectPath)
+    AddRecent()
+    ShowProject(_project)
+  End Sub
+
+  ''' <summary>
+  ''' The calculation chain in the order the code needs: the building's frames, bays and supports,
+  ''' dynamic pressures, external then internal pressure coefficients, the overall applied wind
+  ''' loads and the purlins (alwaysSelect re-selects every purlin's section).
+  ''' </summary>
+  Public Sub Calculate(ByVal alwaysSelect As Boolean)
+    If _calculating Then Return
+    _calculating = True
+    Try
+      With _project.BuildingDimensions
+        .UpdateFrames()
+        .UpdateAndDuplicateGeneralBays()
+        .UpdateBaySupports()
+      End With
+      _project.DynamicPressures.Calculate()
+      _project.ExternalPressureCoefficients.Calculate()
+      _project.InternalPressureCoefficients.Calculate()
+      _project.OverallAppliedWindLoads.Calculate()
+      _project.UpdateBayPurlins(alwaysSelect)
+      _project.IsDesignDirty = False
+    Finally
+      _calculating = False
+    End Try
+    ReportPurlins()
+    RefreshTree()
+  End Sub
+
+  Private Sub AskPurlinRun()
+    Dim run As New PurlinRun
+    run.NumberOfBaySpans = _project.BuildingDimensions.BuildingBays.NumberOfBaysAlongTheBuilding
+    Using dialog As New Form
+      Dim grid As New PropertyGrid
+      Dim ok As New Button
+      grid.Dock = DockStyle.Fill
+      grid.SelectedObject = run
+      ok.Text = "Add"
+      ok.Dock = DockStyle.Bottom
+      ok.DialogResult = DialogResult.OK
+      dialog.Text = "Add Purlin Run"
+      dialog.Controls.AddRange(New Control() {grid, ok})
+      dialog.AcceptButton = ok
+      If dialog.ShowDialog(Me) = DialogResult.OK Then AddPurlinRun(run)
+    End Using
+  End Sub
+
+  ''' <summary>
+  ''' Adds the run to the along bays of its frame and re-selects the sections; a run the code
+  ''' refuses (its start distance is not valid) is reported.
+  ''' </summary>
+  Public Sub AddPurlinRun(ByVal run As PurlinRun)
+    Dim bays As Bays = _project.BuildingDimensions.BuildingDimensionsFrames(run.FrameNumber - 1).BuildingBays.AlongTheBuildingBays
+    If bays.AddPurlinRun(bays(run.StartBayNumber - 1).BayPurlins, run.SystemType, run.NumberOfBaySpans, run.StartBaySpanType, _
+        run.BayPosition, run.DistanceFromType, run.Distance_mm, run.RestrictSectionSelection, run.RestrictToSectionDepth, _
+        run.DeflectionLimit_Downward, run.DeflectionLimit_Upward, run.RafterStays) Is Nothing Then
+      _output.AddItem(String.Format("The purlin run cannot be placed {0} mm from {1}.", run.Distance_mm, run.DistanceFromType))
+    End If
+    Calculate(True)
+  End Sub
+
+  Private Function AskPath(ByVal dialog As FileDialog) As String
+    dialog.Filter = "Projects (*.xml)|*.xml|All files (*.*)|*.*"
+    If dialog.ShowDialog(Me) = DialogResult.OK Then Return dialog.FileName
+    Return ""
+  End Function
+
+  Private Sub AddRecent()
+    Dim header As New ProjectHeader
+    With _project
+      header.ProjectPath = .ProjectPath
+      header.JobNumber = .JobNumber
+      header.Title = .Title
+      header.Structure = .Structure
+      header.Engineer = .Engineer
+      header.Client = .Client
+      header.Notes = .Notes
+      header.Created = .Created
+      header.LastModified = .LastModified
+    End With
+    _projects.Add(header)
+    _projects.Save(_projectsPath)
+    FillRecent()
+  End Sub
+
+  Private Sub FillRecent()
+    _recent.MenuItems.Clear()
+    For index As Integer = 0 To _projects.Count - 1
+      _recent.MenuItems.Add(_projects.ProjectPath(index), AddressOf RecentClick)
+    Next
+  End Sub
+
+#End Region
+
+#Region " Events that ask for the calculation "
+
+  Private Sub SiteChanged() Handles _site.SiteSelectedChanged, _site.AfterGridReferenceChanged, _site.StartMonthChanged, _
+      _site.BuildingOrientationUnknownChanged, _site.DurationChanged, _site.PostCodeChanged, _site.BuildingLifetimeChanged, _site.AnnualRiskChanged
+    Calculate(False)
+  End Sub
+
+  Private Sub DesignDirtyChanged(ByVal sender As Object, ByVal e As Project.IsDesignDirtyChangedEventArgs)
+    If sender Is _project AndAlso e.NewValue Then Calculate(False)
+  End Sub
+
+  Private Sub Edited()
+    If Not _project Is Nothing Then _project.IsDesignDirty = True
+  End Sub
+
+  ''' <summary>
+  ''' A wind-direction edit is checked and saved by the directions themselves; the errors they
+  ''' find are shown and nothing is saved.
+  ''' </summary>
+  Private Sub GridCommitted(ByVal sender As Object, ByVal e As DataGridColumnCommittedEventArgs)
+    If TypeOf CType(sender, DataGridColumnStyle).DataGridTableStyle.DataGrid.DataSource Is DataView Then
+      Dim errorCount As Integer
+      Dim errorText As String = ""
+      _project.DynamicPressures.RoofDynamicPressureWindDirections.SaveData(errorCount, errorText)
+      If errorCount <> 0 Then
+        _output.AddItem(errorText)
+        Return
+      End If
+    End If
+    Edited()
+  End Sub
+
+#End Region
+
+#Region " Status and messages "
+
+  Private Sub ProjectStatusUpdate(ByVal sender As Object, ByVal e As Project.StatusUpdateEventArgs)
+    ShowStatus(e.StatusText, e.ProgressValue, 1000)
+  End Sub
+
+  Private Sub FileStatusUpdate(ByVal statusText As String, ByVal statusProgress As Integer)
+    ShowStatus(statusText, statusProgress, 100)
+  End Sub
+
+  Private Sub ShowStatus(ByVal text As String, ByVal value As Integer, ByVal maximum As Integer)
+    stb.Text = text
+    pbr.Maximum = maximum
+    pbr.Value = Math.Min(value, maximum)
+    stb.Update()
+  End Sub
+
+  Private Sub ReportError(ByVal ex As Exception)
+    _output.AddItem(ex.Message)
+    stb.Text = ex.Message
+    tab.SelectedIndex = 0
+  End Sub
+
+  ''' <summary>
+  ''' Each purlin whose section fails, and the selected section's restraint warning, in the Output tab.
+  ''' </summary>
+  Private Sub ReportPurlins()
+    _output.Clear()
+    For Each frame As BuildingDimensionsFrame In _project.BuildingDimensions.BuildingDimensionsFrames
+      For Each bay As Bay In frame.BuildingBays.AlongTheBuildingBays
+        For Each purlin As BayPurlin In bay.BayPurlins
+          Dim name As String = String.Format("Frame {0}, bay {1}, purlin run {2}, {3}: ", frame.FrameNumber, bay.BayNumber, purlin.PurlinRunNumber, purlin.SelectedSectionName)
+          If purlin.SectionFailed Then _output.AddItem(name & purlin.SectionCondition.ToString)
+          Dim warning As String = purlin.SelectedSection.WarningMessage1(purlin.SelectedNumberOfRestraints, purlin.MaximumSpan_mm / 1000, purlin.CoverWidthOnSlope_mm / 1000, purlin.BaySlope_degrees)
+          If warning <> "" Then _output.AddItem(name & warning)
+        Next
+      Next
+    Next
+  End Sub
+
+#End Region
+
+#Region " Tree and views "
+
+  Private Sub ShowProject(ByVal openProject As Project)
+    _project = openProject
+    _site = _project.Site
+    Me.Text = "Solrorel Toolkit 5 - " & If(_project.ProjectPath = "", "New Project", _project.ProjectPath)
+    RefreshTree()
+  End Sub
+
+  Private Function Node(ByVal nodes As TreeNodeCollection, ByVal text As String, ByVal item As Object) As TreeNode
+    Node = nodes.Add(text)
+    Node.Tag = item
+  End Function
+
+  ''' <summary>
+  ''' Rebuilds the tree from the open project and the catalogue, keeping the selected node's path
+  ''' selected without showing it again.
+  ''' </summary>
+  Private Sub RefreshTree()
+    Dim selectedPath As String = ""
+    If Not tvw.SelectedNode Is Nothing Then selectedPath = tvw.SelectedNode.FullPath
+    RemoveHandler tvw.AfterSelect, AddressOf tvw_AfterSelect
+    tvw.BeginUpdate()
+    tvw.Nodes.Clear()
+    If Not _project Is Nothing Then
+      With _project
+        Node(tvw.Nodes, "Project Details", _project)
+        Dim building As TreeNode = Node(tvw.Nodes, "Building Dimensions", .BuildingDimensions)
+        For Each frame As BuildingDimensionsFrame In .BuildingDimensions.BuildingDimensionsFrames
+          Dim bays As TreeNode = Node(Node(building.Nodes, "Frame " & frame.FrameNumber, frame).Nodes, "Bays", frame.BuildingBays)
+          For Each bay As Bay In frame.BuildingBays.AlongTheBuildingBays
+            Node(bays.Nodes, "Bay " & bay.BayNumber, bay)
+          Next
+        Next
+        Node(tvw.Nodes, "Site", .Site)
+        Node(Node(tvw.Nodes, "Dynamic Pressures", .DynamicPressures).Nodes, "Wind Directions", .DynamicPressures.RoofDynamicPressureWindDirections)
+        Dim external As TreeNode = Node(tvw.Nodes, "External Pressure Coefficients", .ExternalPressureCoefficients)
+        For Each frame As ExternalPressureCoefficientFrame In .ExternalPressureCoefficients.RoofExternalPressureCoefficientFrames
+          Dim frameNode As TreeNode = Node(external.Nodes, "Frame " & frame.FrameNumber, frame)
+          For Each face As ExternalPressureCoefficientFace In frame.ExternalPressureCoefficientFaces
+            Node(frameNode.Nodes, face.Face.ToString, face.ExternalPressureCoefficientZones)
+          Next
+        Next
+        Dim internal As TreeNode = Node(tvw.Nodes, "Internal Pressure Coefficients", .InternalPressureCoefficients)
+        For Each frame As InternalPressureCoefficientFrame In .InternalPressureCoefficients.InternalPressureCoefficientFrames
+          Dim frameNode As TreeNode = Node(internal.Nodes, "Frame " & frame.FrameNumber, frame)
+          For Each face As InternalPressureCoefficientFace In frame.InternalPressureCoefficientFaces
+            Node(frameNode.Nodes, face.Face.ToString, face.InternalPressureCoefficientValues)
+          Next
+        Next
+        Dim overall As TreeNode = Node(tvw.Nodes, "Overall Applied Wind Loads", .OverallAppliedWindLoads)
+        For Each frame As OverallAppliedWindLoadFrame In .OverallAppliedWindLoads.RoofOverallAppliedWindLoadFrames
+          Dim frameNode As TreeNode = Node(overall.Nodes, "Frame " & frame.FrameNumber, frame)
+          For Each face As OverallAppliedWindLoadFace In frame.OverallAppliedWindLoadFaces
+            Node(frameNode.Nodes, face.Face.ToString, face.OverallAppliedWindLoadZones)
+          Next
+        Next
+        Dim snow As TreeNode = Node(tvw.Nodes, "Snow Load Cases", .SnowLoadCases)
+        For Each snowCase As SnowLoadCase In .SnowLoadCases
+          Node(snow.Nodes, "Case " & (snow.Nodes.Count + 1), snowCase)
+        Next
+        Node(tvw.Nodes, "Load Factors", .LoadFactors)
+        Dim combinations As TreeNode = Node(tvw.Nodes, "Load Combinations", .LoadCombinations)
+        For Each combination As LoadCombination In .LoadCombinations
+          Node(combinations.Nodes, "Combination " & combination.LoadCombinationNumber, combination.LoadCombinationFactors)
+        Next
+        Node(tvw.Nodes, "General Loads", .GeneralLoads)
+        Dim runs As TreeNode = Node(tvw.Nodes, "Purlin Runs", Nothing)
+        For Each frame As BuildingDimensionsFrame In .BuildingDimensions.BuildingDimensionsFrames
+          For Each bay As Bay In frame.BuildingBays.AlongTheBuildingBays
+            For Each purlin As BayPurlin In bay.BayPurlins
+              Dim runText As String = String.Format("Frame {0}, Run {1}", frame.FrameNumber, purlin.PurlinRunNumber)
+              Dim run As TreeNode = Nothing
+              For Each existing As TreeNode In runs.Nodes
+                If existing.Text = runText Then run = existing
+              Next
+              If run Is Nothing Then run = Node(runs.Nodes, runText, Nothing)
+              Node(run.Nodes, "Bay " & bay.BayNumber, New BayPurlinUIAdaptor(purlin))
+            Next
+          Next
+        Next
+      End With
+    End If
+    Dim catalogue As Sections.Sections = Sections.Sections.SharedInstance
+    Dim catalogueNode As TreeNode = Node(tvw.Nodes, "Section Catalogue", New SectionsUIAdaptor(catalogue))
+    AddSections(catalogueNode, "Multibeam Sections", New MultibeamSectionsUIAdaptor(catalogue.MultibeamSections), catalogue.MultibeamSections, GetType(MultibeamSectionUIAdaptor))
+    AddSections(catalogueNode, "Universal Beam Sections", New UniversalBeamSectionsUIAdaptor(catalogue.UniversalBeamSections), catalogue.UniversalBeamSections, GetType(UniversalBeamSectionUIAdaptor))
+    AddSections(catalogueNode, "Universal Column Sections", New UniversalColumnSectionsUIAdaptor(catalogue.UniversalColumnSections), catalogue.UniversalColumnSections, GetType(UniversalColumnSectionUIAdaptor))
+    AddSections(catalogueNode, "Eaves Beam Sections", New EavesBeamSectionsUIAdaptor(catalogue.EavesBeamSections), catalogue.EavesBeamSections, GetType(EavesBeamSectionUIAdaptor))
+    AddSections(catalogueNode, "Multichannel Sections", New MultichannelSectionsUIAdaptor(catalogue.MultichannelSections), catalogue.MultichannelSections, GetType(MultichannelSectionUIAdaptor))
+    tvw.EndUpdate()
+    Dim nodes As TreeNodeCollection = tvw.Nodes
+    For Each part As String In selectedPath.Split(tvw.PathSeparator)
+      For Each candidate As TreeNode In nodes
+        If candidate.Text = part Then
+          tvw.SelectedNode = candidate
+          nodes = candidate.Nodes
+          Exit For
+        End If
+      Next
+    Next
+    AddHandler tvw.AfterSelect, AddressOf tvw_AfterSelect
+  End Sub
+
+  Private Sub AddSections(ByVal catalogueNode As TreeNode, ByVal text As String, ByVal listAdaptor As Object, ByVal sections As IEnumerable, ByVal adaptorType As Type)
+    Dim listNode As TreeNode = Node(catalogueNode.Nodes, text, listAdaptor)
+    For Each section As Object In sections
+      Node(listNode.Nodes, section.SectionReference, Activator.CreateInstance(adaptorType, section))
+    Next
+  End Sub
+
+  Private Sub tvw_AfterSelect(ByVal sender As Object, ByVal e As TreeViewEventArgs)
+    ShowItem(e.Node.Tag)
+  End Sub
+
+  ''' <summary>
+  ''' A bound list is shown in a grid, anything else in a property view; edits mark the design dirty.
+  ''' </summary>
+  Private Sub ShowItem(ByVal item As Object)
+    If TypeOf item Is DynamicPressureWindDirections Then item = CType(item, DynamicPressureWindDirections).DataView()
+    If TypeOf item Is ITypedList Then
+      Dim view As New ChildFormBase
+      view.Controls.Add(NewGrid(CType(item, ITypedList)))
+      view.Show(pnl)
+    Else
+      Dim view As New PropertyView
+      view.SelectedObject = item
+      AddHandler CType(view.Controls("pgr"), PropertyGrid).PropertyValueChanged, AddressOf Edited
+      view.Show(pnl)
+    End If
+  End Sub
+
+  ''' <summary>
+  ''' One column per item property: read-only values as labels, choices (enums, flags and the load
+  ''' factor a combination factor refers to) in a drop-down, text as text and numbers as numbers.
+  ''' Lists and parent links are left out.
+  ''' </summary>
+  Private Function NewGrid(ByVal list As ITypedList) As DataGrid
+    Dim grid As New DataGrid
+    Dim style As New DataGridTableStyle
+    style.MappingName = list.GetListName(Nothing)
+    For Each pd As PropertyDescriptor In list.GetItemProperties(Nothing)
+      If pd.PropertyType Is GetType(Object) OrElse GetType(IList).IsAssignableFrom(pd.PropertyType) Then Continue For
+      Dim column As DataGridColumnStyle
+      If pd.IsReadOnly OrElse pd.Name = "PropertyName" OrElse (TypeOf list Is DataView AndAlso Not CType(list, DataView).AllowEdit) Then
+        column = New DataGridLabelColumn
+      ElseIf pd.Name = "LoadFactorReference" OrElse pd.Converter.GetStandardValuesSupported Then
+        Dim combo As New DataGridComboBoxColumn
+        If pd.Name = "LoadFactorReference" Then
+          For Each factor As LoadFactor In _project.LoadFactors
+            combo.ComboBox.Items.Add(factor.Reference)
+          Next
+        Else
+          For Each value As Object In pd.Converter.GetStandardValues
+            combo.ComboBox.Items.Add(value)
+          Next
+        End If
+        AddHandler combo.DataGridColumnCommittedEvent, AddressOf GridCommitted
+        column = combo
+      ElseIf pd.PropertyType Is GetType(String) AndAlso Not TypeOf list Is DataView Then
+        column = New DataGridTextBoxColumn
+      Else
+        Dim numeric As New DataGridNumericTextBoxColumn
+        numeric.NumericTextBox.FormatString = "0.000"
+        AddHandler numeric.DataGridColumnCommittedEvent, AddressOf GridCommitted
+        column = numeric
+      End If
+      column.MappingName = pd.Name
+      column.HeaderText = pd.DisplayName
+      style.GridColumnStyles.Add(column)
+    Next
+    grid.TableStyles.Add(style)
+    grid.Dock = DockStyle.Fill
+    grid.DataSource = list
+    Return grid
+  End Function
+
+#End Region
+
+End Class
