@@ -30,13 +30,14 @@ Public Structure Polygon2D
 
         Dim retVal As Double = 0
 
-        ' There is no wrap from last to first, so the closing edge counts only if the first point
-        ' is repeated at the end. Each product is Integer arithmetic. An empty array gives 0.
-        For i As Integer = points.GetLowerBound(0) To points.GetUpperBound(0) - 1
-            retVal += (points(i).X * points(i + 1).Y) - (points(i + 1).X * points(i).Y)
+        ' The last point joins the first, so a repeated first point adds nothing. Each product is
+        ' Integer arithmetic. An empty array gives 0.
+        For i As Integer = points.GetLowerBound(0) To points.GetUpperBound(0)
+            Dim j As Integer = (i + 1) Mod points.Length
+            retVal += (points(i).X * points(j).Y) - (points(j).X * points(i).Y)
         Next
 
-        ' Example: (0,0),(10,0),(10,10),(0,10),(0,0) sums to 200, giving area 100. Reversing the
+        ' Example: (0,0),(10,0),(10,10),(0,10) sums to 200, giving area 100. Reversing the
         ' order gives -100.
         retVal *= 0.5
 

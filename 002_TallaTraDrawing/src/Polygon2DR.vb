@@ -23,10 +23,10 @@ Public Structure Polygon2DR
 
         Dim retVal As Double = 0
 
-        ' Same rule as Polygon2D: repeat the first point at the end to count the closing edge.
-        ' Products stay in Double here. An empty array gives 0.
-        For i As Integer = points.GetLowerBound(0) To points.GetUpperBound(0) - 1
-            retVal += (points(i).X * points(i + 1).Y) - (points(i + 1).X * points(i).Y)
+        ' The last point joins the first. Products stay in Double here. An empty array gives 0.
+        For i As Integer = points.GetLowerBound(0) To points.GetUpperBound(0)
+            Dim j As Integer = (i + 1) Mod points.Length
+            retVal += (points(i).X * points(j).Y) - (points(j).X * points(i).Y)
         Next
 
         retVal *= 0.5
