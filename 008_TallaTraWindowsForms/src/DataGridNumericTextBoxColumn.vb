@@ -219,7 +219,7 @@ Public Class DataGridNumericTextBoxColumn
         End If
 
         Dim formatString As String
-        If _numerictextbox.FormatString.Length > 0 Then
+        If _numerictextbox.FormatString <> "" Then
             ' A FormatString of "N2" gives "{0:N2}", which draws 1234.5 as "1,234.50" in an
             ' English culture.
             formatString = String.Format("{0}{1}{2}", "{0:", _numerictextbox.FormatString, "}")

@@ -406,7 +406,7 @@ Public Class TextBoxEx
     ''' </summary>
     Private Function IsCharValid(ByVal c As Char, ByVal iCurrentPos As Integer) As Boolean
 
-        Dim indx, skipPos As Integer
+        Dim indx As Integer, skipPos As Integer = -1
 
         For indx = 0 To _inputChars.Count - 1
             Dim ic As InputChar = _inputChars.Item(indx)
