@@ -122,10 +122,10 @@ Public Class WindowsFormsTests
     End Using
   End Sub
 
-  ' A numeric column whose FormatString is left unset paints the plain value, and a TextBoxEx
-  ' whose InputMask is left unset refuses keys; neither throws.
+  ' Left unset, none throws: a numeric column's FormatString (the plain value is painted), a combo
+  ' cell's value (the pick is committed), a TextBoxEx's InputMask (keys are refused).
   <Fact>
-  Public Sub UnsetFormatAndMaskDoNotThrow()
+  Public Sub UnsetFormatCellAndMaskDoNotThrow()
     Dim rows As New List(Of Purlin) From {New Purlin With {.Span = 1.5}}
     Using form As New Form With {.Size = New Size(300, 200)}
       Dim grid As DataGrid = ShowGrid(form, rows, New DataGridNumericTextBoxColumn With {.MappingName = "Span"})
@@ -133,6 +133,15 @@ Public Class WindowsFormsTests
         grid.DrawToBitmap(picture, New Rectangle(0, 0, grid.Width, grid.Height))
       End Using
     End Using
+    Dim combo As New DataGridComboBoxColumn With {.MappingName = "Kind"}
+    combo.ComboBox.Items.AddRange(New Object() {"X", "Y"})
+    Using form As New Form With {.Size = New Size(300, 200)}
+      Dim grid As DataGrid = ShowGrid(form, rows, combo, New DataGridLabelColumn With {.MappingName = "Reference"})
+      grid.CurrentCell = New DataGridCell(0, 0)
+      combo.ComboBox.SelectedIndex = 1
+      grid.CurrentCell = New DataGridCell(0, 1)
+    End Using
+    Assert.Equal("Y", rows(0).Kind)
     Using box As New TextBoxEx()
       Assert.False(Press(box, "1"c))
       Assert.False(Press(box, ChrW(8)))

@@ -184,7 +184,7 @@ Public Class DataGridComboBoxColumn
             _comboBox.Hide()
 
             ' Notify listeners when the value has changed.
-            If Not _oldValue.Equals(result) Then
+            If Not Object.Equals(_oldValue, result) Then
                 RaiseEvent DataGridColumnCommittedEvent(Me, New DataGridColumnCommittedEventArgs(rowNum, Me))
             End If
 
