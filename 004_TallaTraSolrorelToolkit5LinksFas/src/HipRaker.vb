@@ -53,14 +53,14 @@ Public Class HipRaker
     Public ReadOnly Property BayPositionAlong() As BayPositions
         Get
             ' Right when the member runs towards increasing y. Equal y values give Left.
-            Return If(_startCoordinates_mm.y < _endCoordinates_mm.y, BayPositions.Right, BayPositions.Left)
+            Return If(_startCoordinates_mm.y < _endCoordinates_mm.y, BayPositions.RightHand, BayPositions.LeftHand)
         End Get
     End Property
 
     Public ReadOnly Property BayPositionAcross() As BayPositions
         Get
             ' The same rule applied to x: increasing x gives Right, and equal x gives Left.
-            Return If(_startCoordinates_mm.x < _endCoordinates_mm.x, BayPositions.Right, BayPositions.Left)
+            Return If(_startCoordinates_mm.x < _endCoordinates_mm.x, BayPositions.RightHand, BayPositions.LeftHand)
         End Get
     End Property
 

@@ -53,7 +53,7 @@ Public Class JackRafter
     Public ReadOnly Property BayPosition() As BayPositions
         Get
             ' Only the x direction counts: increasing x gives Right, and equal x gives Left.
-            Return If(_startCoordinates_mm.x < _endCoordinates_mm.x, BayPositions.Right, BayPositions.Left)
+            Return If(_startCoordinates_mm.x < _endCoordinates_mm.x, BayPositions.RightHand, BayPositions.LeftHand)
         End Get
     End Property
 

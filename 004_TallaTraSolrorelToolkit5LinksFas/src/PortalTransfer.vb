@@ -123,7 +123,7 @@ Public Class PortalTransfer
       For Each currentRafter In _frameGeometry.RafterList
         Select Case currentRafter.MemberType
           Case Rafter.MemberTypes.MonopitchRafter
-            Return BuildingDimensions.RoofTypes.Monopitch
+            Return BuildingDimensions.RoofTypes.MonoPitched
           Case Rafter.MemberTypes.LHRafter
             leftSlope = currentRafter.Pitch_degrees
           Case Rafter.MemberTypes.RHRafter
@@ -132,11 +132,11 @@ Public Class PortalTransfer
         If leftSlope <> Double.MinValue AndAlso rightSlope <> Double.MinValue Then Exit For
       Next
 
-      If leftSlope = Double.MinValue AndAlso rightSlope = Double.MinValue Then Return BuildingDimensions.RoofTypes.Flat
+      If leftSlope = Double.MinValue AndAlso rightSlope = Double.MinValue Then Return BuildingDimensions.RoofTypes.FlatWithSharpEaves
       ' If only one side was found, the other stays at Double.MinValue, which is below 6, so the
       ' found side alone decides. An LH pitch of 10 with no RH rafter gives Gabled.
-      If leftSlope < 6 AndAlso rightSlope < 6 Then Return BuildingDimensions.RoofTypes.Flat
-      Return BuildingDimensions.RoofTypes.Gabled
+      If leftSlope < 6 AndAlso rightSlope < 6 Then Return BuildingDimensions.RoofTypes.FlatWithSharpEaves
+      Return BuildingDimensions.RoofTypes.DuoPitched
     End Get
   End Property
 
@@ -548,7 +548,7 @@ Public Class PortalTransfer
 
                   ' The LH and RH halves always use the gabled formula, so the wall offset has no
                   ' effect on the apex height here.
-                  Dim currentApexHeight As Single = ApexHeightFromRafterSlopeTop_mm(currentRoofSectionDepth_mm, BuildingDimensions.RoofTypes.Gabled, .Pitch_degrees, currentRoofCladdingDimension_mm, currentWallCladdingDimension_mm)
+                  Dim currentApexHeight As Single = ApexHeightFromRafterSlopeTop_mm(currentRoofSectionDepth_mm, BuildingDimensions.RoofTypes.DuoPitched, .Pitch_degrees, currentRoofCladdingDimension_mm, currentWallCladdingDimension_mm)
 
                   currentBuildingDimensionsFrame.OuterWallColumnSectionName = currentPortalWallColumnSection.SectionName
                   currentBuildingDimensionsFrame.WallFace3SheetingDimension_mm = currentMaximumRailSheetingDimension_mm - currentHalfWallHeightColumnSectionDepth_mm
@@ -598,7 +598,7 @@ Public Class PortalTransfer
 
                   Dim currentWallCladdingDimension_mm As Double = currentBuildingDimensionsFrame.WallFace1CladdingThickness_mm + currentWallSheetingDimension_mm + currentHalfWallHeightColumnSectionDepth_mm
 
-                  Dim currentApexHeight As Single = ApexHeightFromRafterSlopeTop_mm(currentRoofSectionDepth_mm, BuildingDimensions.RoofTypes.Gabled, .Pitch_degrees, currentRoofCladdingDimension_mm, currentWallCladdingDimension_mm)
+                  Dim currentApexHeight As Single = ApexHeightFromRafterSlopeTop_mm(currentRoofSectionDepth_mm, BuildingDimensions.RoofTypes.DuoPitched, .Pitch_degrees, currentRoofCladdingDimension_mm, currentWallCladdingDimension_mm)
 
                   currentBuildingDimensionsFrame.InnerWallColumnSectionName = currentPortalWallColumnSection.SectionName
                   currentBuildingDimensionsFrame.WallFace1SheetingDimension_mm = currentMaximumRailSheetingDimension_mm - currentHalfWallHeightColumnSectionDepth_mm
@@ -613,7 +613,7 @@ Public Class PortalTransfer
                 End If
               End If
               currentBuildingDimensionsFrame.Face1RoofPitch_degrees = .Pitch_degrees
-              currentBuildingDimensionsFrame.RoofType = BuildingDimensions.RoofTypes.Gabled
+              currentBuildingDimensionsFrame.RoofType = BuildingDimensions.RoofTypes.DuoPitched
               currentBuildingDimensionsFrame.Width_mm = .MaximumYCoordinate_mm - currentBuildingDimensionsFrame.Origin_mm.Y
               framesByBuilding.Add(currentBuildingDimensionsFrame)
               currentBuildingDimensionsFrame = New BuildingDimensionsFrame
@@ -674,15 +674,15 @@ Public Class PortalTransfer
 
               '#Get and set the Apex Height, Roof Rafter Section Name, Roof Sheeting Dimesion and Roof Pitch
               If .StartCoordinates_mm.z > .EndCoordinates_mm.z Then
-                currentBuildingDimensionsFrame.ApexHeight_mm = ApexHeightFromRafterSlopeTop_mm(currentRoofSectionDepth_mm, BuildingDimensions.RoofTypes.Monopitch, .Pitch_degrees, currentRoofCladdingDimension_mm, currentWallCladdingDimension_mm)
+                currentBuildingDimensionsFrame.ApexHeight_mm = ApexHeightFromRafterSlopeTop_mm(currentRoofSectionDepth_mm, BuildingDimensions.RoofTypes.MonoPitched, .Pitch_degrees, currentRoofCladdingDimension_mm, currentWallCladdingDimension_mm)
               Else
-                currentBuildingDimensionsFrame.ApexHeight_mm = ApexHeightFromRafterSlopeTop_mm(currentRoofSectionDepth_mm, BuildingDimensions.RoofTypes.Monopitch, .Pitch_degrees, currentRoofCladdingDimension_mm, currentRightWallCladdingDimension_mm)
+                currentBuildingDimensionsFrame.ApexHeight_mm = ApexHeightFromRafterSlopeTop_mm(currentRoofSectionDepth_mm, BuildingDimensions.RoofTypes.MonoPitched, .Pitch_degrees, currentRoofCladdingDimension_mm, currentRightWallCladdingDimension_mm)
               End If
               currentBuildingDimensionsFrame.RoofRafterSectionName = .SectionName
               currentBuildingDimensionsFrame.RoofSheetingDimension_mm = currentRoofSheetingDimension_mm
               currentBuildingDimensionsFrame.RoofPitch_degrees = .Pitch_degrees
               currentBuildingDimensionsFrame.Origin_mm = New Drawing.Point3DF(portalGridLine.DistanceAlongBuilding_mm, Math.Min(.StartCoordinates_mm.y, .EndCoordinates_mm.y), 0)
-              currentBuildingDimensionsFrame.RoofType = BuildingDimensions.RoofTypes.Monopitch
+              currentBuildingDimensionsFrame.RoofType = BuildingDimensions.RoofTypes.MonoPitched
               currentBuildingDimensionsFrame.Width_mm = .MaximumYCoordinate_mm - currentBuildingDimensionsFrame.Origin_mm.Y
               framesByBuilding.Add(currentBuildingDimensionsFrame)
               currentBuildingDimensionsFrame = New BuildingDimensionsFrame
@@ -710,7 +710,7 @@ Public Class PortalTransfer
               Dim currentRoofCladdingDimension_mm As Double = currentBuildingDimensionsFrame.RoofCladdingThickness_mm + currentRoofSheetingDimension_mm + currentHalfRafterSectionDepth_mm
 
               Dim currentWallCladdingDimension_mm As Double = currentBuildingDimensionsFrame.WallFace3CladdingThickness_mm + currentWallSheetingDimension_mm + currentHalfWallHeightColumnSectionDepth_mm
-              Dim currentApexHeight As Single = ApexHeightFromRafterSlopeTop_mm(currentRoofSectionDepth_mm, BuildingDimensions.RoofTypes.Gabled, .Pitch_degrees, currentRoofCladdingDimension_mm, currentWallCladdingDimension_mm)
+              Dim currentApexHeight As Single = ApexHeightFromRafterSlopeTop_mm(currentRoofSectionDepth_mm, BuildingDimensions.RoofTypes.DuoPitched, .Pitch_degrees, currentRoofCladdingDimension_mm, currentWallCladdingDimension_mm)
 
               currentBuildingDimensionsFrame.OuterWallColumnSectionName = currentPortalWallColumnSection.SectionName
               currentBuildingDimensionsFrame.WallFace3SheetingDimension_mm = currentMaximumRailSheetingDimension_mm - currentHalfWallHeightColumnSectionDepth_mm
@@ -750,7 +750,7 @@ Public Class PortalTransfer
 
               Dim currentWallCladdingDimension_mm As Double = currentBuildingDimensionsFrame.WallFace1CladdingThickness_mm + currentWallSheetingDimension_mm + currentHalfWallHeightColumnSectionDepth_mm
 
-              Dim currentApexHeight As Single = ApexHeightFromRafterSlopeTop_mm(currentRoofSectionDepth_mm, BuildingDimensions.RoofTypes.Gabled, .Pitch_degrees, currentRoofCladdingDimension_mm, currentWallCladdingDimension_mm)
+              Dim currentApexHeight As Single = ApexHeightFromRafterSlopeTop_mm(currentRoofSectionDepth_mm, BuildingDimensions.RoofTypes.DuoPitched, .Pitch_degrees, currentRoofCladdingDimension_mm, currentWallCladdingDimension_mm)
 
               currentBuildingDimensionsFrame.InnerWallColumnSectionName = currentPortalWallColumnSection.SectionName
               currentBuildingDimensionsFrame.WallFace1SheetingDimension_mm = currentMaximumRailSheetingDimension_mm - currentHalfWallHeightColumnSectionDepth_mm
@@ -822,24 +822,24 @@ Public Class PortalTransfer
         currentBuildingDimensionsFrame = framesByBuilding.Item(frameIndex)
         With currentBuildingDimensionsFrame
           Select Case .RoofType
-            Case BuildingDimensions.RoofTypes.Gabled
+            Case BuildingDimensions.RoofTypes.DuoPitched
               ' Both pitches within 0 to 5 degrees inclusive make the frame flat, and the Face3
               ' pitch becomes the single pitch. The RoofType property treats both sides under 6
               ' degrees as flat instead, so pitches between 5 and 6 degrees are classed
               ' differently by the two.
               If .Face3RoofPitch_degrees >= 0 AndAlso .Face3RoofPitch_degrees <= 5 AndAlso .Face1RoofPitch_degrees >= 0 AndAlso .Face1RoofPitch_degrees <= 5 Then
-                currentRoofType = BuildingDimensions.RoofTypes.Flat
+                currentRoofType = BuildingDimensions.RoofTypes.FlatWithSharpEaves
                 singleRoofPitch = .Face3RoofPitch_degrees
               Else
-                currentRoofType = BuildingDimensions.RoofTypes.Gabled
+                currentRoofType = BuildingDimensions.RoofTypes.DuoPitched
                 roofPitchFace3 = .Face3RoofPitch_degrees
                 roofPitchFace1 = .Face1RoofPitch_degrees
               End If
             Case BuildingDimensions.RoofTypes.Hipped
               currentRoofType = BuildingDimensions.RoofTypes.Hipped
               hippedRoofPitch = .HippedRoofPitch_degrees
-            Case BuildingDimensions.RoofTypes.Monopitch
-              currentRoofType = BuildingDimensions.RoofTypes.Monopitch
+            Case BuildingDimensions.RoofTypes.MonoPitched
+              currentRoofType = BuildingDimensions.RoofTypes.MonoPitched
               singleRoofPitch = .RoofPitch_degrees
             Case BuildingDimensions.RoofTypes.Mansard
               currentRoofType = BuildingDimensions.RoofTypes.Mansard
@@ -867,7 +867,7 @@ Public Class PortalTransfer
       Return "Import Aborted: Mansard roof types not currently supported!"
     ElseIf currentRoofType = BuildingDimensions.RoofTypes.Hipped Then
       Return "Import Aborted: Hipped roof types not fully tested!"
-    ElseIf currentRoofType = BuildingDimensions.RoofTypes.Monopitch Then
+    ElseIf currentRoofType = BuildingDimensions.RoofTypes.MonoPitched Then
       'Might have line to identify which frame(s) has a monopitch (portal transfer format can produce monopitch frames)!
     End If
     ' Only the first grid line's frames are checked. Each index was set to one type on all grid
@@ -1043,14 +1043,14 @@ Public Class PortalTransfer
       ' support member makes it Stacked and ends the search. A Sleeved result is not reset by a
       ' later list without sleeves.
       If _purlinList.Count > 0 Then
-        importedPurlinsSystemTypes = BayPurlin.SystemTypes.Alternating
+        importedPurlinsSystemTypes = BayPurlin.SystemTypes.SingleSpanLengths
         For Each currentMemberPurlinList As MemberPurlinList In _purlinList
-          If currentMemberPurlinList.Sleeves.Count > 1 Then importedPurlinsSystemTypes = BayPurlin.SystemTypes.Sleeved
+          If currentMemberPurlinList.Sleeves.Count > 1 Then importedPurlinsSystemTypes = BayPurlin.SystemTypes.SingleSpanSleeved
           For Each currentPurlin As Purlin In currentMemberPurlinList.Purlins
-            If currentPurlin.SupportMembers.Count > 1 Then importedPurlinsSystemTypes = BayPurlin.SystemTypes.Stacked
-            If importedPurlinsSystemTypes = BayPurlin.SystemTypes.Stacked Then Exit For
+            If currentPurlin.SupportMembers.Count > 1 Then importedPurlinsSystemTypes = BayPurlin.SystemTypes.DoubleSpanSleeved
+            If importedPurlinsSystemTypes = BayPurlin.SystemTypes.DoubleSpanSleeved Then Exit For
           Next
-          If importedPurlinsSystemTypes = BayPurlin.SystemTypes.Stacked Then Exit For
+          If importedPurlinsSystemTypes = BayPurlin.SystemTypes.DoubleSpanSleeved Then Exit For
         Next
         importedPurlinsOverlap = False
         importedPurlinLayoutOverride = False
@@ -1058,13 +1058,13 @@ Public Class PortalTransfer
       Else
         ' With restraints but no purlins, the layout has to be rebuilt from restraint positions,
         ' so overlap, layout override and section override are all switched on.
-        importedPurlinsSystemTypes = BayPurlin.SystemTypes.Stacked
+        importedPurlinsSystemTypes = BayPurlin.SystemTypes.DoubleSpanSleeved
         importedPurlinsOverlap = True
         importedPurlinLayoutOverride = True
         importedPurlinOverrideSectionSelection = True
       End If
 
-      Dim importedPurlinsPositionFrom As BayPurlin.DistanceFromTypes = BayPurlin.DistanceFromTypes.MembersInternalFace
+      Dim importedPurlinsPositionFrom As BayPurlin.DistanceFromTypes = BayPurlin.DistanceFromTypes.EavesToApexOnSlope
       ' The settings fall back to 180, 150 and 6100 when nothing is stored. CInt and CType throw
       ' if a stored value is not numeric.
       Dim importedPurlinsDeflectionLimit_Downward As Integer = CInt(ApplicationSettings.SharedInstance("DeflectionLimit_Downward", "180").Value)
@@ -1156,7 +1156,7 @@ Public Class PortalTransfer
                       ' purlins that end on them. The test is by reference, so a purlin's support
                       ' members must be the very objects held in RafterList. CopyFromProject
                       ' stores start and end the same way round.
-                      If (portalRafter.BayPosition = BayPurlin.BayPositions.LHS AndAlso portalPurlin.PurlinStartSupportMember Is portalRafter) OrElse (portalRafter.BayPosition = BayPurlin.BayPositions.RHS AndAlso portalPurlin.PurlinEndSupportMember Is portalRafter) Then
+                      If (portalRafter.BayPosition = BayPurlin.BayPositions.LeftHand AndAlso portalPurlin.PurlinStartSupportMember Is portalRafter) OrElse (portalRafter.BayPosition = BayPurlin.BayPositions.RightHand AndAlso portalPurlin.PurlinEndSupportMember Is portalRafter) Then
 
                         If importedPurlinLayoutOverride Then
                           Dim overlapping As Boolean = portalPurlin.StayMembers.Count > 0
@@ -1170,13 +1170,13 @@ Public Class PortalTransfer
                           ' 36.6 = 5005.2.
                           Dim offset As Double = SheetingDimensionOffsetLength_mm(currentSlope, portalPurlin.SheetingDimension_mm)
                           Dim currentSheetLength As Double
-                          If portalRafter.BayPosition = BayPurlin.BayPositions.LHS Then
+                          If portalRafter.BayPosition = BayPurlin.BayPositions.LeftHand Then
                             currentSheetLength = portalPurlin.StartCoordinates_mm.y + offset
                           Else
                             currentSheetLength = portalPurlin.StartCoordinates_mm.y - offset
                           End If
                           offset = SheetingDimensionOffsetLength_mm(currentSlope, roofSheetingDimension)
-                          If portalRafter.BayPosition = BayPurlin.BayPositions.LHS Then
+                          If portalRafter.BayPosition = BayPurlin.BayPositions.LeftHand Then
                             currentSheetLength -= offset
                           Else
                             currentSheetLength += offset
@@ -1206,9 +1206,9 @@ Public Class PortalTransfer
                             ' More than one support member means the purlin spans two bays, so it
                             ' becomes a Double span. InitialSpanType keeps that first value.
                             If portalPurlin.SupportMembers.Count > 1 Then
-                              .SpanType = BayPurlin.SpanTypes.Double
+                              .SpanType = BayPurlin.SpanTypes.DoubleSpan
                             Else
-                              .SpanType = BayPurlin.SpanTypes.Single
+                              .SpanType = BayPurlin.SpanTypes.SingleSpan
                             End If
                             .InitialSpanType = .SpanType
                             .BayPosition = portalRafter.BayPosition
@@ -1227,13 +1227,13 @@ Public Class PortalTransfer
                             Dim currentSlope As Double = currentPurlin.AbsYZSlope_radiansR
                             Dim offset As Double = SheetingDimensionOffsetLength_mm(currentSlope, portalPurlin.SheetingDimension_mm)
                             Dim currentSheetLength As Double
-                            If portalRafter.BayPosition = BayPurlin.BayPositions.LHS Then
+                            If portalRafter.BayPosition = BayPurlin.BayPositions.LeftHand Then
                               currentSheetLength = portalPurlin.StartCoordinates_mm.y + offset
                             Else
                               currentSheetLength = portalPurlin.StartCoordinates_mm.y - offset
                             End If
                             offset = SheetingDimensionOffsetLength_mm(currentSlope, roofSheetingDimension)
-                            If portalRafter.BayPosition = BayPurlin.BayPositions.LHS Then
+                            If portalRafter.BayPosition = BayPurlin.BayPositions.LeftHand Then
                               currentSheetLength -= offset
                             Else
                               currentSheetLength += offset
@@ -1325,16 +1325,16 @@ Public Class PortalTransfer
                       ' Only purlins with constant y, running along the building, are taken from a
                       ' hip raker here.
                       If portalPurlin.StartCoordinates_mm.y = portalPurlin.EndCoordinates_mm.y Then
-                        If (.BayPositionAlong = BayPurlin.BayPositions.LHS AndAlso portalPurlin.PurlinStartSupportMember Is portalHipRaker) OrElse (.BayPositionAlong = BayPurlin.BayPositions.RHS AndAlso portalPurlin.PurlinEndSupportMember Is portalHipRaker) Then
+                        If (.BayPositionAlong = BayPurlin.BayPositions.LeftHand AndAlso portalPurlin.PurlinStartSupportMember Is portalHipRaker) OrElse (.BayPositionAlong = BayPurlin.BayPositions.RightHand AndAlso portalPurlin.PurlinEndSupportMember Is portalHipRaker) Then
                           Dim overlapping As Boolean = portalPurlin.StayMembers.Count > 0
                           Dim currentBayPurlin As New BayPurlin
                           With currentBayPurlin
                             .MemberID = portalPurlin.MemberId
                             .SystemType = importedPurlinsSystemTypes
                             If portalPurlin.SupportMembers.Count > 1 Then
-                              .SpanType = BayPurlin.SpanTypes.Double
+                              .SpanType = BayPurlin.SpanTypes.DoubleSpan
                             Else
-                              .SpanType = BayPurlin.SpanTypes.Single
+                              .SpanType = BayPurlin.SpanTypes.SingleSpan
                             End If
                             .InitialSpanType = .SpanType
                             .BayPosition = portalHipRaker.BayPositionAlong
@@ -1351,13 +1351,13 @@ Public Class PortalTransfer
                             Dim currentSlope As Double = currentPurlin.AbsYZSlope_radiansR
                             Dim offset As Double = SheetingDimensionOffsetLength_mm(currentSlope, portalPurlin.SheetingDimension_mm)
                             Dim currentSheetLength As Double
-                            If portalHipRaker.BayPositionAlong = BayPurlin.BayPositions.LHS Then
+                            If portalHipRaker.BayPositionAlong = BayPurlin.BayPositions.LeftHand Then
                               currentSheetLength = portalPurlin.StartCoordinates_mm.y + offset
                             Else
                               currentSheetLength = portalPurlin.StartCoordinates_mm.y - offset
                             End If
                             offset = SheetingDimensionOffsetLength_mm(currentSlope, roofSheetingDimension)
-                            If portalHipRaker.BayPositionAlong = BayPurlin.BayPositions.LHS Then
+                            If portalHipRaker.BayPositionAlong = BayPurlin.BayPositions.LeftHand Then
                               currentSheetLength -= offset
                             Else
                               currentSheetLength += offset
@@ -1447,7 +1447,7 @@ Public Class PortalTransfer
               Next
 
               Dim purlinPosition As BayPurlin.BayPositions = CType(topPurlinPositionList.Item(unSortedIndex), BayPurlin.BayPositions)
-              If purlinPosition = BayPurlin.BayPositions.RHS Then
+              If purlinPosition = BayPurlin.BayPositions.RightHand Then
                 Exit For
               End If
 
@@ -1460,13 +1460,13 @@ Public Class PortalTransfer
               ' system alternates Double, Single, Double, counting only the runs added on this
               ' side, so the first, third and fifth runs are Double.
               Select Case importedPurlinsSystemTypes
-                Case BayPurlin.SystemTypes.Sleeved, BayPurlin.SystemTypes.Progression, BayPurlin.SystemTypes.Alternating
-                  spanType = BayPurlin.SpanTypes.Single
+                Case BayPurlin.SystemTypes.SingleSpanSleeved, BayPurlin.SystemTypes.HeavyEndBaySingleSpanLengths, BayPurlin.SystemTypes.SingleSpanLengths
+                  spanType = BayPurlin.SpanTypes.SingleSpan
                 Case Else
                   If sortedIndex Mod 2 = 0 Then
-                    spanType = BayPurlin.SpanTypes.Double
+                    spanType = BayPurlin.SpanTypes.DoubleSpan
                   Else
-                    spanType = BayPurlin.SpanTypes.Single
+                    spanType = BayPurlin.SpanTypes.SingleSpan
                   End If
                   sortedIndex += 1
               End Select
@@ -1489,7 +1489,7 @@ Public Class PortalTransfer
               Next
 
               Dim purlinPosition As BayPurlin.BayPositions = CType(topPurlinPositionList.Item(unSortedIndex), BayPurlin.BayPositions)
-              If purlinPosition = BayPurlin.BayPositions.LHS Then
+              If purlinPosition = BayPurlin.BayPositions.LeftHand Then
                 Exit For
               End If
 
@@ -1497,13 +1497,13 @@ Public Class PortalTransfer
 
               Dim spanType As BayPurlin.SpanTypes
               Select Case importedPurlinsSystemTypes
-                Case BayPurlin.SystemTypes.Sleeved, BayPurlin.SystemTypes.Progression, BayPurlin.SystemTypes.Alternating
-                  spanType = BayPurlin.SpanTypes.Single
+                Case BayPurlin.SystemTypes.SingleSpanSleeved, BayPurlin.SystemTypes.HeavyEndBaySingleSpanLengths, BayPurlin.SystemTypes.SingleSpanLengths
+                  spanType = BayPurlin.SpanTypes.SingleSpan
                 Case Else
                   If sortedIndex Mod 2 = 0 Then
-                    spanType = BayPurlin.SpanTypes.Double
+                    spanType = BayPurlin.SpanTypes.DoubleSpan
                   Else
-                    spanType = BayPurlin.SpanTypes.Single
+                    spanType = BayPurlin.SpanTypes.SingleSpan
                   End If
                   sortedIndex += 1
               End Select
@@ -1532,7 +1532,7 @@ Public Class PortalTransfer
               Next
 
               Dim purlinPosition As BayPurlin.BayPositions = CType(bottomPurlinPositionList.Item(unSortedIndex), BayPurlin.BayPositions)
-              If purlinPosition = BayPurlin.BayPositions.RHS Then
+              If purlinPosition = BayPurlin.BayPositions.RightHand Then
                 Exit For
               End If
 
@@ -1540,13 +1540,13 @@ Public Class PortalTransfer
 
               Dim spanType As BayPurlin.SpanTypes
               Select Case importedPurlinsSystemTypes
-                Case BayPurlin.SystemTypes.Sleeved, BayPurlin.SystemTypes.Progression, BayPurlin.SystemTypes.Alternating
-                  spanType = BayPurlin.SpanTypes.Single
+                Case BayPurlin.SystemTypes.SingleSpanSleeved, BayPurlin.SystemTypes.HeavyEndBaySingleSpanLengths, BayPurlin.SystemTypes.SingleSpanLengths
+                  spanType = BayPurlin.SpanTypes.SingleSpan
                 Case Else
                   If sortedIndex Mod 2 = 0 Then
-                    spanType = BayPurlin.SpanTypes.Double
+                    spanType = BayPurlin.SpanTypes.DoubleSpan
                   Else
-                    spanType = BayPurlin.SpanTypes.Single
+                    spanType = BayPurlin.SpanTypes.SingleSpan
                   End If
                   sortedIndex += 1
               End Select
@@ -1566,7 +1566,7 @@ Public Class PortalTransfer
               Next
 
               Dim purlinPosition As BayPurlin.BayPositions = CType(bottomPurlinPositionList.Item(unSortedIndex), BayPurlin.BayPositions)
-              If purlinPosition = BayPurlin.BayPositions.LHS Then
+              If purlinPosition = BayPurlin.BayPositions.LeftHand Then
                 Exit For
               End If
 
@@ -1574,13 +1574,13 @@ Public Class PortalTransfer
 
               Dim spanType As BayPurlin.SpanTypes
               Select Case importedPurlinsSystemTypes
-                Case BayPurlin.SystemTypes.Sleeved, BayPurlin.SystemTypes.Progression, BayPurlin.SystemTypes.Alternating
-                  spanType = BayPurlin.SpanTypes.Single
+                Case BayPurlin.SystemTypes.SingleSpanSleeved, BayPurlin.SystemTypes.HeavyEndBaySingleSpanLengths, BayPurlin.SystemTypes.SingleSpanLengths
+                  spanType = BayPurlin.SpanTypes.SingleSpan
                 Case Else
                   If sortedIndex Mod 2 = 0 Then
-                    spanType = BayPurlin.SpanTypes.Double
+                    spanType = BayPurlin.SpanTypes.DoubleSpan
                   Else
-                    spanType = BayPurlin.SpanTypes.Single
+                    spanType = BayPurlin.SpanTypes.SingleSpan
                   End If
                   sortedIndex += 1
               End Select
@@ -1608,7 +1608,7 @@ Public Class PortalTransfer
                         ' Across the building, LHS matches purlins that end on the jack rafter and
                         ' RHS matches those that start on it, the reverse of the
                         ' along-the-building test.
-                        If (.BayPosition = BayPurlin.BayPositions.LHS AndAlso portalPurlin.PurlinEndSupportMember Is portalJackRafter) OrElse (.BayPosition = BayPurlin.BayPositions.RHS AndAlso portalPurlin.PurlinStartSupportMember Is portalJackRafter) Then
+                        If (.BayPosition = BayPurlin.BayPositions.LeftHand AndAlso portalPurlin.PurlinEndSupportMember Is portalJackRafter) OrElse (.BayPosition = BayPurlin.BayPositions.RightHand AndAlso portalPurlin.PurlinStartSupportMember Is portalJackRafter) Then
                           Dim overlapping As Boolean = portalPurlin.StayMembers.Count > 0
 
                           Dim currentBayPurlin As New BayPurlin
@@ -1616,9 +1616,9 @@ Public Class PortalTransfer
                             .MemberID = portalPurlin.MemberId
                             .SystemType = importedPurlinsSystemTypes
                             If portalPurlin.SupportMembers.Count > 1 Then
-                              .SpanType = BayPurlin.SpanTypes.Double
+                              .SpanType = BayPurlin.SpanTypes.DoubleSpan
                             Else
-                              .SpanType = BayPurlin.SpanTypes.Single
+                              .SpanType = BayPurlin.SpanTypes.SingleSpan
                             End If
                             .InitialSpanType = .SpanType
                             .BayPosition = portalJackRafter.BayPosition
@@ -1635,13 +1635,13 @@ Public Class PortalTransfer
                             Dim currentSlope As Double = currentPurlin.AbsXZSlope_radiansR
                             Dim offset As Double = SheetingDimensionOffsetLength_mm(currentSlope, portalPurlin.SheetingDimension_mm)
                             Dim currentSheetLength As Double
-                            If portalJackRafter.BayPosition = BayPurlin.BayPositions.LHS Then
+                            If portalJackRafter.BayPosition = BayPurlin.BayPositions.LeftHand Then
                               currentSheetLength = portalPurlin.StartCoordinates_mm.x + offset
                             Else
                               currentSheetLength = portalPurlin.StartCoordinates_mm.x - offset
                             End If
                             offset = SheetingDimensionOffsetLength_mm(currentSlope, roofSheetingDimension)
-                            If portalJackRafter.BayPosition = BayPurlin.BayPositions.LHS Then
+                            If portalJackRafter.BayPosition = BayPurlin.BayPositions.LeftHand Then
                               currentSheetLength -= offset
                             Else
                               currentSheetLength += offset
@@ -1685,7 +1685,7 @@ Public Class PortalTransfer
                         ' Only purlins with constant x, running across the building, are taken
                         ' from a hip raker here.
                         If portalPurlin.StartCoordinates_mm.x = portalPurlin.EndCoordinates_mm.x Then
-                          If (.BayPositionAcross = BayPurlin.BayPositions.LHS AndAlso portalPurlin.PurlinEndSupportMember Is portalHipRaker) OrElse (.BayPositionAcross = BayPurlin.BayPositions.RHS AndAlso portalPurlin.PurlinStartSupportMember Is portalHipRaker) Then
+                          If (.BayPositionAcross = BayPurlin.BayPositions.LeftHand AndAlso portalPurlin.PurlinEndSupportMember Is portalHipRaker) OrElse (.BayPositionAcross = BayPurlin.BayPositions.RightHand AndAlso portalPurlin.PurlinStartSupportMember Is portalHipRaker) Then
                             Dim overlapping As Boolean = portalPurlin.StayMembers.Count > 0
 
                             Dim currentBayPurlin As New BayPurlin
@@ -1693,9 +1693,9 @@ Public Class PortalTransfer
                               .MemberID = portalPurlin.MemberId
                               .SystemType = importedPurlinsSystemTypes
                               If portalPurlin.SupportMembers.Count > 1 Then
-                                .SpanType = BayPurlin.SpanTypes.Double
+                                .SpanType = BayPurlin.SpanTypes.DoubleSpan
                               Else
-                                .SpanType = BayPurlin.SpanTypes.Single
+                                .SpanType = BayPurlin.SpanTypes.SingleSpan
                               End If
                               .InitialSpanType = .SpanType
                               .BayPosition = portalHipRaker.BayPositionAcross
@@ -1712,13 +1712,13 @@ Public Class PortalTransfer
                               Dim currentSlope As Double = currentPurlin.AbsXZSlope_radiansR
                               Dim offset As Double = SheetingDimensionOffsetLength_mm(currentSlope, portalPurlin.SheetingDimension_mm)
                               Dim currentSheetLength As Double
-                              If portalHipRaker.BayPositionAcross = BayPurlin.BayPositions.LHS Then
+                              If portalHipRaker.BayPositionAcross = BayPurlin.BayPositions.LeftHand Then
                                 currentSheetLength = portalPurlin.StartCoordinates_mm.x + offset
                               Else
                                 currentSheetLength = portalPurlin.StartCoordinates_mm.x - offset
                               End If
                               offset = SheetingDimensionOffsetLength_mm(currentSlope, roofSheetingDimension)
-                              If portalHipRaker.BayPositionAcross = BayPurlin.BayPositions.LHS Then
+                              If portalHipRaker.BayPositionAcross = BayPurlin.BayPositions.LeftHand Then
                                 currentSheetLength -= offset
                               Else
                                 currentSheetLength += offset
@@ -1786,7 +1786,7 @@ Public Class PortalTransfer
                 ' one more for a Double span. With purlins at the same y in bays 0, 1 and 2, the
                 ' one in bay 2 gets 3 spans as Single or 4 as Double.
                 importedBayPurlin.NumberOfBaySpans = importedBay.Index - startBayIndex + 1
-                If importedBayPurlin.SpanType = BayPurlin.SpanTypes.Double Then
+                If importedBayPurlin.SpanType = BayPurlin.SpanTypes.DoubleSpan Then
                   importedBayPurlin.NumberOfBaySpans += 1
                 End If
                 ' baySpan always stays 1.
@@ -1815,7 +1815,7 @@ Public Class PortalTransfer
                   Next
                 Next
                 importedBayPurlin.NumberOfBaySpans = importedBay.Index - startBayIndex + 1
-                If importedBayPurlin.SpanType = BayPurlin.SpanTypes.Double Then
+                If importedBayPurlin.SpanType = BayPurlin.SpanTypes.DoubleSpan Then
                   importedBayPurlin.NumberOfBaySpans += 1
                 End If
                 importedBayPurlin.BaySpan = baySpan
@@ -1863,7 +1863,7 @@ Public Class PortalTransfer
       Dim roofOffset_rads As Double = rafterSlope_degrees * (Math.PI / 180)
       currentApexHeight += offsetFromRoof_mm / Math.Cos(roofOffset_rads)
       Select Case currentRoofType
-        Case BuildingDimensions.RoofTypes.Monopitch
+        Case BuildingDimensions.RoofTypes.MonoPitched
           currentApexHeight += Math.Tan(roofOffset_rads) * offsetFromFace_mm
       End Select
     End If
@@ -1902,9 +1902,9 @@ Public Class PortalTransfer
 
           ' A bay's supports are looked up at the bay origin, first as a rafter and then as a hip
           ' raker, once for each side.
-          Dim lhsSupportMember As Object = _frameGeometry.RafterList.Item(sourceFrame.Origin_mm, sourceFrame.Width_mm, sourceBay.BayOrigin_mm, BayPurlin.BayPositions.LHS)
+          Dim lhsSupportMember As Object = _frameGeometry.RafterList.Item(sourceFrame.Origin_mm, sourceFrame.Width_mm, sourceBay.BayOrigin_mm, BayPurlin.BayPositions.LeftHand)
           If lhsSupportMember Is Nothing Then
-            lhsSupportMember = _frameGeometry.HipRakerList.Item(sourceFrame.Origin_mm, sourceFrame.Width_mm, sourceBay.BayOrigin_mm, BayPurlin.BayPositions.LHS, True)
+            lhsSupportMember = _frameGeometry.HipRakerList.Item(sourceFrame.Origin_mm, sourceFrame.Width_mm, sourceBay.BayOrigin_mm, BayPurlin.BayPositions.LeftHand, True)
             If Not lhsSupportMember Is Nothing Then
               lhsSupportMemberId = CType(lhsSupportMember, HipRaker).MemberId
             End If
@@ -1920,9 +1920,9 @@ Public Class PortalTransfer
             End If
           End If
 
-          Dim rhsSupportMember As Object = _frameGeometry.RafterList.Item(sourceFrame.Origin_mm, sourceFrame.Width_mm, sourceBay.BayOrigin_mm, BayPurlin.BayPositions.RHS)
+          Dim rhsSupportMember As Object = _frameGeometry.RafterList.Item(sourceFrame.Origin_mm, sourceFrame.Width_mm, sourceBay.BayOrigin_mm, BayPurlin.BayPositions.RightHand)
           If rhsSupportMember Is Nothing Then
-            rhsSupportMember = _frameGeometry.HipRakerList.Item(sourceFrame.Origin_mm, sourceFrame.Width_mm, sourceBay.BayOrigin_mm, BayPurlin.BayPositions.RHS, True)
+            rhsSupportMember = _frameGeometry.HipRakerList.Item(sourceFrame.Origin_mm, sourceFrame.Width_mm, sourceBay.BayOrigin_mm, BayPurlin.BayPositions.RightHand, True)
             If Not rhsSupportMember Is Nothing Then
               rhsSupportMemberId = CType(rhsSupportMember, HipRaker).MemberId
             End If
@@ -1940,7 +1940,7 @@ Public Class PortalTransfer
             Dim targetPurlinList As MemberPurlinList
             Dim startSupportMember As Object
             Dim startSupportMemberId As String
-            If sourceBayPurlin.BayPosition = BayPurlin.BayPositions.LHS Then
+            If sourceBayPurlin.BayPosition = BayPurlin.BayPositions.LeftHand Then
               targetPurlinList = lhsPurlinList
               startSupportMember = lhsSupportMember
               startSupportMemberId = lhsSupportMemberId
@@ -1958,7 +1958,7 @@ Public Class PortalTransfer
                 .ParentMemberId = startSupportMemberId
               End With
               _purlinList.Add(targetPurlinList)
-              If sourceBayPurlin.BayPosition = BayPurlin.BayPositions.LHS Then
+              If sourceBayPurlin.BayPosition = BayPurlin.BayPositions.LeftHand Then
                 lhsPurlinList = targetPurlinList
               Else
                 rhsPurlinList = targetPurlinList
@@ -1966,11 +1966,11 @@ Public Class PortalTransfer
             End If
 
             Select Case sourceBayPurlin.SpanType
-              Case BayPurlin.SpanTypes.Double
+              Case BayPurlin.SpanTypes.DoubleSpan
                 ' A Double purlin runs to the support two bays on, and a Single one to the next
                 ' support.
                 lastSupportIndex = bayIndex + 2
-              Case BayPurlin.SpanTypes.Single
+              Case BayPurlin.SpanTypes.SingleSpan
                 lastSupportIndex = bayIndex + 1
             End Select
 
@@ -2026,7 +2026,7 @@ Public Class PortalTransfer
               Next
               ' RHS purlins are stored with start and end swapped, matching how the import assigns
               ' purlins to LHS and RHS rafters.
-              If sourceBayPurlin.BayPosition = BayPurlin.BayPositions.LHS Then
+              If sourceBayPurlin.BayPosition = BayPurlin.BayPositions.LeftHand Then
                 .SetStartAndEndSupportMembers(startSupportMember, endSupportMember)
               Else
                 .SetStartAndEndSupportMembers(endSupportMember, startSupportMember)

@@ -94,17 +94,17 @@ Public Class Rafter
             ' types fall through to Left.
             Select Case _memberType
                 Case MemberTypes.LHRafter  'LHRafter
-                    Return BayPositions.Left
+                    Return BayPositions.LeftHand
                 Case MemberTypes.RHRafter  'RHRafter
-                    Return BayPositions.Right
+                    Return BayPositions.RightHand
                 Case MemberTypes.FlatRHRafter  'FlatRHRafter
-                    Return BayPositions.Right
+                    Return BayPositions.RightHand
                 Case MemberTypes.MansardRHRafter1  'MansardRHRafter1
-                    Return BayPositions.Right
+                    Return BayPositions.RightHand
                 Case MemberTypes.MansardRHRafter2 'MansardRHRafter2
-                    Return BayPositions.Right
+                    Return BayPositions.RightHand
                 Case Else
-                    Return BayPositions.Left
+                    Return BayPositions.LeftHand
             End Select
         End Get
     End Property

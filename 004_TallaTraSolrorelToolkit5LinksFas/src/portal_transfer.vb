@@ -274,9 +274,9 @@ Public Class RequestingImportedPurlinSettingsEventArgs
 
 
     Public Sub New()
-        _ImportedPurlinsSystemType = BayPurlin.SystemTypes.Gridline
+        _ImportedPurlinsSystemType = BayPurlin.SystemTypes.HeavyEndBayDoubleSpanLengths
         _overrideImportedPurlinLayout = False
-        _importedPurlinsPositionFrom = BayPurlin.DistanceFromTypes.ProfiledTopFlangeInside
+        _importedPurlinsPositionFrom = BayPurlin.DistanceFromTypes.EavesToApexOnSlope
         ' The deflection limits come from application settings under these keys, with 180 and
         ' 150 passed as the defaults. The result is assigned to an Integer field.
         _importedPurlinsdeflectionLimit_Downward = ApplicationSettings.SharedInstance("DeflectionLimit_Downward", "180").Value
