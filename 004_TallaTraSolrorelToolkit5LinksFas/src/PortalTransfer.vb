@@ -1393,7 +1393,7 @@ Public Class PortalTransfer
                   For Each portalRestraintList As MemberRestraintList In RestraintList
                     For Each portalRestraint As Restraint In portalRestraintList.Restraints
 
-                      If _frameGeometry.RafterList.Item(portalRestraint.StartSupportMemberId) Is portalHipRaker Then
+                      If _frameGeometry.HipRakerList.Item(portalRestraint.StartSupportMemberId) Is portalHipRaker Then
                         Dim overlapping As Boolean = portalRestraint.RestraintType = Restraint.RestraintTypes.Torsional
 
                         Dim currentRestraint As New Drawing.Line3DR(portalHipRaker.StartCoordinates_mm.ToPoint3DR, portalHipRaker.EndCoordinates_mm.ToPoint3DR)

@@ -962,6 +962,7 @@ Public Class ExternalPressureCoefficientZones
                     )
                     product = d * c
                     If product > maxProduct Then
+                        maxProduct = product
                         'this is definately the best value, so use it
                         maxDynamicPressure_q = d
                         maxSizeEffectFactor_Ca = c
@@ -988,6 +989,7 @@ Public Class ExternalPressureCoefficientZones
                     )
                     product = d * c
                     If product > maxProduct Then
+                        maxProduct = product
                         'this is definately the best value, so use it
                         maxDynamicPressure_q = d
                         maxSizeEffectFactor_Ca = c
@@ -1082,6 +1084,7 @@ Public Class ExternalPressureCoefficientZones
                         )
                         product = q * sca
                         If product > maxProduct Then
+                            maxProduct = product
                             'this is definately the best value, so use it
                             c = q
                         End If
@@ -1107,6 +1110,7 @@ Public Class ExternalPressureCoefficientZones
                         )
                         product = q * sca
                         If product > maxProduct Then
+                            maxProduct = product
                             'this is definately the best value, so use it
                             c = q
                         End If
@@ -1199,6 +1203,7 @@ Public Class ExternalPressureCoefficientZones
                         )
                         product = q * ca
                         If product > maxProduct Then
+                            maxProduct = product
                             'this is definately the best value, so use it
                             c = ca
                         End If
@@ -1222,6 +1227,7 @@ Public Class ExternalPressureCoefficientZones
                         )
                         product = q * ca
                         If product > maxProduct Then
+                            maxProduct = product
                             'this is definately the best value, so use it
                             c = ca
                         End If

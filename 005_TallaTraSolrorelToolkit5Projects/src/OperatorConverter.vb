@@ -30,7 +30,7 @@ Public Class OperatorConverter
                 ' GetStandardValues.
                 Case "+" : Return LoadCombinationFactor.Operators.Addition
                 Case "-" : Return LoadCombinationFactor.Operators.Subtraction
-                Case Else : Return DirectCast(value, LoadFactor.AssociatedLoads)
+                Case Else : Return MyBase.ConvertFrom(context, culture, value)
             End Select
         Else
             Return MyBase.ConvertFrom(context, culture, value)

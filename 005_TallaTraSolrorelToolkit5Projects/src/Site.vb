@@ -534,7 +534,7 @@ Public Class Site
         With Me._breApps.BreVeControl
             Me._siteAltitude_m = .SiteAltitude
             Me._basicWindSpeed_Vb_ms = .BaseV
-            Dim currentProject As Project = Project.SharedInstance
+            Dim currentProject As Project = TryCast(Me._parent, Project)
             If Not currentProject Is Nothing Then
                 ' The crest, upwind and obstruction data are copied into the project only when
                 ' this check passes. Altitude, wind speed and grid reference are copied in every

@@ -345,9 +345,9 @@ Public Class SnowLoadCases
 
                  ' Get the drift unfactored drift loads.
                  Dim driftUnfactoredSnowDriftLoadAtPurlinCoverWidthTop_kNm2 As Double
-                 driftUnfactoredSnowDriftLoadAtPurlinCoverWidthTop_kNm2 = snowCase.DriftLoad_Sd1_kNm2 - (driftTopToPurlinCoverWidthTopDistance_mm / 1000) * snowCase.Drift1_UnfactoredSnowDriftLoadGradient
+                 driftUnfactoredSnowDriftLoadAtPurlinCoverWidthTop_kNm2 = snowCase.DriftLoad_Sd2_kNm2 - (driftTopToPurlinCoverWidthTopDistance_mm / 1000) * snowCase.Drift2_UnfactoredSnowDriftLoadGradient
                  Dim driftUnfactoredSnowDriftLoadAtPurlinCoverWidthBottom_kNm2 As Double
-                 driftUnfactoredSnowDriftLoadAtPurlinCoverWidthBottom_kNm2 = snowCase.DriftLoad_Sd1_kNm2 - (driftTopToPurlinCoverWidthBottomDistance_mm / 1000) * snowCase.Drift1_UnfactoredSnowDriftLoadGradient
+                 driftUnfactoredSnowDriftLoadAtPurlinCoverWidthBottom_kNm2 = snowCase.DriftLoad_Sd2_kNm2 - (driftTopToPurlinCoverWidthBottomDistance_mm / 1000) * snowCase.Drift2_UnfactoredSnowDriftLoadGradient
 
                  ' Calculate the average unfactored drift load across the purlin in the bay.
                  Dim driftUnfactoredSnowDriftLoadAtPurlin_kNm2 As Double
