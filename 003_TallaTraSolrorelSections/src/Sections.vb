@@ -882,9 +882,8 @@ Public NotInheritable Class Sections
         ' A Nothing namespace makes the schema's own targetNamespace apply.
         .Schemas.Add(Nothing, xmlSchema)
         .ValidationType = ValidationType.Schema
-        ' The validating reader also resolves nothing external, so the schema must be given here
-        ' rather than referenced from the document.
-        .XmlResolver = Nothing
+        ' The validating reader keeps its own resolver: without one it does not load even the
+        ' schema given here, and reports every element as having no schema.
         AddHandler .ValidationEventHandler, AddressOf ImportValidationHandler
 
       End With
@@ -958,7 +957,6 @@ Public NotInheritable Class Sections
       With xmlValidatingReader
         .Schemas.Add(Nothing, xmlSchema)
         .ValidationType = ValidationType.Schema
-        .XmlResolver = Nothing
         AddHandler .ValidationEventHandler, AddressOf ImportValidationHandler
 
       End With
