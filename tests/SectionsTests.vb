@@ -1,0 +1,104 @@
+Imports System.IO
+Imports System.Xml
+Imports TallaTra.Solrorel.Sections
+Imports TallaTra.Solrorel.Toolkit5.Links.Fastrak
+
+Public Class SectionsTests
+
+  Private ReadOnly _catalogue As TallaTra.Solrorel.Sections.Sections
+
+  Public Sub New()
+    Catalogue.EnsureImported()
+    _catalogue = TallaTra.Solrorel.Sections.Sections.SharedInstance
+  End Sub
+
+  <Fact>
+  Public Sub ShippedFilesImportWithoutValidationMessage()
+    Assert.Equal("", Catalogue.ImportMessages)
+    Assert.True(_catalogue.MultibeamSections.Count > 20)
+    Assert.True(_catalogue.WindUpliftModificationFactors.Count > 0)
+    Assert.True(_catalogue.EavesBeamSections.Count > 0 AndAlso _catalogue.MultichannelSections.Count > 0)
+  End Sub
+
+  <Fact>
+  Public Sub SectionLooksUpByReference()
+    ' The defaults of the building dimensions, and a Mark 3 name from a transfer.
+    Assert.Equal(398.0F, _catalogue.UniversalSection("UB 406x140x39").SectionDepth_mm)
+    Assert.Equal(528.3F, _catalogue.UniversalSection("UB 533x210x82").SectionDepth_mm)
+    Dim name As String = _catalogue.MultibeamSections.Mark4Reference("P175/155", True)
+    Assert.Equal(175, _catalogue.MultibeamSections(name).SectionDepth_mm)
+  End Sub
+
+  <Fact>
+  Public Sub MultibeamViewIsLightestFirst()
+    Dim weights As New List(Of Single)
+    For Each section As MultibeamSection In _catalogue.MultibeamSectionsSortedByWeight
+      weights.Add(section.SelfWeight_W_kgm)
+    Next
+    Assert.Equal(_catalogue.MultibeamSections.Count, weights.Count)
+    For i As Integer = 1 To weights.Count - 1
+      Assert.True(weights(i - 1) <= weights(i))
+    Next
+  End Sub
+
+  <Fact>
+  Public Sub MultibeamCapacityAndDeflectionComeFromItsData()
+    ' M175065150: Zxx 29.2 cm3, Y 390, flange 65, gauge 1.5, 4.31 kg/m, Ixx 255.5 cm4, E 2.05.
+    ' Mr = 11.388 x (1.4 - 0.01 x 65 / 1.46) = 10.873 kNm over a 6 m span at 1.5 m centres.
+    Dim section As MultibeamSection = _catalogue.MultibeamSections("M175065150")
+    Assert.Equal(1.571, section.SingleSpan_UltimateCapacity_Downward_kNm2(6000, 6, 1500, 1.5, 1.4), 3)
+    Assert.Equal(1.188, section.SingleSpan_UltimateCapacity_Upward_kNm2(6000, 6, 1500, 1.5, False, 1, False), 3)
+    ' 5wL^3/384EI with 9 kN of load and 0.254 kN of self weight: span / 121.
+    Assert.Equal(49.69, section.SingleSpan_Deflection_mm(1.0, 6, 1.5, True), 2)
+    ' With the uplift factor, the table row for 1 restraint (break point 8.2) cuts the
+    ' downward capacity at 8 m by about a quarter.
+    Dim downward As Double = section.SingleSpan_UltimateCapacity_Downward_kNm2(8000, 8, 1500, 1.5, 1.4)
+    Dim factored As Double = section.SingleSpan_UltimateCapacity_Upward_kNm2(8000, 8, 1500, 1.5, True, 1, False)
+    Assert.InRange(factored / downward, 0.6, 0.9)
+  End Sub
+
+  <Fact>
+  Public Sub EveryUpliftRowTheRulesReachIsShipped()
+    ' Restraints and break points follow span and pitch; a missing row would throw.
+    For Each section As MultibeamSection In _catalogue.MultibeamSections
+      If section.SectionDepth_mm < 300 Then
+        For pitch As Double = 3 To 18 Step 1
+          For span As Double = 3 To 9.1 Step 0.1
+            Dim restraints As Integer = section.RecommendedNumberOfRestraints(span, pitch, False)
+            If restraints >= 0 Then Assert.InRange(section.UpliftCapacityRatio(restraints, span, True), 0.01, 1.0)
+          Next
+        Next
+      End If
+    Next
+  End Sub
+
+  <Fact>
+  Public Sub ShippedTransferSchemaValidatesAnExportedTransfer()
+    Dim transfer As New PortalTransfer
+    Dim rafter As New Rafter
+    rafter.MemberId = "1"
+    rafter.SectionName = "UB 406x140x39"
+    rafter.EndCoordinates_mm = New Coordinates(0, 10000, 1000)
+    transfer.FrameGeometry.RafterList.Add(rafter)
+    Dim restraints As New MemberRestraintList
+    restraints.ParentMemberId = "1"
+    restraints.Restraints.Add(New Restraint)
+    transfer.RestraintList.Add(restraints)
+    Dim exported As String = Path.GetTempFileName()
+    transfer.Export(exported)
+
+    Dim settings As New XmlReaderSettings
+    settings.ValidationType = ValidationType.Schema
+    settings.ValidationFlags = settings.ValidationFlags Or Schema.XmlSchemaValidationFlags.ReportValidationWarnings
+    settings.Schemas.Add(Nothing, Path.Combine(DataFolder, "PortalTransfer.xsd"))
+    Dim messages As New List(Of String)
+    AddHandler settings.ValidationEventHandler, Sub(sender, e) messages.Add(e.Message)
+    Using reader As XmlReader = XmlReader.Create(exported, settings)
+      While reader.Read()
+      End While
+    End Using
+    File.Delete(exported)
+    Assert.Empty(messages)
+  End Sub
+
+End Class
