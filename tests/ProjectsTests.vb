@@ -1,0 +1,104 @@
+Imports System.IO
+Imports BreComponents
+Imports TallaTra.Solrorel.Toolkit5.Projects
+
+' The tests share the program's singletons (BreApps, the catalogue, Project.SharedInstance), so
+' no two run at once.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+Public Class ProjectsTests
+
+  ''' <summary>
+  ''' Behind the licence check: a project made as the program makes one (geometry, bays, a purlin
+  ''' run, site, wind chain, default factors and combinations, sections selected), saved and read
+  ''' back, writes the same file again, and the project open before it is left as it was.
+  ''' </summary>
+  <Theory>
+  <InlineData(BuildingDimensions.RoofTypes.DuoPitched, 3)>
+  <InlineData(BuildingDimensions.RoofTypes.Hipped, 2)>
+  Public Sub SavedProjectLoadsBackTheSame(roofType As BuildingDimensions.RoofTypes, frames As Integer)
+    StandInLicence.Register()
+    Catalogue.EnsureImported()
+    Dim p As New Project()
+    Project.SharedInstance = p
+    p.GeneralLoads.UnfactoredDeadLoad_kNm2 = 0.25
+    With p.BuildingDimensions
+      .RoofType = roofType
+      .NumberOfFrames = frames
+      .LengthOfFaces1And3_mm = 30000
+      .LengthOfFaces2And4_mm = 15000 * frames
+      .ApexHeight_mm = 8000
+      .Face1RoofPitch_degrees = 10
+      .Face3RoofPitch_degrees = 10
+      .HippedRoofPitch_degrees = 15
+      .RoofDiagonalDimension_a_mm = 36000
+      .UpdateFrames()
+      .BuildingBays.NumberOfBaysAlongTheBuilding = 5
+      .BuildingBays.UpdateBaysAlongTheBuilding()
+      If roofType = BuildingDimensions.RoofTypes.Hipped Then
+        .BuildingBays.NumberOfBaysAcrossTheBuilding = 3
+        .BuildingBays.UpdateBaysAcrossTheBuilding()
+      End If
+      .UpdateAndDuplicateGeneralBays()
+      .UpdateBaySupports()
+      Dim bays As Bays = .BuildingBays.AlongTheBuildingBays
+      Assert.NotNull(bays.AddPurlinRun(bays(0).BayPurlins, BayPurlin.SystemTypes.DoubleSpanSleeved, 5, BayPurlin.SpanTypes.DoubleSpan, BayPurlin.BayPositions.LeftHand, BayPurlin.DistanceFromTypes.EavesToApexOnSlope, 1500, False, 0, 180, 150, False))
+    End With
+    p.Site.GridReference = "SU 123 456"
+    p.Site.SiteAltitude_m = 120
+    p.Site.BasicWindSpeed_Vb_ms = 23
+    p.LoadFactors.SetDefaults()
+    p.LoadCombinations.SetDefaults()
+    p.DynamicPressures.Calculate()
+    p.ExternalPressureCoefficients.Calculate()
+    p.InternalPressureCoefficients.Calculate()
+    p.OverallAppliedWindLoads.Calculate()
+    p.UpdateBayPurlins(True)
+
+    Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".xml")
+    Try
+      p.Save(file)
+      Dim open As New Project()
+      Project.SharedInstance = open
+      Dim loaded As Project = Project.Load(file)
+      Assert.Equal(0, open.DynamicPressures.RoofDynamicPressureWindDirections.Count)
+      Assert.Same(loaded, Project.SharedInstance)
+      Assert.Equal(frames, loaded.BuildingDimensions.BuildingDimensionsFrames.Count)
+      Assert.Equal(5, loaded.LoadCombinations.Count)
+      Assert.Equal(Written(p), Written(loaded))
+    Finally
+      IO.File.Delete(file)
+    End Try
+  End Sub
+
+  Private Shared Function Written(p As Project) As String
+    Dim text As New StringWriter()
+    Dim xs As New Xml.Serialization.XmlSerializer(GetType(Project))
+    xs.Serialize(text, p)
+    Return text.ToString()
+  End Function
+
+  <Fact>
+  Public Sub RecentProjectsKeepOneEntryPerPathMostRecentFirst()
+    Dim recent As New Projects()
+    For Each projectPath As String In New String() {"a.xml", "b.xml", "c.xml", "a.xml"}
+      Dim header As New ProjectHeader()
+      header.ProjectPath = projectPath
+      recent.Add(header)
+    Next
+    Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".xml")
+    Try
+      recent.Save(file)
+      Dim loaded As New Projects()
+      loaded.Load(file)
+      Dim paths As New List(Of String)
+      For i As Integer = 0 To loaded.Count - 1
+        paths.Add(loaded.ProjectPath(i))
+      Next
+      Assert.Equal(New String() {"a.xml", "c.xml", "b.xml"}, paths)
+    Finally
+      IO.File.Delete(file)
+    End Try
+  End Sub
+
+End Class
