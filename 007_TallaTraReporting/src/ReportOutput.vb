@@ -302,7 +302,8 @@ Public NotInheritable Class ReportOutput
 
     Public Function AddDocument() As Boolean
         Dim wdApp As Object
-        Dim FileName As String = _report.GetWordTemplatePath()
+        Dim cancel As Boolean
+        Dim FileName As String = _report.GetWordTemplatePath(cancel)
 
         wdApp = _objword
         wdApp.ActiveDocument.Merge(FileName:=FileName, MergeTarget:=1, DetectFormatChanges:=True, UseFormattingFrom:=0, AddToRecentFiles:=False)
@@ -532,13 +533,14 @@ Public NotInheritable Class ReportOutput
     End Sub
 
     Private Function GetTemplatePath() As String
-        Dim WordBuffer() As Byte = _report.GetWordTemplateData()
+        Dim cancel As Boolean
+        Dim WordBuffer() As Byte = _report.GetWordTemplateData(cancel)
         Dim strPath As String
 
         ' With no template data there is no path, so DoWordOutput produces nothing.
         If WordBuffer Is Nothing Then Return Nothing
 
-        strPath = _report.GetWordTemplatePath()
+        strPath = _report.GetWordTemplatePath(cancel)
 
         If Not Directory.Exists(Path.GetDirectoryName(strPath)) Then
             Directory.CreateDirectory(Path.GetDirectoryName(strPath))

@@ -183,6 +183,14 @@ Partial Public Class WordOutput
         Return PopulateBookMarksInTable(BookMarkNames, BookMarkValues, Nothing)
     End Function
 
+    Public Function PopulateBookMarksInTable(ByVal BookMarkNames() As String, ByVal BookMarkValues(,) As String, ByVal RemoveBlankBookMarkLines As Boolean) As Boolean
+        Return (New ReportOutput With {.WordObject = m_objword}).PopulateBookMarksInTable(BookMarkNames, BookMarkValues)
+    End Function
+
+    Public Function PopulateBookMark(ByVal BookMarkName As String, ByVal BookMarkValue As String, ByVal RemoveBlankBookMarkLines As Boolean) As Boolean
+        Return (New ReportOutput With {.WordObject = m_objword}).PopulateBookMark(BookMarkName, BookMarkValue, RemoveBlankBookMarkLines)
+    End Function
+
     Public Sub PopulateHeader(ByVal Version As String, ByVal JobNumber As String, _
                        ByVal JobTitle As String, ByVal ClientName As String, ByVal ClientAdd1 As String, _
                        ByVal ClientAdd2 As String, ByVal ClientAdd3 As String, _
