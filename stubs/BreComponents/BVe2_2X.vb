@@ -184,10 +184,11 @@ Public Class BVe2_2X
     End Function
 
     ''' <summary>
-    ''' Altitude factor from the site altitude or, with topography, from the altitude of its base.
+    ''' Altitude factor from the site altitude or, where topography is significant, from the altitude
+    ''' of its base.
     ''' </summary>
     Public Function Sa(ByVal i As Integer) As Single
-        Return 1 + 0.001F * If(TopogMode = 0, _baseAlt(i), SiteAltitude)
+        Return 1 + 0.001F * If(Significant(i), _baseAlt(i), SiteAltitude)
     End Function
 
     ''' <summary>
@@ -232,14 +233,13 @@ Public Class BVe2_2X
     End Function
 
     ''' <summary>
-    ''' Topographic increment Sh = 1.2 psi_e s where the upwind slope is 0.05 or more and
-    ''' topography is used (TopogMode 0). s follows the orography curves: upwind of the crest over
-    ''' LU, downwind the hill-and-ridge curve over LD (over Le where no LD is given).
+    ''' Topographic increment Sh = 1.2 psi_e s where topography is significant. s follows the
+    ''' orography curves: upwind of the crest over LU, downwind the hill-and-ridge curve over LD
+    ''' (over Le where no LD is given).
     ''' </summary>
     Public Function Sh(ByVal i As Integer) As Single
-        Dim slope As Double = If(_upwLen(i) > 0, _crestHt(i) / _upwLen(i), 0)
-        If TopogMode <> 0 OrElse slope < 0.05 Then Return 0
-        Dim psi As Double = Math.Min(slope, 0.3)
+        If Not Significant(i) Then Return 0
+        Dim psi As Double = Math.Min(_crestHt(i) / _upwLen(i), 0.3)
         Dim le As Double = _crestHt(i) / psi
         Dim zr As Double = H / le
         Dim x As Double = _crestX(i)
@@ -279,6 +279,13 @@ Public Class BVe2_2X
     ''' </summary>
     Public Function BSGust(ByVal i As Integer) As Single
         Return CSng(0.613 * DirVal(i) ^ 2)
+    End Function
+
+    ''' <summary>
+    ''' Topography is used (TopogMode 0) and the upwind slope Z / LU is 0.05 or more.
+    ''' </summary>
+    Private Function Significant(ByVal i As Integer) As Boolean
+        Return TopogMode = 0 AndAlso _upwLen(i) > 0 AndAlso _crestHt(i) / _upwLen(i) >= 0.05
     End Function
 
     ''' <summary>
