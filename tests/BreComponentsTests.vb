@@ -34,6 +34,7 @@ Public Class BreComponentsTests
   <Fact>
   Public Sub WindChainGivesPressuresAndZonesFromTheInputs()
     StandInLicence.Register()
+    Catalogue.EnsureImported()
     Dim p As New Project()
     With p.BuildingDimensions
       .RoofType = BuildingDimensions.RoofTypes.DuoPitched
