@@ -165,7 +165,7 @@ Public Class BayGraphic
     Dim _pts14() As PointF
     Dim _pts15() As PointF
     Dim _pts16() As PointF
-    Dim _scalingFactor As Integer
+    Dim _scalingFactor As Single
     Public Overrides Sub Draw(ByVal g As System.Drawing.Graphics)
         ' Pitches arrive in degrees, but Math.Tan needs radians.
         Dim radians As Double = _RoofPitchFace1 * Math.PI / 180.0F
@@ -183,7 +183,7 @@ Public Class BayGraphic
         ' Half the face 2/4 length times the tangent of the plan angle. At 45 degrees and a
         ' length of 6000 this is 3000, the x where each pair of hip lines meets the ridge.
         Dim radians5 As Double = _Planangle * Math.PI / 180.0F
-        Dim middle As Double = (Math.Tan(radians5)) * _LengthOfFaces2and4 / 2
+        Dim middle As Single = (Math.Tan(radians5)) * _LengthOfFaces2and4 / 2
 
         Dim f1pen As New Pen(Color.DarkBlue)
         ' Dimension lines and ticks are a fifth of the factor wide, so 36 for a factor of 180.
@@ -191,7 +191,7 @@ Public Class BayGraphic
         '************************************************************************************
 
         Select Case _RoofType
-            Case Toolkit5.Projects.BuildingDimensions.RoofTypes.PentRoof
+            Case Toolkit5.Projects.BuildingDimensions.RoofTypes.MonoPitched
                 ' The plan sits one factor below the origin so the top tick stays at positive
                 ' y, since it reaches a third of a factor above the plan edge. Rectangle takes
                 ' Integer, so fractional face lengths are rounded here.
@@ -268,7 +268,7 @@ Public Class BayGraphic
                     g.DrawLine(rooflnepen, count1 - _scalingFactor / 3, _LengthOfFaces2and4 + _scalingFactor * 2 - _scalingFactor / 3, count1 + _scalingFactor / 3, _LengthOfFaces2and4 + _scalingFactor * 2 + _scalingFactor / 3)
                 End If
 
-            Case Toolkit5.Projects.BuildingDimensions.RoofTypes.ApexRoofTraditional, Toolkit5.Projects.BuildingDimensions.RoofTypes.ApexRoofSymmetrical, Toolkit5.Projects.BuildingDimensions.RoofTypes.ApexRoofAsymmetrical, Toolkit5.Projects.BuildingDimensions.RoofTypes.ApexRoofTM
+            Case Toolkit5.Projects.BuildingDimensions.RoofTypes.DuoPitched
                 _p = New Rectangle(0, _scalingFactor, _LengthOfFaces1and3 _
                 , _LengthOfFaces2and4)
                 g.DrawRectangle(Pens.PowderBlue, _p)
@@ -321,7 +321,7 @@ Public Class BayGraphic
                     g.DrawLine(rooflnepen, count1 - _scalingFactor / 3, _LengthOfFaces2and4 + _scalingFactor * 2 - _scalingFactor / 3, count1 + _scalingFactor / 3, _LengthOfFaces2and4 + _scalingFactor * 2 + _scalingFactor / 3)
                 End If
 
-            Case Toolkit5.Projects.BuildingDimensions.RoofTypes.HippedRoof
+            Case Toolkit5.Projects.BuildingDimensions.RoofTypes.Mansard
                 _p = New Rectangle(0, _scalingFactor, _LengthOfFaces1and3 _
                  , _LengthOfFaces2and4)
                 g.DrawRectangle(Pens.PowderBlue, _p)
@@ -369,7 +369,7 @@ Public Class BayGraphic
                     g.DrawLine(rooflnepen, count1 - _scalingFactor / 3, _LengthOfFaces2and4 + _scalingFactor * 2 - _scalingFactor / 3, count1 + _scalingFactor / 3, _LengthOfFaces2and4 + _scalingFactor * 2 + _scalingFactor / 3)
                 End If
 
-            Case Toolkit5.Projects.BuildingDimensions.RoofTypes.HippedRoofHalf
+            Case Toolkit5.Projects.BuildingDimensions.RoofTypes.Hipped
                 _p = New Rectangle(0, _scalingFactor, _LengthOfFaces1and3 _
                 , _LengthOfFaces2and4)
                 g.DrawRectangle(Pens.PowderBlue, _p)
@@ -553,18 +553,18 @@ Public Class BayGraphic
     End Function
     ''' <summary>
     ''' Outline for hit testing. _p is set only by Draw, so before the first Draw it is the
-    ''' empty default Rectangle at the origin. Only pent and asymmetrical apex roofs add a
+    ''' empty default Rectangle at the origin. Only mono-pitched and duo-pitched roofs add a
     ''' shape; every other roof type returns an empty path.
     ''' </summary>
     Public Overrides Function Path() As System.Drawing.Drawing2D.GraphicsPath
         Dim wallpath As New Drawing2D.GraphicsPath
         Select Case _RoofType
-            Case Toolkit5.Projects.BuildingDimensions.RoofTypes.PentRoof
+            Case Toolkit5.Projects.BuildingDimensions.RoofTypes.MonoPitched
                 wallpath.AddRectangle(_p)
                 If _pts IsNot Nothing Then
                     wallpath.AddPolygon(_pts)
                 End If
-            Case Toolkit5.Projects.BuildingDimensions.RoofTypes.ApexRoofAsymmetrical
+            Case Toolkit5.Projects.BuildingDimensions.RoofTypes.DuoPitched
                 wallpath.AddRectangle(_p)
         End Select
         Return wallpath

@@ -62,6 +62,15 @@ Partial Public Class DesignSurface
     Private m_Mode As SelectionMode
     Private m_useZoomHistory As Boolean
 #End Region
+
+    Public Sub New()
+        InitializeComponent()
+        m_drawingObjects = New GraphicObjects(Me)
+        m_selectedObjects = New GraphicObjects
+        m_zoomHistory = New ZoomHistory
+        m_zoom = 1
+    End Sub
+
 #Region " Properties "
 
     ''' <summary>
@@ -848,7 +857,7 @@ Partial Public Class DesignSurface
             Else
                 Me.Zoom += 0.001
             End If
-            RaiseEvent StatusUpdate(Me, New StatusUpdateEventArgs(StatusUpdateType.ZoomChanged, m_SelectedObject, String.Format("Zoom set to {0}", Me.m_zoom), Nothing, Me.m_zoom))
+            RaiseEvent StatusUpdate(Me, New StatusUpdateEventArgs(StatusUpdateType.SurfaceZoomChanged, m_SelectedObject, String.Format("Zoom set to {0}", Me.m_zoom), Nothing, Me.m_zoom))
 
             Me.Invalidate()
             Me.m_zoomHistory.Add(Me.m_zoom, Me.AutoScrollPosition)
@@ -920,7 +929,7 @@ Partial Public Class DesignSurface
     End Property
 
     Public Sub DeleteSelectedObject()
-        Dim nDeLo As GraphicObject = m_SelectedObject
+        Dim nDeLo As GraphicObject = Me.SelectedObject
         If Not nDeLo Is Nothing Then
             If Me.m_drawingObjects.Contains(nDeLo) Then
                 ' Removal comes first, and then the selection is cleared through the property so
@@ -975,8 +984,8 @@ Partial Public Class DesignSurface
     Private Sub DesignSurface_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Select Case e.KeyData
             Case Keys.Delete
-                If Not Me.m_SelectedObject Is Nothing Then
-                    If Me.m_SelectedObject.AllowDelete Then
+                If Not Me.SelectedObject Is Nothing Then
+                    If Me.SelectedObject.AllowDelete Then
                         Me.DeleteSelectedObject()
                     End If
                 End If
@@ -1173,7 +1182,9 @@ Partial Public Class DesignSurface
         End If
     End Function
     Public Sub ZoomToRectangle(ByVal rect As Rectangle)
-        Me.ZoomIt(New Rectangle(Me.Left, Me.Top, Me.Width, Me.Height))
+        Me.m_nonAutoScrollPoint = rect.Location
+        Me.m_useAutoScroll = False
+        Me.ZoomIt(rect)
         Me.m_zoomHistory.Add(Me.m_zoom, New Point(0, 0))
     End Sub
     Public Sub ZoomHeight()

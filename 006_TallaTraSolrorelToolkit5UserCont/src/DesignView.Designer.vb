@@ -53,7 +53,9 @@ Partial Public Class DesignView
         '
         Me.iml.ColorDepth = System.Windows.Forms.ColorDepth.Depth32Bit
         Me.iml.ImageSize = New System.Drawing.Size(24, 24)
-        Me.iml.ImageStream = CType(resources.GetObject("iml.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        ' The seven toolbar images (zoom to window, in, out, page, selection, back, forward) are
+        ' missing art: blank 24x24 placeholders stand in for the lost iml.ImageStream resource.
+        For i As Integer = 1 To 7 : Me.iml.Images.Add(New System.Drawing.Bitmap(24, 24)) : Next
         Me.iml.TransparentColor = System.Drawing.Color.Teal
         '
         'dsu

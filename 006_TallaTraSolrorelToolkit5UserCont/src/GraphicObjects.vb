@@ -232,7 +232,7 @@ Public Class GraphicObjects
         matrix = g.Transform
         Dim c As Drawing2D.GraphicsContainer
         c = g.BeginContainer
-        g.PageUnit = Drawing.GraphicsUnit.Pixel
+        g.PageUnit = System.Drawing.GraphicsUnit.Pixel
         Dim item As GraphicObject
 
         ' Scale is prepended to the current transform, so shapes are drawn in unscaled units and
@@ -258,7 +258,7 @@ Public Class GraphicObjects
 
         ' No scaling or container here, every shape is drawn whatever Visible says, and PageUnit
         ' stays Pixel on the caller's Graphics afterwards.
-        g.PageUnit = Drawing.GraphicsUnit.Pixel
+        g.PageUnit = System.Drawing.GraphicsUnit.Pixel
 
         If Not Me.InnerList Is Nothing AndAlso Me.InnerList.Count > 0 Then
             Dim i As Integer

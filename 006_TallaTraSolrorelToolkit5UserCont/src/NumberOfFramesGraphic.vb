@@ -98,14 +98,14 @@ Public Class NumberOfFramesGraphic
         D1_Face1_PitchHeight = (_RoofApex - _WallHeight) / Math.Tan(D1_Face1_PitchHeight)
         D1_Face3_PitchHeight = (_RoofApex - _WallHeight) / Math.Tan(R)
         Dim BuildingHeightP As Double
-        ' This is the rise of the roof above the walls. Pitched_Roof leaves this band empty
+        ' This is the rise of the roof above the walls. Hipped leaves this band empty
         ' and starts each wall rectangle at this y. With a wall of 30 and an apex of 45, the
         ' walls span y 15 to 45.
         BuildingHeightP = (_RoofApex - _WallHeight)
 
         Dim RoofInnerHeight As Double
         Select Case _RoofType
-            Case RoofTypes.Pitched_Roof
+            Case RoofTypes.Hipped
                 ' Bay i starts at i times the bay width. With 3 frames of width 40 the left
                 ' edges are 0, 40 and 80. posX ends as the last bay's left edge, and every
                 ' dimension mark after the loop hangs off that bay's right edge at posX +
@@ -169,7 +169,7 @@ Public Class NumberOfFramesGraphic
                 G.FillPolygon(Brushes.Red, _pts6)
                 G.FillPolygon(Brushes.DarkBlue, _pts7)
                 G.FillPolygon(Brushes.DarkBlue, _pts8)
-            Case RoofTypes.Curved_Roof, RoofTypes.Flatline_Roof, RoofTypes.Mono_Pitch_Roof, RoofTypes.Shed_Pitched_Roof
+            Case RoofTypes.FlatWithCurvedEaves, RoofTypes.FlatWithSharpEaves, RoofTypes.FlatWithParapets, RoofTypes.FlatWithMansardEaves, RoofTypes.MonoPitched
                 For i = 0 To _NoOFframes - 1
                     If i = 0 Then
                         frames(i) = 0
@@ -207,7 +207,7 @@ Public Class NumberOfFramesGraphic
                 G.DrawPolygon(Pens.DarkBlue, _pts11)
                 G.DrawPolygon(Pens.DarkBlue, _pts12)
                 G.DrawLine(Pens.DarkBlue, posX + 6, _RoofApex + 5, posX + _lengthofFaces2and4 - 6, _RoofApex + 5)
-            Case RoofTypes.Double_Pitch_Roof
+            Case RoofTypes.Mansard
                 ' This rise is taken across the full length of faces 1 and 3, not across one
                 ' bay. A pitch of 10 with a length of 100 gives about 17.6. Every bay's
                 ' triangle uses this same height, so it does not change with bay width.
@@ -266,7 +266,7 @@ Public Class NumberOfFramesGraphic
                 ' The gray arrow marks the wall height alone, matching the wall-height label.
                 ' The red arrow runs from y 6 down to the base for the total height.
                 G.DrawLine(Pens.DarkGray, posX + _lengthofFaces2and4 + 20, CSng(RoofInnerHeight + 6), posX + _lengthofFaces2and4 + 20, CInt(RoofInnerHeight + _WallHeight - 6))
-            Case RoofTypes.Duo_Pitch_Roof
+            Case RoofTypes.DuoPitched
                 Dim d1radians As Double = _RoofPitch * Math.PI / 180
                 ' This is the rise at mid-bay for a gable spanning one bay: tan(pitch) times
                 ' half the bay width. A pitch of 45 with a bay of 40 gives 20. Each bay gets
@@ -342,12 +342,12 @@ Public Class NumberOfFramesGraphic
     ''' </summary>
     Public Overrides Function Path() As System.Drawing.Drawing2D.GraphicsPath
         Dim p As System.Drawing.Drawing2D.GraphicsPath = New System.Drawing.Drawing2D.GraphicsPath()
-        ' Duo_Pitch_Roof and Double_Pitch_Roof match no case here, so they get an empty path.
+        ' DuoPitched and Mansard match no case here, so they get an empty path.
         Select Case _RoofType
-            Case RoofTypes.Pitched_Roof
+            Case RoofTypes.Hipped
                 p.AddRectangle(_p)
                 p.AddPolygon(_pts)
-            Case RoofTypes.Curved_Roof, RoofTypes.Flatline_Roof, RoofTypes.Mono_Pitch_Roof, RoofTypes.Shed_Pitched_Roof
+            Case RoofTypes.FlatWithCurvedEaves, RoofTypes.FlatWithSharpEaves, RoofTypes.FlatWithParapets, RoofTypes.FlatWithMansardEaves, RoofTypes.MonoPitched
                 p.AddRectangle(_p)
         End Select
         Return p
