@@ -148,6 +148,11 @@ Public Class MainWindow
     Try
       With _project.BuildingDimensions
         .UpdateFrames()
+        ' A changed number of bays is laid out afresh, in equal bays; otherwise each bay keeps its size.
+        With .BuildingBays
+          If .AlongTheBuildingBays.Count <> .NumberOfBaysAlongTheBuilding Then .UpdateBaysAlongTheBuilding()
+          If .AcrossTheBuildingBays.Count <> .NumberOfBaysAcrossTheBuilding Then .UpdateBaysAcrossTheBuilding()
+        End With
         .UpdateAndDuplicateGeneralBays()
         .UpdateBaySupports()
       End With
