@@ -72,7 +72,7 @@ Public Class MainWindow
     stb.Controls.Add(pbr)
   End Sub
 
-  Public ReadOnly Property Project() As Project
+  Public ReadOnly Property CurrentProject() As Project
     Get
       Return _project
     End Get
@@ -193,12 +193,11 @@ Public Class MainWindow
   ''' </summary>
   Public Sub AddPurlinRun(ByVal run As PurlinRun)
     Dim bays As Bays = _project.BuildingDimensions.BuildingDimensionsFrames(run.FrameNumber - 1).BuildingBays.AlongTheBuildingBays
-    If bays.AddPurlinRun(bays(run.StartBayNumber - 1).BayPurlins, run.SystemType, run.NumberOfBaySpans, run.StartBaySpanType, _
-        run.BayPosition, run.DistanceFromType, run.Distance_mm, run.RestrictSectionSelection, run.RestrictToSectionDepth, _
-        run.DeflectionLimit_Downward, run.DeflectionLimit_Upward, run.RafterStays) Is Nothing Then
-      _output.AddItem(String.Format("The purlin run cannot be placed {0} mm from {1}.", run.Distance_mm, run.DistanceFromType))
-    End If
+    Dim start As BayPurlin = bays.AddPurlinRun(bays(run.StartBayNumber - 1).BayPurlins, run.SystemType, run.NumberOfBaySpans, _
+      run.StartBaySpanType, run.BayPosition, run.DistanceFromType, run.Distance_mm, run.RestrictSectionSelection, _
+      run.RestrictToSectionDepth, run.DeflectionLimit_Downward, run.DeflectionLimit_Upward, run.RafterStays)
     Calculate(True)
+    If start Is Nothing Then _output.AddItem(String.Format("The purlin run cannot be placed {0} mm from {1}.", run.Distance_mm, run.DistanceFromType))
   End Sub
 
   Private Function AskPath(ByVal dialog As FileDialog) As String

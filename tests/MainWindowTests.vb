@@ -30,7 +30,7 @@ Public Class MainWindowTests
   Private Shared Function DesignedWindow() As MainWindow
     Dim window As MainWindow = OpenWindow()
     window.NewProject()
-    With window.Project
+    With window.CurrentProject
       .JobNumber = "J-101"
       .GeneralLoads.UnfactoredDeadLoad_kNm2 = 0.25
       .GeneralLoads.UnfactoredSuperimposedLoad_kNm2 = 0.6
@@ -63,10 +63,10 @@ Public Class MainWindowTests
   Public Sub NewProjectIsSharedWithDefaultsAndListedInTheTree()
     Using window As MainWindow = OpenWindow()
       window.NewProject()
-      Assert.Same(Project.SharedInstance, window.Project)
-      Assert.Equal(1, window.Project.BuildingDimensions.BuildingDimensionsFrames.Count)
-      Assert.Equal(14, window.Project.LoadFactors.Count)
-      Assert.Equal(5, window.Project.LoadCombinations.Count)
+      Assert.Same(Project.SharedInstance, window.CurrentProject)
+      Assert.Equal(1, window.CurrentProject.BuildingDimensions.BuildingDimensionsFrames.Count)
+      Assert.Equal(14, window.CurrentProject.LoadFactors.Count)
+      Assert.Equal(5, window.CurrentProject.LoadCombinations.Count)
       Dim tree As TreeView = window.Controls.OfType(Of TreeView).Single()
       Assert.Equal(New String() {"Project Details", "Building Dimensions", "Site", "Dynamic Pressures", "External Pressure Coefficients", _
         "Internal Pressure Coefficients", "Overall Applied Wind Loads", "Snow Load Cases", "Load Factors", "Load Combinations", _
@@ -79,12 +79,12 @@ Public Class MainWindowTests
     Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".xml")
     Try
       Using window As MainWindow = DesignedWindow()
-        Dim saved As Project = window.Project
+        Dim saved As Project = window.CurrentProject
         window.SaveProject(file)
         window.OpenProject(file)
-        Assert.NotSame(saved, window.Project)
-        Assert.Equal("J-101", window.Project.JobNumber)
-        Assert.Equal(Purlins(saved).Select(Function(p) p.SelectedSectionName), Purlins(window.Project).Select(Function(p) p.SelectedSectionName))
+        Assert.NotSame(saved, window.CurrentProject)
+        Assert.Equal("J-101", window.CurrentProject.JobNumber)
+        Assert.Equal(Purlins(saved).Select(Function(p) p.SelectedSectionName), Purlins(window.CurrentProject).Select(Function(p) p.SelectedSectionName))
       End Using
       Dim recent As New TallaTra.Solrorel.Toolkit5.Projects.Projects()
       recent.Load(Path.Combine(SettingsFolder, "Solrorel Toolkit 5", "Projects.xml"))
@@ -97,7 +97,7 @@ Public Class MainWindowTests
   <Fact>
   Public Sub CalculateGivesPressuresAndSelectedSections()
     Using window As MainWindow = DesignedWindow()
-      Dim p As Project = window.Project
+      Dim p As Project = window.CurrentProject
       Assert.True(p.DynamicPressures.RoofDynamicPressureWindDirections(0).DynamicPressure_q > 0)
       Dim zone As OverallAppliedWindLoadZone = p.OverallAppliedWindLoads.RoofOverallAppliedWindLoadFrames(0).OverallAppliedWindLoadFaces(0).OverallAppliedWindLoadZones(0)
       Assert.True(zone.OverallAppliedLoad_Suction < 0)
@@ -113,7 +113,7 @@ Public Class MainWindowTests
   <Fact>
   Public Sub GridEditOfALoadFactorChangesTheDesign()
     Using window As MainWindow = DesignedWindow()
-      Dim purlin As BayPurlin = Purlins(window.Project)(0)
+      Dim purlin As BayPurlin = Purlins(window.CurrentProject)(0)
       Dim before As Double = purlin.WorstCaseAppliedLoadCombination_Factored_Downward_kNm2
       Dim tree As TreeView = window.Controls.OfType(Of TreeView).Single()
       tree.SelectedNode = tree.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Load Factors")
@@ -123,7 +123,7 @@ Public Class MainWindowTests
       grid.CurrentCell = New DataGridCell(1, grid.TableStyles(0).GridColumnStyles.IndexOf(value))
       value.NumericTextBox.Text = "3"
       grid.CurrentCell = New DataGridCell(0, 0)
-      Assert.Equal(3.0, window.Project.LoadFactors("Download Condition 1 Super").Value)
+      Assert.Equal(3.0, window.CurrentProject.LoadFactors("Download Condition 1 Super").Value)
       Assert.True(purlin.WorstCaseAppliedLoadCombination_Factored_Downward_kNm2 > before)
     End Using
   End Sub
