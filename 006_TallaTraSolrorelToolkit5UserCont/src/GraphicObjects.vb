@@ -230,6 +230,9 @@ Public Class GraphicObjects
         ' The transform is saved before the container opens and written back after it closes, so
         ' the scale never leaks to the caller.
         matrix = g.Transform
+        ' Under Mono, libgdiplus drops whatever a shape draws in its own container beneath this
+        ' scaled one while a clip is set (as it is in a paint), so the clip is cleared first.
+        g.ResetClip()
         Dim c As Drawing2D.GraphicsContainer
         c = g.BeginContainer
         g.PageUnit = System.Drawing.GraphicsUnit.Pixel
