@@ -22,6 +22,10 @@ Public Class MainWindow
   Private _project As Project
   Private WithEvents _site As Site
   Private _calculating As Boolean
+  Private WithEvents _plan As DesignView
+  Private WithEvents _frames As DesignView
+  Private _planHeight As Double
+  Private _planLeft As Double
 
   Public Sub New()
     MyBase.New()
@@ -51,7 +55,7 @@ Public Class MainWindow
   End Sub
 
   Protected Overrides Sub InitializeToolbar()
-    For Each command As String In New String() {"New", "Open", "Save", "Save As", "Recent", "Calculate", "Add Purlin Run", "Re-select Sections"}
+    For Each command As String In New String() {"New", "Open", "Save", "Save As", "Recent", "Calculate", "Add Purlin Run", "Re-select Sections", "Export Drawing"}
       tbr.Buttons.Add(command)
     Next
     _recent = New ContextMenu
@@ -64,6 +68,9 @@ Public Class MainWindow
     tab.TabPages.Add(page)
     _output = New OutputList
     _output.Show(page)
+    tab.Height = 300
+    _plan = AddDesignView("Plan")
+    _frames = AddDesignView("Frames")
   End Sub
 
   Protected Overrides Sub InitializeStatusBar()
@@ -90,6 +97,7 @@ Public Class MainWindow
         Case "Calculate" : Calculate(False)
         Case "Add Purlin Run" : AskPurlinRun()
         Case "Re-select Sections" : Calculate(True)
+        Case "Export Drawing" : ExportDrawing()
       End Select
     Catch ex As Exception
       ReportError(ex)
@@ -167,6 +175,7 @@ Public Class MainWindow
     End Try
     ReportPurlins()
     RefreshTree()
+    DrawProject()
   End Sub
 
   Private Sub AskPurlinRun()
@@ -316,6 +325,7 @@ Public Class MainWindow
     _site = _project.Site
     Me.Text = "Solrorel Toolkit 5 - " & If(_project.ProjectPath = "", "New Project", _project.ProjectPath)
     RefreshTree()
+    DrawProject()
   End Sub
 
   Private Function Node(ByVal nodes As TreeNodeCollection, ByVal text As String, ByVal item As Object) As TreeNode
@@ -386,7 +396,7 @@ Public Class MainWindow
                 If existing.Text = runText Then run = existing
               Next
               If run Is Nothing Then run = Node(runs.Nodes, runText, Nothing)
-              Node(run.Nodes, "Bay " & bay.BayNumber, New BayPurlinUIAdaptor(purlin))
+              Node(run.Nodes, "Bay " & bay.BayNumber, purlin)
             Next
           Next
         Next
@@ -422,6 +432,8 @@ Public Class MainWindow
 
   Private Sub tvw_AfterSelect(ByVal sender As Object, ByVal e As TreeViewEventArgs)
     ShowItem(e.Node.Tag)
+    Dim drawn As GraphicObject = _plan.FindVisibleObjectWithTag(e.Node.Tag)
+    If Not drawn Is Nothing AndAlso Not drawn.Selected Then _plan.SelectedObject = drawn
   End Sub
 
   ''' <summary>
@@ -429,6 +441,7 @@ Public Class MainWindow
   ''' </summary>
   Private Sub ShowItem(ByVal item As Object)
     If TypeOf item Is DynamicPressureWindDirections Then item = CType(item, DynamicPressureWindDirections).DataView()
+    If TypeOf item Is BayPurlin Then item = New BayPurlinUIAdaptor(CType(item, BayPurlin))
     If TypeOf item Is ITypedList Then
       Dim view As New ChildFormBase
       view.Controls.Add(NewGrid(CType(item, ITypedList)))
@@ -485,6 +498,157 @@ Public Class MainWindow
     grid.DataSource = list
     Return grid
   End Function
+
+#End Region
+
+#Region " Design views "
+
+  Private Function AddDesignView(ByVal text As String) As DesignView
+    Dim page As New TabPage(text)
+    tab.TabPages.Add(page)
+    AddDesignView = New DesignView
+    AddDesignView.Dock = DockStyle.Fill
+    AddDesignView.MouseFocus = True
+    page.Controls.Add(AddDesignView)
+  End Function
+
+  ''' <summary>
+  ''' The open project drawn afresh, the plan's selection kept: the roof plan with its bays, the
+  ''' snow drifts and the purlins in the plan, the frames in elevation. Model points reach the plan
+  ''' through the plan transform, with the outer corner of faces 3 and 4 on the bay graphic's lower
+  ''' left plan corner, which it draws one scaling factor (the longer face over 50) below the top.
+  ''' </summary>
+  Private Sub DrawProject()
+    Dim selected As New ArrayList
+    For Each drawn As GraphicObject In _plan.SelectedObjects
+      selected.Add(drawn.Tag)
+    Next
+    _plan.SelectedObjects.Clear()
+    _plan.DeleteAllObjects(False)
+    _frames.DeleteAllObjects(False)
+    With _project.BuildingDimensions
+      Dim along As New Generic.List(Of Single)
+      Dim across As New Generic.List(Of Single)
+      For Each bay As Bay In .BuildingBays.AlongTheBuildingBays
+        along.Add(bay.BaySize_mm)
+      Next
+      For Each bay As Bay In .BuildingBays.AcrossTheBuildingBays
+        across.Add(bay.BaySize_mm)
+      Next
+      Dim plan As New BayGraphic(along.Count, .LengthOfFaces2And4_mm / Math.Max(1, across.Count), across.ToArray, across.Count, .LengthOfFaces1And3_mm / Math.Max(1, along.Count), along.ToArray, _
+        .LengthOfFaces1And3_mm, .LengthOfFaces2And4_mm, .RoofPitch_degrees, .Face1RoofPitch_degrees, .Face3RoofPitch_degrees, .WallHeight_mm, .ApexHeight_mm, .RoofType, .HippedRoofPitch_degrees)
+      _planLeft = .OffsetFromFace4_mm
+      _planHeight = Math.Max(1, Math.Max(.LengthOfFaces1And3_mm, .LengthOfFaces2And4_mm) / 50) + .LengthOfFaces2And4_mm - .OffsetFromFace3_mm
+      AddGraphic(_plan, plan, .BuildingBays, False)
+      Bound(_plan, New Rectangle(Point.Empty, plan.Size))
+      For Each snowCase As SnowLoadCase In _project.SnowLoadCases
+        AddGraphic(_plan, New SnowDriftPlanGraphic(New TallaTra.Drawing.Point3DR, snowCase.Drift1_PlanPolygon.ToPolygon2DF_OnScreenPlan(_planHeight, _planLeft, 0), 1), snowCase, False)
+        If snowCase.Drift2Applicable Then AddGraphic(_plan, New SnowDriftPlanGraphic(New TallaTra.Drawing.Point3DR, snowCase.Drift2_PlanPolygon.ToPolygon2DF_OnScreenPlan(_planHeight, _planLeft, 0), 2), snowCase, False)
+      Next
+      For Each frame As BuildingDimensionsFrame In .BuildingDimensionsFrames
+        For Each bay As Bay In frame.BuildingBays.AlongTheBuildingBays
+          For Each purlin As BayPurlin In bay.BayPurlins
+            Dim drawn As New PurlinPlanGraphic(purlin.StartCoordinates_mm.ToPoint3DR_OnScreenPlan(_planHeight, _planLeft, 0), purlin.EndCoordinates_mm.ToPoint3DR_OnScreenPlan(_planHeight, _planLeft, 0))
+            drawn.SetSectionStatusDetails(purlin.SectionFailed, purlin.CoverZoneOnPlanToPolygon2DF.ToPolygon2DF_OnScreenPlan(_planHeight, _planLeft, 0))
+            drawn.FlangeWidth_mm = purlin.SelectedSection.FlangeWidth_mm
+            drawn.SectionName = purlin.SelectedSectionName
+            drawn.ViewPurlinCoverZone = True
+            AddGraphic(_plan, drawn, purlin, True)
+          Next
+        Next
+      Next
+      AddGraphic(_frames, New NumberOfFramesGraphic(.WallHeight_mm, .LengthOfFaces1And3_mm, .LengthOfFaces2And4_mm / .NumberOfFrames, .NumberOfFrames, .RoofType, .RoofPitch_degrees, _
+        .Face1RoofPitch_degrees, .Face3RoofPitch_degrees, .ApexHeight_mm, .ApexHeight_mm), _project.BuildingDimensions, False)
+      Bound(_frames, New Rectangle(0, 0, .LengthOfFaces2And4_mm + 30, .ApexHeight_mm + 20))
+    End With
+    For Each tag As Object In selected
+      Dim drawn As GraphicObject = _plan.FindVisibleObjectWithTag(tag)
+      If Not drawn Is Nothing Then
+        drawn.Selected = True
+        _plan.SelectedObjects.Add(drawn)
+      End If
+    Next
+  End Sub
+
+  ''' <summary>
+  ''' A drawing of other bounds is fitted to its view; a redraw at the same bounds keeps the zoom.
+  ''' </summary>
+  Private Sub Bound(ByVal view As DesignView, ByVal bounds As Rectangle)
+    If view.SurfaceBounds = bounds Then Return
+    view.SurfaceBounds = bounds
+    view.SurfaceVisible = True
+    view.ZoomAll()
+  End Sub
+
+  ''' <summary>
+  ''' Only purlins move and are deleted with the view, since only their project objects can be.
+  ''' </summary>
+  Private Sub AddGraphic(ByVal view As DesignView, ByVal drawn As GraphicObject, ByVal tag As Object, ByVal purlin As Boolean)
+    drawn.Tag = tag
+    drawn.AllowRotation = False
+    drawn.AllowMove = purlin
+    drawn.AllowDelete = purlin
+    view.DrawingObjects.Add(drawn)
+  End Sub
+
+  Private Sub DesignSelected(ByVal sender As Object, ByVal e As SelectionsChangedEventArgs) Handles _plan.SelectionsChanged, _frames.SelectionsChanged
+    If e.SelectedObjects.Count = 1 Then ShowItem(e.SelectedObjects(0).Tag)
+  End Sub
+
+  Private Sub DesignStatus(ByVal sender As Object, ByVal e As StatusUpdateEventArgs) Handles _plan.StatusUpdate, _frames.StatusUpdate
+    stb.Text = e.Message
+  End Sub
+
+  ''' <summary>
+  ''' A purlin keeps to its run's line along the building: it moves across only.
+  ''' </summary>
+  Private Sub PurlinMoving(ByVal sender As Object, ByRef e As ObjectMovingEventArgs) Handles _plan.ObjectMoving
+    e.DragX = e.SelectedObject.Position.X
+  End Sub
+
+  ''' <summary>
+  ''' A moved purlin places its run at the new distance across the plan, and the design follows. A
+  ''' drag is written back when the mouse is let go, a key move at once.
+  ''' </summary>
+  Private Sub PurlinsMoved(ByVal sender As Object, ByRef e As ObjectsMovedEventArgs) Handles _plan.ObjectsMoved
+    If Control.MouseButtons = MouseButtons.None Then MovePurlins(e.SelectedObjects)
+  End Sub
+
+  Private Sub PurlinsDragged(ByVal sender As Object, ByRef e As MoveCompleteEventArgs) Handles _plan.MoveComplete
+    MovePurlins(e.SelectedObjects)
+  End Sub
+
+  Private Sub MovePurlins(ByVal moved As GraphicObjects)
+    For Each drawn As GraphicObject In moved
+      If TypeOf drawn.Tag Is BayPurlin Then CType(drawn.Tag, BayPurlin).UpdatePurlinRun_PositionFromY(TallaTra.Drawing.Point3DR.FromPoint_OnScreenPlan(drawn.Position, _planHeight, _planLeft, 0).Y)
+    Next
+    Calculate(False)
+  End Sub
+
+  ''' <summary>
+  ''' The view tells of a deletion only by clearing its selection while the deleted purlin is still
+  ''' in it; that purlin's run is taken out of its bays.
+  ''' </summary>
+  Private Sub PurlinDeleting(ByVal sender As Object, ByVal e As SelectionChangingEventArgs) Handles _plan.SelectionChanging
+    Dim deleted As GraphicObject = _plan.SelectedObject
+    If Not e.SelectedObject Is Nothing OrElse deleted Is Nothing OrElse _plan.DrawingObjects.Contains(deleted) Then Return
+    Dim run As BayPurlin = CType(deleted.Tag, BayPurlin)
+    For Each bay As Bay In run.ParentBays
+      For Each purlin As BayPurlin In bay.BayPurlins
+        If purlin.StartBayIndex = run.StartBayIndex AndAlso purlin.StartPurlinID = run.StartPurlinID Then
+          bay.BayPurlins.Remove(purlin)
+          Exit For
+        End If
+      Next
+    Next
+    Calculate(False)
+  End Sub
+
+  Private Sub ExportDrawing()
+    Dim dialog As New SaveFileDialog
+    dialog.Filter = "PNG images (*.png)|*.png"
+    If dialog.ShowDialog(Me) = DialogResult.OK Then _plan.ExportAsImage().Save(dialog.FileName, Imaging.ImageFormat.Png)
+  End Sub
 
 #End Region
 

@@ -1,9 +1,11 @@
 Imports System.IO
 Imports System.Linq
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports BreComponents
 Imports TallaTra.Solrorel.Toolkit5
 Imports TallaTra.Solrorel.Toolkit5.Projects
+Imports TallaTra.Solrorel.Toolkit5.UserControls.DesignView
 Imports TallaTra.Windows.Forms
 
 ''' <summary>
@@ -125,6 +127,65 @@ Public Class MainWindowTests
       grid.CurrentCell = New DataGridCell(0, 0)
       Assert.Equal(3.0, window.CurrentProject.LoadFactors("Download Condition 1 Super").Value)
       Assert.True(purlin.WorstCaseAppliedLoadCombination_Factored_Downward_kNm2 > before)
+    End Using
+  End Sub
+
+  Private Shared Function PlanView(ByVal window As MainWindow) As DesignView
+    Return CType(window.Controls.OfType(Of TabControl).Single().TabPages(1).Controls(0), DesignView)
+  End Function
+
+  ''' <summary>
+  ''' An event on the plan's surface as the mouse or keyboard gives it; mouse points are in the
+  ''' drawing's mm.
+  ''' </summary>
+  Private Shared Sub Raise(ByVal plan As DesignView, ByVal method As String, ByVal e As EventArgs)
+    Dim surface As Control = plan.Controls.OfType(Of DesignSurface).Single()
+    surface.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, New Type() {e.GetType()}, Nothing).Invoke(surface, New Object() {e})
+  End Sub
+
+  Private Shared Sub Mouse(ByVal plan As DesignView, ByVal method As String, ByVal at As Point)
+    Raise(plan, method, New MouseEventArgs(MouseButtons.Left, 1, CInt(at.X * plan.Zoom), CInt(at.Y * plan.Zoom), 0))
+  End Sub
+
+  <Fact>
+  Public Sub PlanDrawsTheProjectAndADraggedPurlinMovesItsRunAcross()
+    Using window As MainWindow = DesignedWindow()
+      Dim plan As DesignView = PlanView(window)
+      Dim purlin As BayPurlin = Purlins(window.CurrentProject)(0)
+      Assert.IsType(Of BayGraphic)(plan.DrawingObjects(0))
+      Assert.Equal(Purlins(window.CurrentProject), plan.DrawingObjects.OfType(Of PurlinPlanGraphic).Select(Function(g) g.Tag))
+      Dim drawn As GraphicObject = plan.FindVisibleObjectWithTag(purlin)
+      Dim drawnAt As Point = drawn.Position
+      Dim grab As Point = drawnAt + New Size(1000, -30)
+      Dim before As TallaTra.Drawing.Point3DR = purlin.StartCoordinates_mm
+      Mouse(plan, "OnMouseDown", grab)
+      Mouse(plan, "OnMouseMove", grab + New Size(800, -1200))
+      Mouse(plan, "OnMouseUp", grab + New Size(800, -1200))
+      Dim shown As PropertyView = window.Controls.OfType(Of Panel).Single().Controls.OfType(Of PropertyView).Single()
+      Assert.IsType(Of BayPurlinUIAdaptor)(shown.SelectedObject)
+      ' Dragged 1.2 m towards the apex and 0.8 m along, the run keeps its line along the building.
+      Assert.Equal(drawnAt.X, drawn.Position.X)
+      Assert.Equal(before.X, purlin.StartCoordinates_mm.X, 6)
+      Assert.InRange(purlin.StartCoordinates_mm.Y - before.Y, 1100, 1300)
+      For Each other As BayPurlin In Purlins(window.CurrentProject).Where(Function(p) p.StartPurlinID = purlin.StartPurlinID)
+        Assert.Equal(purlin.StartCoordinates_mm.Y, other.StartCoordinates_mm.Y)
+      Next
+      Dim redrawnAt As Point = plan.FindVisibleObjectWithTag(purlin).Position
+      Assert.Equal(drawnAt.X, redrawnAt.X)
+      Assert.InRange(drawnAt.Y - redrawnAt.Y, 1100, 1300)
+    End Using
+  End Sub
+
+  <Fact>
+  Public Sub DeleteKeyOnAPurlinTakesItsRunOutOfEveryBay()
+    Using window As MainWindow = DesignedWindow()
+      Dim plan As DesignView = PlanView(window)
+      Dim run As String = Purlins(window.CurrentProject)(0).StartPurlinID
+      plan.SelectedObject = plan.FindVisibleObjectWithTag(Purlins(window.CurrentProject)(0))
+      Raise(plan, "OnKeyDown", New KeyEventArgs(Keys.Delete))
+      Assert.Equal(3, Purlins(window.CurrentProject).Count)
+      Assert.DoesNotContain(run, Purlins(window.CurrentProject).Select(Function(p) p.StartPurlinID))
+      Assert.Equal(Purlins(window.CurrentProject), plan.DrawingObjects.OfType(Of PurlinPlanGraphic).Select(Function(g) g.Tag))
     End Using
   End Sub
 
