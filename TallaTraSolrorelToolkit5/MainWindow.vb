@@ -57,6 +57,7 @@ Public Class MainWindow
     _recent = New ContextMenu
     tbr.Buttons(4).Style = ToolBarButtonStyle.DropDownButton
     tbr.Buttons(4).DropDownMenu = _recent
+    AddReportButtons()
   End Sub
 
   Protected Overrides Sub InitializeTabControl()
@@ -230,6 +231,52 @@ Public Class MainWindow
       _recent.MenuItems.Add(_projects.ProjectPath(index), AddressOf RecentClick)
     Next
   End Sub
+
+#End Region
+
+#Region " Reports "
+
+  Private ReadOnly _report As New ProjectReport
+
+  Private Sub AddReportButtons()
+    For Each command As String In New String() {"Report to Word", "Print", "Print Preview", "Page Setup"}
+      tbr.Buttons.Add(command)
+    Next
+  End Sub
+
+  Private Sub ReportButtonClick(ByVal sender As Object, ByVal e As ToolBarButtonClickEventArgs) Handles tbr.ButtonClick
+    Try
+      Select Case e.Button.Text
+        Case "Report to Word"
+          Using dialog As New SaveFileDialog
+            dialog.Filter = "Word documents (*.doc)|*.doc|All files (*.*)|*.*"
+            If dialog.ShowDialog(Me) = DialogResult.OK Then ReportToWordDocument(dialog.FileName)
+          End Using
+        Case "Print" : NewReportOutput().ToPrinter()
+        Case "Print Preview" : NewReportOutput().ToPrintPreview(Nothing)
+        Case "Page Setup" : NewReportOutput().Setup()
+      End Select
+    Catch ex As Exception
+      ReportError(ex)
+    End Try
+  End Sub
+
+  ''' <summary>
+  ''' The open project's report, saved as a Word document.
+  ''' </summary>
+  Public Sub ReportToWordDocument(ByVal fileName As String)
+    _report.Project = _project
+    _report.ToWordDocument(fileName)
+  End Sub
+
+  ''' <summary>
+  ''' Printing, preview and page setup of the open project's report; the report keeps the page
+  ''' settings from one command to the next.
+  ''' </summary>
+  Private Function NewReportOutput() As TallaTra.Reporting.ReportOutput
+    _report.Project = _project
+    Return New TallaTra.Reporting.ReportOutput With {.Report = _report}
+  End Function
 
 #End Region
 

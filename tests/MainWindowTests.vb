@@ -128,4 +128,25 @@ Public Class MainWindowTests
     End Using
   End Sub
 
+  <Fact>
+  Public Sub ReportSavedAsWordDocumentHoldsJobTitleAndEachRunsSection()
+    Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".doc")
+    Try
+      Using window As MainWindow = DesignedWindow()
+        window.CurrentProject.Title = "Grain Store"
+        window.ReportToWordDocument(file)
+        Dim saved As New Xml.XmlDocument
+        saved.Load(file)
+        Dim paragraphs As String() = saved.SelectNodes("//p").Cast(Of Xml.XmlNode).Select(Function(p) p.InnerText).ToArray()
+        Assert.Contains("Job number: J-101", paragraphs)
+        Assert.Contains("Title: Grain Store", paragraphs)
+        Assert.Equal(Purlins(window.CurrentProject).Select(Function(p) p.SelectedSectionName), _
+          saved.SelectNodes("//tr/td[4]").Cast(Of Xml.XmlNode).Skip(1).Select(Function(td) td.InnerText))
+        Assert.Null(saved.SelectSingleNode("//a"))
+      End Using
+    Finally
+      IO.File.Delete(file)
+    End Try
+  End Sub
+
 End Class
