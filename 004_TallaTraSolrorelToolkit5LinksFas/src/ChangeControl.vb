@@ -108,13 +108,14 @@ Public Class ChangeControl
     End Sub
 
     Private Sub Log(ByVal logText As String)
-        ' Appends to a file named after the current day, placed beside the entry assembly. Each
+        ' Appends to a file named after the current day, placed in the application's folder. Each
         ' call opens and closes the file.
         Dim sw As New StreamWriter(ApplicationStartupPath() & "\" & Now.ToString("dd-MM-yyyy") & ".log", True)
         sw.WriteLine(Now.ToString & " : " & logText)
         sw.Close()
     End Sub
     Private Function ApplicationStartupPath() As String
-        Return System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetEntryAssembly().Location)
+        ' Not the entry assembly's folder: a domain that a host makes to run this code has none.
+        Return AppDomain.CurrentDomain.BaseDirectory
     End Function
 End Class

@@ -201,8 +201,6 @@ Public Class PortalTransfer
     Dim xmlFastrak As New System.Xml.XmlDocument
     'XmlTextReader reads it readonly and quickly
     Dim xmlFastrakStream As New System.Xml.XmlTextReader(transferDocument)
-    ' With no resolver, external resources referenced by the document are not fetched.
-    xmlFastrakStream.XmlResolver = Nothing
     'XmlValidatingReader validates it as it reads
     Dim xmlFastrakValidated As New System.Xml.XmlValidatingReader(xmlFastrakStream)
     Dim xmlFastrakSchemaStream As New XmlTextReader(transferSchema)
@@ -210,7 +208,6 @@ Public Class PortalTransfer
       ' A Nothing namespace adds the schema under its own target namespace.
       .Schemas.Add(Nothing, xmlFastrakSchemaStream)
       .ValidationType = ValidationType.Schema
-      .XmlResolver = Nothing
       AddHandler .ValidationEventHandler, AddressOf ImportValidationHandler
     End With
     xmlFastrak.Load(xmlFastrakValidated)
