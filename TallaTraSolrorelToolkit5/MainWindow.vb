@@ -51,7 +51,7 @@ Public Class MainWindow
   End Sub
 
   Protected Overrides Sub InitializeToolbar()
-    For Each command As String In New String() {"New", "Open", "Save", "Save As", "Recent", "Calculate", "Add Purlin Run", "Re-select Sections"}
+    For Each command As String In New String() {"New", "Open", "Save", "Save As", "Recent", "Calculate", "Add Purlin Run", "Re-select Sections", "Import Transfer", "Export Transfer"}
       tbr.Buttons.Add(command)
     Next
     _recent = New ContextMenu
@@ -309,6 +309,147 @@ Public Class MainWindow
 
 #End Region
 
+#Region " Portal transfer "
+
+  Private _transfer As Links.Fastrak.PortalTransfer
+  Private Shared ReadOnly TransferSchema As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "PortalTransfer.xsd")
+
+  Private Sub TransferButtonClick(ByVal sender As Object, ByVal e As ToolBarButtonClickEventArgs) Handles tbr.ButtonClick
+    Try
+      Select Case e.Button.Text
+        Case "Import Transfer" : ImportTransfer(AskPath(New OpenFileDialog))
+        Case "Export Transfer" : ExportTransfer(AskPath(New SaveFileDialog))
+      End Select
+    Catch ex As Exception
+      ReportError(ex)
+    End Try
+  End Sub
+
+  ''' <summary>
+  ''' The transfer read against the shipped schema, its progress in the status bar.
+  ''' </summary>
+  Private Function ReadTransfer(ByVal transferPath As String) As Links.Fastrak.PortalTransfer
+    ReadTransfer = New Links.Fastrak.PortalTransfer
+    AddHandler ReadTransfer.ImportStatusUpdate, Sub(text As String, value As Integer) ShowStatus(text, value, 1000)
+    AddHandler ReadTransfer.ExportStatusUpdate, Sub(text As String, value As Integer) ShowStatus(text, value, 1000)
+    ReadTransfer.Import(transferPath, TransferSchema)
+  End Function
+
+  ''' <summary>
+  ''' A new shared project with the default load factors and combinations, built from the transfer
+  ''' (which asks for the imported purlin settings); an abort message is shown with the project as
+  ''' the copy left it. The transfer joins the recent-transfers list kept beside the recent projects.
+  ''' </summary>
+  Public Sub ImportTransfer(ByVal transferPath As String)
+    If transferPath = "" Then Return
+    Dim transfer As Links.Fastrak.PortalTransfer = ReadTransfer(transferPath)
+    Dim imported As New Project
+    Project.SharedInstance = imported
+    imported.LoadFactors.SetDefaults()
+    imported.LoadCombinations.SetDefaults()
+    AddHandler transfer.RequestingImportedPurlinSettings, AddressOf AskPurlinSettings
+    Dim message As String = transfer.CopyToProject(imported)
+    _transfer = transfer
+    ShowProject(imported)
+    If message <> "" Then ReportError(New Exception(message))
+    Dim transfers As New Links.Fastrak.PortalTransfers
+    Dim transfersPath As String = Path.Combine(Path.GetDirectoryName(_projectsPath), "PortalTransfers.xml")
+    transfers.Load(transfersPath, TransferSchema)
+    Dim header As New ProjectHeader
+    transfer.CopyToProjectHeader(header)
+    transfers.Add(header)
+    transfers.Save(transfersPath)
+  End Sub
+
+  ''' <summary>
+  ''' The settings the transfer offers for its purlins, in a property view; closing it cancels the import.
+  ''' </summary>
+  Private Sub AskPurlinSettings(ByVal sender As Object, ByVal e As Links.Fastrak.RequestingImportedPurlinSettingsEventArgs)
+    Using dialog As New Form
+      Dim grid As New PropertyGrid
+      Dim ok As New Button
+      grid.Dock = DockStyle.Fill
+      grid.SelectedObject = e
+      ok.Text = "Import"
+      ok.Dock = DockStyle.Bottom
+      ok.DialogResult = DialogResult.OK
+      dialog.Text = "Imported Purlin Settings"
+      dialog.Controls.AddRange(New Control() {grid, ok})
+      dialog.AcceptButton = ok
+      e.Handled = dialog.ShowDialog(Me) = DialogResult.OK
+    End Using
+  End Sub
+
+  ''' <summary>
+  ''' The open project's designed purlins go into the transfer it was imported from, read afresh,
+  ''' which is then written to the named file.
+  ''' </summary>
+  Public Sub ExportTransfer(ByVal transferPath As String)
+    If transferPath = "" Then Return
+    _transfer = ReadTransfer(_project.PortalTransferPath)
+    _transfer.CopyFromProject(_project, "Solrorel Toolkit 5")
+    _transfer.Export(transferPath)
+    RefreshTree()
+  End Sub
+
+  ''' <summary>
+  ''' The open transfer's parts, each shown through the adaptor named after its type; a section's
+  ''' node shows its change control.
+  ''' </summary>
+  Private Sub AddTransferNodes()
+    With _transfer
+      Dim root As TreeNode = TransferNode(tvw.Nodes, "Portal Transfer", _transfer)
+      Dim general As TreeNode = TransferNode(root.Nodes, "General", .General.ChangeControl)
+      TransferNode(general.Nodes, "References", .General.ProjectReferences)
+      Dim site As TreeNode = TransferNode(general.Nodes, "Site", .General.SiteDetails)
+      TransferNodes(site, "Ground Levels", .General.SiteDetails.SiteGroundLevels)
+      TransferNodes(site, "Building Gaps", .General.SiteDetails.BuildingGaps)
+      TransferNode(general.Nodes, "Loads", .General.BuildingLoads)
+      TransferNodes(TransferNode(general.Nodes, "Wind", .General.BasicWindData), "Directions", .General.BasicWindData.DirectionalData)
+      TransferNode(general.Nodes, "Snow", .General.BasicSnowData)
+      With .FrameGeometry
+        Dim frames As TreeNode = TransferNode(root.Nodes, "Frame Geometry", .ChangeControl)
+        TransferNodes(frames, "Grid Lines", .GridLineList)
+        TransferNodes(frames, "Columns", .ColumnList)
+        TransferNodes(frames, "Rafters", .RafterList)
+        TransferNodes(frames, "Gable Posts", .GablePostList)
+        TransferNodes(frames, "Parapets", .ParapetList)
+        TransferNodes(frames, "Canopies", .CanopyList)
+        TransferNodes(frames, "Hip Rakers", .HipRakerList)
+        TransferNodes(frames, "Jack Rafters", .JackRafterList)
+      End With
+      Dim restraints As TreeNode = TransferNode(root.Nodes, "Restraints", .RestraintList.ChangeControl)
+      For Each list As Links.Fastrak.MemberRestraintList In .RestraintList
+        TransferNodes(TransferNode(restraints.Nodes, "On " & list.ParentMemberId, list), "Restraints", list.Restraints)
+      Next
+      Dim purlins As TreeNode = TransferNode(root.Nodes, "Purlins", .PurlinList.ChangeControl)
+      For Each list As Links.Fastrak.MemberPurlinList In .PurlinList
+        TransferNodes(TransferNode(purlins.Nodes, "On " & list.ParentMemberId, list), "Purlins", list.Purlins)
+      Next
+      Dim rails As TreeNode = TransferNode(root.Nodes, "Rails", .RailList.ChangeControl)
+      For Each list As Links.Fastrak.MemberRailList In .RailList
+        TransferNodes(TransferNode(rails.Nodes, "On " & list.ParentMemberId, list), "Rails", list.Rails)
+      Next
+      Dim beams As TreeNode = TransferNode(root.Nodes, "Eaves Beams", .EavesBeamList.ChangeControl)
+      For Each list As Links.Fastrak.MemberBeamList In .EavesBeamList
+        TransferNodes(TransferNode(beams.Nodes, "On " & list.ParentMemberId, list), "Eaves Beams", list.EavesBeams)
+      Next
+    End With
+  End Sub
+
+  Private Function TransferNode(ByVal nodes As TreeNodeCollection, ByVal text As String, ByVal part As Object) As TreeNode
+    Return Node(nodes, text, Activator.CreateInstance(part.GetType.Assembly.GetType(part.GetType.FullName & "UIAdaptor"), part))
+  End Function
+
+  Private Sub TransferNodes(ByVal parent As TreeNode, ByVal text As String, ByVal parts As IEnumerable)
+    Dim list As TreeNode = Node(parent.Nodes, text, Nothing)
+    For Each part As Object In parts
+      TransferNode(list.Nodes, TypeName(part) & " " & (list.Nodes.Count + 1), part)
+    Next
+  End Sub
+
+#End Region
+
 #Region " Tree and views "
 
   Private Sub ShowProject(ByVal openProject As Project)
@@ -392,6 +533,7 @@ Public Class MainWindow
         Next
       End With
     End If
+    If Not _transfer Is Nothing Then AddTransferNodes()
     Dim catalogue As Sections.Sections = Sections.Sections.SharedInstance
     Dim catalogueNode As TreeNode = Node(tvw.Nodes, "Section Catalogue", New SectionsUIAdaptor(catalogue))
     AddSections(catalogueNode, "Multibeam Sections", New MultibeamSectionsUIAdaptor(catalogue.MultibeamSections), catalogue.MultibeamSections, GetType(MultibeamSectionUIAdaptor))

@@ -128,4 +128,128 @@ Public Class MainWindowTests
     End Using
   End Sub
 
+  Private Shared ReadOnly TransferNamespace As Xml.Linq.XNamespace = "http://tempuri.org/XMLSchema.xsd"
+
+  ''' <summary>
+  ''' A transfer as a frame-design program writes it: a 10 m span duo-pitched building of 10 degrees
+  ''' on four grid lines 6 m apart, each with two columns (to the rafter's top) and two rafters, and
+  ''' three purlins a side in each bay from the rafter on one grid line to the next (right-hand ones
+  ''' run back to it). Member ids are numbers, as the export's next free id needs.
+  ''' </summary>
+  Private Shared Function TransferFile() As String
+    Dim rise As Double = 5000 * Math.Tan(10 * Math.PI / 180)
+    Dim id As Func(Of Integer, Integer, Integer, Integer) = Function(kind, grid, side) kind + 2 * grid + side \ 10000
+    Dim transfer As Xml.Linq.XElement =
+      <PortalTransfer>
+        <General>
+          <ChangeControl ProgramName="Frame Design" TimeStamp="2024-03-01T10:00:00"/>
+          <References><JobNumber>J-202</JobNumber><Title>Store</Title><Structure>Portal</Structure><Engineer>A N Other</Engineer></References>
+          <Site><Location>Leeds</Location><OSReference>SE 300 340</OSReference><PostCode>LS1 1AA</PostCode>
+            <SiteOrientation>0</SiteOrientation><Altitude>100</Altitude><SiteGroundLevels>0</SiteGroundLevels></Site>
+          <Loads><Dead>0.25</Dead><Service>0.1</Service><Imposed>0.6</Imposed></Loads>
+          <Wind><Code>BS6399</Code><Vb>22</Vb></Wind>
+          <Snow><Code>BS6399</Code><Sb>0.4</Sb></Snow>
+        </General>
+        <FrameGeometry>
+          <ChangeControl ProgramName="Frame Design" TimeStamp="2024-03-01T10:00:00"/>
+          <%= From g In Enumerable.Range(0, 4) Select <GridLineList GridRef=<%= g + 1 %>><FrameReference>F<%= g + 1 %></FrameReference><DistAlongBuilding><%= g * 6000 %></DistAlongBuilding></GridLineList> %>
+          <%= From g In Enumerable.Range(0, 4) From side In {0, 10000} Select
+            <ColumnList Id=<%= id(20, g, side) %> SectionName="UC 203x203x46" Orientation="0">
+              <StartCoords XCoord=<%= g * 6000 %> YCoord=<%= side %> ZCoord="0"/><EndCoords XCoord=<%= g * 6000 %> YCoord=<%= side %> ZCoord="6202"/></ColumnList> %>
+          <%= From g In Enumerable.Range(0, 4) From side In {0, 10000} Select
+            <RafterList Id=<%= id(10, g, side) %> SectionName="UB 406x140x39">
+              <StartCoords XCoord=<%= g * 6000 %> YCoord=<%= side %> ZCoord="6000"/><EndCoords XCoord=<%= g * 6000 %> YCoord="5000" ZCoord=<%= 6000 + rise %>/>
+              <MemberType><%= If(side = 0, "LH Rafter", "RH Rafter") %></MemberType></RafterList> %>
+        </FrameGeometry>
+        <PurlinList>
+          <ChangeControl ProgramName="Frame Design" TimeStamp="2024-03-01T10:00:00"/>
+          <%= From g In Enumerable.Range(0, 3) From side In {0, 10000} Select
+            <MemberPurlinList ParentId=<%= id(10, g, side) %>>
+              <%= From d In {300, 2500, 4700} Let y = Math.Abs(side - d), x0 = 6000 * (g + side \ 10000), x1 = 6000 * (g + 1 - side \ 10000) Select
+                <Purlins Id=<%= id(1000 + d, g, side) %> SheetingDim="400" DistAlongMember=<%= d %>>
+                  <StartCoords XCoord=<%= x0 %> YCoord=<%= y %> ZCoord=<%= 6400 + d * rise / 5000 %>/><EndCoords XCoord=<%= x1 %> YCoord=<%= y %> ZCoord=<%= 6400 + d * rise / 5000 %>/>
+                  <SectionSize SectionName="P175/140" Manufacturer="Ward" RangeName="MultiBeam"/><SupportMemberId><%= id(10, g + 1, side) %></SupportMemberId></Purlins> %>
+            </MemberPurlinList> %>
+        </PurlinList>
+      </PortalTransfer>
+    For Each element As Xml.Linq.XElement In transfer.DescendantsAndSelf()
+      element.Name = TransferNamespace + element.Name.LocalName
+    Next
+    TransferFile = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".xml")
+    transfer.Save(TransferFile)
+  End Function
+
+  ''' <summary>The transfer imported, the purlin settings dialog accepted as offered or closed.</summary>
+  Private Shared Function ImportedWindow(ByVal file As String, ByVal accept As Boolean) As MainWindow
+    Dim window As MainWindow = OpenWindow()
+    Using answer As New Timer With {.Interval = 50, .Enabled = True}
+      AddHandler answer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList().ForEach(Sub(f) If accept Then f.AcceptButton.PerformClick() Else f.Close())
+      window.ImportTransfer(file)
+    End Using
+    Return window
+  End Function
+
+  <Fact>
+  Public Sub TransferImportsIntoAProjectWithItsFramesBaysAndPurlinsAndShowsItsParts()
+    Dim file As String = TransferFile()
+    Try
+      Using window As MainWindow = ImportedWindow(file, True)
+        Dim p As Project = window.CurrentProject
+        Assert.Same(Project.SharedInstance, p)
+        Assert.Equal(New Object() {"J-202", file, 1, BuildingDimensions.RoofTypes.DuoPitched, 10.0F}, New Object() {p.JobNumber, p.PortalTransferPath, _
+          p.BuildingDimensions.BuildingDimensionsFrames.Count, p.BuildingDimensions.RoofType, p.BuildingDimensions.Face1RoofPitch_degrees})
+        Assert.Equal(New Double() {6000, 6000, 6000}, p.BuildingDimensions.BuildingBays.AlongTheBuildingBays.Cast(Of Bay).Select(Function(b) CDbl(b.BaySize_mm)))
+        Assert.Equal(18, Purlins(p).Count)
+        Dim tree As TreeView = window.Controls.OfType(Of TreeView).Single()
+        Dim purlin As TreeNode = tree.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = "Portal Transfer").Nodes(3).Nodes(0).Nodes(0).Nodes(0)
+        tree.SelectedNode = purlin
+        Assert.IsType(Of TallaTra.Solrorel.Toolkit5.Links.Fastrak.PurlinUIAdaptor)(CType(window.Controls.OfType(Of Panel).Single().Controls(0).Controls("pgr"), PropertyGrid).SelectedObject)
+      End Using
+      Dim recent As New TallaTra.Solrorel.Toolkit5.Links.Fastrak.PortalTransfers()
+      recent.Load(Path.Combine(SettingsFolder, "Solrorel Toolkit 5", "PortalTransfers.xml"), "")
+      Assert.Equal(file, recent.PortalTransferPath(0))
+    Finally
+      IO.File.Delete(file)
+    End Try
+  End Sub
+
+  <Fact>
+  Public Sub ClosingThePurlinSettingsCancelsTheImportOfPurlinsAndSaysSo()
+    Dim file As String = TransferFile()
+    Try
+      Using window As MainWindow = ImportedWindow(file, False)
+        Assert.Equal("Import Cancelled", window.Controls.OfType(Of StatusBar).Single().Text)
+        Assert.Equal(3, window.CurrentProject.BuildingDimensions.BuildingBays.AlongTheBuildingBays.Count)
+        Assert.Empty(Purlins(window.CurrentProject))
+      End Using
+    Finally
+      IO.File.Delete(file)
+    End Try
+  End Sub
+
+  <Fact>
+  Public Sub DesignedPurlinsExportIntoATransferTheShippedSchemaValidates()
+    Dim file As String = TransferFile()
+    Dim exported As String = file & ".out"
+    Try
+      Dim designed As List(Of String)
+      Using window As MainWindow = ImportedWindow(file, True)
+        window.Calculate(True)
+        window.ExportTransfer(exported)
+        designed = Purlins(window.CurrentProject).Select(Function(p) TallaTra.Solrorel.Sections.Sections.SharedInstance.MultibeamSections.Mark3Reference(p.SelectedSectionName)).ToList()
+      End Using
+      Dim settings As New Xml.XmlReaderSettings With {.ValidationType = Xml.ValidationType.Schema}
+      settings.ValidationFlags = settings.ValidationFlags Or Xml.Schema.XmlSchemaValidationFlags.ReportValidationWarnings
+      settings.Schemas.Add(Nothing, Path.Combine(DataFolder, "PortalTransfer.xsd"))
+      AddHandler settings.ValidationEventHandler, Sub(sender, e) Throw e.Exception
+      Dim written As List(Of Xml.Linq.XElement) = Xml.Linq.XDocument.Load(Xml.XmlReader.Create(exported, settings)).Descendants(TransferNamespace + "Purlins").ToList()
+      Assert.DoesNotContain("P175/140", designed)
+      Assert.Equal(designed.OrderBy(Function(s) s), written.Select(Function(e) e.Element(TransferNamespace + "SectionSize").@SectionName).OrderBy(Function(s) s))
+      Assert.Equal(New Double() {300, 2500, 4700, 5300, 7500, 9700}, written.Select(Function(e) CDbl(e.Element(TransferNamespace + "StartCoords").@YCoord)).Distinct().OrderBy(Function(y) y))
+    Finally
+      IO.File.Delete(file)
+      IO.File.Delete(exported)
+    End Try
+  End Sub
+
 End Class
