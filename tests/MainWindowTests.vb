@@ -189,6 +189,34 @@ Public Class MainWindowTests
     End Using
   End Sub
 
+  ''' <summary>
+  ''' A click on the drawn frames of a hipped roof, whose outline is its last wall only.
+  ''' </summary>
+  <Fact>
+  Public Sub HippedFramesClickedShowTheBuilding()
+    Using window As MainWindow = OpenWindow()
+      window.NewProject()
+      With window.CurrentProject.BuildingDimensions
+        .RoofType = BuildingDimensions.RoofTypes.Hipped
+        .LengthOfFaces1And3_mm = 30000
+        .LengthOfFaces2And4_mm = 10000
+        .WallHeight_mm = 6000
+        .ApexHeight_mm = 6900
+        .HippedRoofPitch_degrees = 10
+      End With
+      window.Calculate(False)
+      Dim tabs As TabControl = window.Controls.OfType(Of TabControl).Single()
+      tabs.SelectedIndex = 2
+      Dim frames As DesignView = CType(tabs.SelectedTab.Controls(0), DesignView)
+      Application.DoEvents()
+      With window.CurrentProject.BuildingDimensions
+        Mouse(frames, "OnMouseDown", New Point(.LengthOfFaces2And4_mm / 2, .ApexHeight_mm - .WallHeight_mm / 2))
+      End With
+      Dim shown As PropertyView = window.Controls.OfType(Of Panel).Single().Controls.OfType(Of PropertyView).Single()
+      Assert.Same(window.CurrentProject.BuildingDimensions, shown.SelectedObject)
+    End Using
+  End Sub
+
   <Fact>
   Public Sub ReportSavedAsWordDocumentHoldsJobTitleAndEachRunsSection()
     Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".doc")

@@ -346,7 +346,8 @@ Public Class NumberOfFramesGraphic
         Select Case _RoofType
             Case RoofTypes.Hipped
                 p.AddRectangle(_p)
-                p.AddPolygon(_pts)
+                ' Only the Mansard branch of Draw sets _pts.
+                If _pts IsNot Nothing Then p.AddPolygon(_pts)
             Case RoofTypes.FlatWithCurvedEaves, RoofTypes.FlatWithSharpEaves, RoofTypes.FlatWithParapets, RoofTypes.FlatWithMansardEaves, RoofTypes.MonoPitched
                 p.AddRectangle(_p)
         End Select
