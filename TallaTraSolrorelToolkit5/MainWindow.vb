@@ -55,7 +55,7 @@ Public Class MainWindow
   End Sub
 
   Protected Overrides Sub InitializeToolbar()
-    For Each command As String In New String() {"New", "Open", "Save", "Save As", "Recent", "Calculate", "Add Purlin Run", "Re-select Sections", "Import Transfer", "Export Transfer", "Export Drawing"}
+    For Each command As String In New String() {"New", "Open", "Save", "Save As", "Recent", "Calculate", "Add Purlin Run", "Add Snow Load Case", "Remove Snow Load Case", "Re-select Sections", "Import Transfer", "Export Transfer", "Export Drawing"}
       tbr.Buttons.Add(command)
     Next
     _recent = New ContextMenu
@@ -97,6 +97,8 @@ Public Class MainWindow
         Case "Save As" : SaveProject(AskPath(New SaveFileDialog))
         Case "Calculate" : Calculate(False)
         Case "Add Purlin Run" : AskPurlinRun()
+        Case "Add Snow Load Case" : AddSnowLoadCase()
+        Case "Remove Snow Load Case" : If TypeOf tvw.SelectedNode?.Tag Is SnowLoadCase Then RemoveSnowLoadCase(tvw.SelectedNode.Tag)
         Case "Re-select Sections" : Calculate(True)
         Case "Export Drawing" : ExportDrawing()
       End Select
@@ -208,6 +210,24 @@ Public Class MainWindow
       run.RestrictToSectionDepth, run.DeflectionLimit_Downward, run.DeflectionLimit_Upward, run.RafterStays)
     Calculate(True)
     If start Is Nothing Then _output.AddItem(String.Format("The purlin run cannot be placed {0} mm from {1}.", run.Distance_mm, run.DistanceFromType))
+  End Sub
+
+  ''' <summary>
+  ''' A new snow drift case in the open project, selected in the tree so that its inputs are edited
+  ''' in the property view.
+  ''' </summary>
+  Public Sub AddSnowLoadCase()
+    Dim snowCase As New SnowLoadCase(_project.SnowLoadCases)
+    _project.SnowLoadCases.Add(snowCase)
+    Calculate(False)
+    For Each node As TreeNode In tvw.Nodes
+      If node.Tag Is _project.SnowLoadCases Then tvw.SelectedNode = node.LastNode
+    Next
+  End Sub
+
+  Public Sub RemoveSnowLoadCase(ByVal snowCase As SnowLoadCase)
+    _project.SnowLoadCases.Remove(snowCase)
+    Calculate(False)
   End Sub
 
   Private Function AskPath(ByVal dialog As FileDialog) As String

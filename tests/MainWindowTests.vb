@@ -16,7 +16,7 @@ Public Class MainWindowTests
 
   Private Shared ReadOnly SettingsFolder As String = Path.Combine(Path.GetTempPath(), "MainWindowTests")
 
-  Private Shared Function OpenWindow() As MainWindow
+  Friend Shared Function OpenWindow() As MainWindow
     StandInLicence.Register()
     Catalogue.EnsureImported()
     Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", SettingsFolder)
@@ -29,7 +29,7 @@ Public Class MainWindowTests
   ''' A 30 x 10 m duo-pitched building in 5 bays on a site of Vb 22 m/s, entered as the property
   ''' view enters it, then calculated, and two purlin runs over all five bays added.
   ''' </summary>
-  Private Shared Function DesignedWindow() As MainWindow
+  Friend Shared Function DesignedWindow() As MainWindow
     Dim window As MainWindow = OpenWindow()
     window.NewProject()
     With window.CurrentProject
@@ -54,7 +54,7 @@ Public Class MainWindowTests
     Return window
   End Function
 
-  Private Shared Function Purlins(ByVal p As Project) As List(Of BayPurlin)
+  Friend Shared Function Purlins(ByVal p As Project) As List(Of BayPurlin)
     Purlins = New List(Of BayPurlin)
     For Each bay As Bay In p.BuildingDimensions.BuildingBays.AlongTheBuildingBays
       Purlins.AddRange(bay.BayPurlins.Cast(Of BayPurlin))
@@ -130,7 +130,7 @@ Public Class MainWindowTests
     End Using
   End Sub
 
-  Private Shared Function PlanView(ByVal window As MainWindow) As DesignView
+  Friend Shared Function PlanView(ByVal window As MainWindow) As DesignView
     Return CType(window.Controls.OfType(Of TabControl).Single().TabPages(1).Controls(0), DesignView)
   End Function
 

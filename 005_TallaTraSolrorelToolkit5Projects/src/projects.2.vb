@@ -140,6 +140,10 @@ End Class
 Public Class DriftOriginConverter : Inherits TypeConverter
 	Public Sub New()
 	End Sub
+	Public Overrides Function CanConvertFrom(ByVal context As ITypeDescriptorContext, ByVal sourceType As Type) As Boolean
+		If sourceType Is GetType(String) Then Return True
+		Return MyBase.CanConvertFrom(context, sourceType)
+	End Function
 
 	Public Overrides Function ConvertFrom(ByVal context As ITypeDescriptorContext, ByVal culture As Globalization.CultureInfo, ByVal value As Object) As Object
 		If TypeOf value Is String Then
