@@ -26,6 +26,7 @@ Public Class MainWindow
   Private WithEvents _frames As DesignView
   Private _planHeight As Double
   Private _planLeft As Double
+  Private _shown As Object
 
   Public Sub New()
     MyBase.New()
@@ -38,6 +39,10 @@ Public Class MainWindow
     _projects = New Projects.Projects
     _projects.Load(_projectsPath)
     FillRecent()
+    _transfersPath = Path.Combine(settingsFolder, "PortalTransfers.xml")
+    _transfers = New Links.Fastrak.PortalTransfers
+    _transfers.Load(_transfersPath, TransferSchema)
+    FillTransfers()
     AddHandler Project.StatusUpdate, AddressOf ProjectStatusUpdate
     AddHandler Project.LoadStatusUpdate, AddressOf FileStatusUpdate
     AddHandler Project.SaveStatusUpdate, AddressOf FileStatusUpdate
@@ -61,6 +66,13 @@ Public Class MainWindow
     _recent = New ContextMenu
     tbr.Buttons(4).Style = ToolBarButtonStyle.DropDownButton
     tbr.Buttons(4).DropDownMenu = _recent
+    _recentTransfers = New ContextMenu
+    For Each button As ToolBarButton In tbr.Buttons
+      If button.Text = "Import Transfer" Then
+        button.Style = ToolBarButtonStyle.DropDownButton
+        button.DropDownMenu = _recentTransfers
+      End If
+    Next
     AddReportButtons()
   End Sub
 
@@ -149,7 +161,8 @@ Public Class MainWindow
   ''' <summary>
   ''' The calculation chain in the order the code needs: the building's frames, bays and supports,
   ''' dynamic pressures, external then internal pressure coefficients, the overall applied wind
-  ''' loads and the purlins (alwaysSelect re-selects every purlin's section).
+  ''' loads and the purlins, each with the project's general loads as a loaded project gives them
+  ''' (alwaysSelect re-selects every purlin's section).
   ''' </summary>
   Public Sub Calculate(ByVal alwaysSelect As Boolean)
     If _calculating Then Return
@@ -169,6 +182,17 @@ Public Class MainWindow
       _project.ExternalPressureCoefficients.Calculate()
       _project.InternalPressureCoefficients.Calculate()
       _project.OverallAppliedWindLoads.Calculate()
+      For Each frame As BuildingDimensionsFrame In _project.BuildingDimensions.BuildingDimensionsFrames
+        For Each bays As Bays In New Bays() {frame.BuildingBays.AlongTheBuildingBays, frame.BuildingBays.AcrossTheBuildingBays}
+          For Each bay As Bay In bays
+            For Each purlin As BayPurlin In bay.BayPurlins
+              purlin.UnfactoredDeadLoad_kNm2 = _project.GeneralLoads.UnfactoredDeadLoad_kNm2
+              purlin.UnfactoredServiceLoad_kNm2 = _project.GeneralLoads.UnfactoredServiceLoad_kNm2
+              purlin.UnfactoredSuperimposedLoad_kNm2 = _project.GeneralLoads.UnfactoredSuperimposedLoad_kNm2
+            Next
+          Next
+        Next
+      Next
       _project.UpdateBayPurlins(alwaysSelect)
       _project.IsDesignDirty = False
     Finally
@@ -368,6 +392,9 @@ Public Class MainWindow
 #Region " Portal transfer "
 
   Private _transfer As Links.Fastrak.PortalTransfer
+  Private _transfers As Links.Fastrak.PortalTransfers
+  Private _transfersPath As String
+  Private _recentTransfers As ContextMenu
   Private Shared ReadOnly TransferSchema As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "PortalTransfer.xsd")
 
   Private Sub TransferButtonClick(ByVal sender As Object, ByVal e As ToolBarButtonClickEventArgs) Handles tbr.ButtonClick
@@ -408,13 +435,29 @@ Public Class MainWindow
     _transfer = transfer
     ShowProject(imported)
     If message <> "" Then ReportError(New Exception(message))
-    Dim transfers As New Links.Fastrak.PortalTransfers
-    Dim transfersPath As String = Path.Combine(Path.GetDirectoryName(_projectsPath), "PortalTransfers.xml")
-    transfers.Load(transfersPath, TransferSchema)
     Dim header As New ProjectHeader
     transfer.CopyToProjectHeader(header)
-    transfers.Add(header)
-    transfers.Save(transfersPath)
+    _transfers.Add(header)
+    _transfers.Save(_transfersPath)
+    FillTransfers()
+  End Sub
+
+  ''' <summary>
+  ''' The recent transfers in the Import Transfer drop-down, as the recent projects in Recent's.
+  ''' </summary>
+  Private Sub FillTransfers()
+    _recentTransfers.MenuItems.Clear()
+    For index As Integer = 0 To _transfers.Count - 1
+      _recentTransfers.MenuItems.Add(_transfers.PortalTransferPath(index), AddressOf RecentTransferClick)
+    Next
+  End Sub
+
+  Private Sub RecentTransferClick(ByVal sender As Object, ByVal e As EventArgs)
+    Try
+      ImportTransfer(CType(sender, MenuItem).Text)
+    Catch ex As Exception
+      ReportError(ex)
+    End Try
   End Sub
 
   ''' <summary>
@@ -509,6 +552,7 @@ Public Class MainWindow
 #Region " Tree and views "
 
   Private Sub ShowProject(ByVal openProject As Project)
+    If Not openProject Is _project Then pnl.Controls.Clear()
     _project = openProject
     _site = _project.Site
     Me.Text = "Solrorel Toolkit 5 - " & If(_project.ProjectPath = "", "New Project", _project.ProjectPath)
@@ -523,11 +567,13 @@ Public Class MainWindow
 
   ''' <summary>
   ''' Rebuilds the tree from the open project and the catalogue, keeping the selected node's path
-  ''' selected without showing it again.
+  ''' selected; a panel that showed the node's item shows the re-selected node's item, where that
+  ''' is another object.
   ''' </summary>
   Private Sub RefreshTree()
     Dim selectedPath As String = ""
     If Not tvw.SelectedNode Is Nothing Then selectedPath = tvw.SelectedNode.FullPath
+    Dim follows As Boolean = selectedPath <> "" AndAlso tvw.SelectedNode.Tag Is _shown
     RemoveHandler tvw.AfterSelect, AddressOf tvw_AfterSelect
     tvw.BeginUpdate()
     tvw.Nodes.Clear()
@@ -609,6 +655,8 @@ Public Class MainWindow
         End If
       Next
     Next
+    Dim reselected As Object = If(tvw.SelectedNode Is Nothing, Nothing, tvw.SelectedNode.Tag)
+    If follows AndAlso Not reselected Is _shown Then ShowItem(reselected)
     AddHandler tvw.AfterSelect, AddressOf tvw_AfterSelect
   End Sub
 
@@ -629,6 +677,7 @@ Public Class MainWindow
   ''' A bound list is shown in a grid, anything else in a property view; edits mark the design dirty.
   ''' </summary>
   Private Sub ShowItem(ByVal item As Object)
+    _shown = item
     If TypeOf item Is DynamicPressureWindDirections Then item = CType(item, DynamicPressureWindDirections).DataView()
     If TypeOf item Is BayPurlin Then item = New BayPurlinUIAdaptor(CType(item, BayPurlin))
     If TypeOf item Is ITypedList Then

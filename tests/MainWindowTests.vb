@@ -16,7 +16,7 @@ Public Class MainWindowTests
 
   Private Shared ReadOnly SettingsFolder As String = Path.Combine(Path.GetTempPath(), "MainWindowTests")
 
-  Private Shared Function OpenWindow() As MainWindow
+  Friend Shared Function OpenWindow() As MainWindow
     StandInLicence.Register()
     Catalogue.EnsureImported()
     Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", SettingsFolder)
@@ -29,7 +29,7 @@ Public Class MainWindowTests
   ''' A 30 x 10 m duo-pitched building in 5 bays on a site of Vb 22 m/s, entered as the property
   ''' view enters it, then calculated, and two purlin runs over all five bays added.
   ''' </summary>
-  Private Shared Function DesignedWindow() As MainWindow
+  Friend Shared Function DesignedWindow() As MainWindow
     Dim window As MainWindow = OpenWindow()
     window.NewProject()
     With window.CurrentProject
@@ -54,7 +54,7 @@ Public Class MainWindowTests
     Return window
   End Function
 
-  Private Shared Function Purlins(ByVal p As Project) As List(Of BayPurlin)
+  Friend Shared Function Purlins(ByVal p As Project) As List(Of BayPurlin)
     Purlins = New List(Of BayPurlin)
     For Each bay As Bay In p.BuildingDimensions.BuildingBays.AlongTheBuildingBays
       Purlins.AddRange(bay.BayPurlins.Cast(Of BayPurlin))
@@ -246,7 +246,7 @@ Public Class MainWindowTests
   ''' three purlins a side in each bay from the rafter on one grid line to the next (right-hand ones
   ''' run back to it). Member ids are numbers, as the export's next free id needs.
   ''' </summary>
-  Private Shared Function TransferFile() As String
+  Friend Shared Function TransferFile() As String
     Dim rise As Double = 5000 * Math.Tan(10 * Math.PI / 180)
     Dim id As Func(Of Integer, Integer, Integer, Integer) = Function(kind, grid, side) kind + 2 * grid + side \ 10000
     Dim transfer As Xml.Linq.XElement =
@@ -290,7 +290,7 @@ Public Class MainWindowTests
   End Function
 
   ''' <summary>The transfer imported, the purlin settings dialog accepted as offered or closed.</summary>
-  Private Shared Function ImportedWindow(ByVal file As String, ByVal accept As Boolean) As MainWindow
+  Friend Shared Function ImportedWindow(ByVal file As String, ByVal accept As Boolean) As MainWindow
     Dim window As MainWindow = OpenWindow()
     Using answer As New Timer With {.Interval = 50, .Enabled = True}
       AddHandler answer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList().ForEach(Sub(f) If accept Then f.AcceptButton.PerformClick() Else f.Close())
