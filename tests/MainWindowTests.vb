@@ -246,7 +246,7 @@ Public Class MainWindowTests
   ''' three purlins a side in each bay from the rafter on one grid line to the next (right-hand ones
   ''' run back to it). Member ids are numbers, as the export's next free id needs.
   ''' </summary>
-  Private Shared Function TransferFile() As String
+  Friend Shared Function TransferFile() As String
     Dim rise As Double = 5000 * Math.Tan(10 * Math.PI / 180)
     Dim id As Func(Of Integer, Integer, Integer, Integer) = Function(kind, grid, side) kind + 2 * grid + side \ 10000
     Dim transfer As Xml.Linq.XElement =
@@ -290,7 +290,7 @@ Public Class MainWindowTests
   End Function
 
   ''' <summary>The transfer imported, the purlin settings dialog accepted as offered or closed.</summary>
-  Private Shared Function ImportedWindow(ByVal file As String, ByVal accept As Boolean) As MainWindow
+  Friend Shared Function ImportedWindow(ByVal file As String, ByVal accept As Boolean) As MainWindow
     Dim window As MainWindow = OpenWindow()
     Using answer As New Timer With {.Interval = 50, .Enabled = True}
       AddHandler answer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList().ForEach(Sub(f) If accept Then f.AcceptButton.PerformClick() Else f.Close())
