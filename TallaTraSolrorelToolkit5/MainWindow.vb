@@ -703,7 +703,8 @@ Public Class MainWindow
 
   ''' <summary>
   ''' The open project drawn afresh, the plan's selection kept: the roof plan with its bays, the
-  ''' snow drifts and the purlins in the plan, the frames in elevation. Model points reach the plan
+  ''' snow drifts and the purlins in the plan; the frames in elevation, each with its first bay's
+  ''' columns and rafters and its purlin runs in section. Model points reach the plan
   ''' through the plan transform, with the outer corner of faces 3 and 4 on the bay graphic's lower
   ''' left plan corner, which it draws one scaling factor (the longer face over 50) below the top.
   ''' </summary>
@@ -714,6 +715,7 @@ Public Class MainWindow
     Next
     _plan.SelectedObjects.Clear()
     _plan.DeleteAllObjects(False)
+    _frames.SelectedObjects.Clear()
     _frames.DeleteAllObjects(False)
     With _project.BuildingDimensions
       Dim along As New Generic.List(Of Single)
@@ -734,8 +736,15 @@ Public Class MainWindow
         AddGraphic(_plan, New SnowDriftPlanGraphic(New TallaTra.Drawing.Point3DR, snowCase.Drift1_PlanPolygon.ToPolygon2DF_OnScreenPlan(_planHeight, _planLeft, 0), 1), snowCase, False)
         If snowCase.Drift2Applicable Then AddGraphic(_plan, New SnowDriftPlanGraphic(New TallaTra.Drawing.Point3DR, snowCase.Drift2_PlanPolygon.ToPolygon2DF_OnScreenPlan(_planHeight, _planLeft, 0), 2), snowCase, False)
       Next
+      AddGraphic(_frames, New NumberOfFramesGraphic(.WallHeight_mm, .LengthOfFaces1And3_mm, .LengthOfFaces2And4_mm / .NumberOfFrames, .NumberOfFrames, .RoofType, .RoofPitch_degrees, _
+        .Face1RoofPitch_degrees, .Face3RoofPitch_degrees, .ApexHeight_mm, .ApexHeight_mm), _project.BuildingDimensions, False)
+      Bound(_frames, New Rectangle(0, 0, .LengthOfFaces2And4_mm + 30, .ApexHeight_mm + 20))
       For Each frame As BuildingDimensionsFrame In .BuildingDimensionsFrames
         For Each bay As Bay In frame.BuildingBays.AlongTheBuildingBays
+          ' Seen along the building, the later bays' columns and rafters stand behind the first bay's.
+          For Each support As BaySupport In bay.BaySupports
+            If bay.Index = 0 AndAlso (support.ExcludeFrom And BaySupport.ExcludeFromTypes.AlongView) = 0 AndAlso support.SupportType <= BaySupport.SupportTypes.Rafter Then AddGraphic(_frames, Member(support), _project.BuildingDimensions, False)
+          Next
           For Each purlin As BayPurlin In bay.BayPurlins
             Dim drawn As New PurlinPlanGraphic(purlin.StartCoordinates_mm.ToPoint3DR_OnScreenPlan(_planHeight, _planLeft, 0), purlin.EndCoordinates_mm.ToPoint3DR_OnScreenPlan(_planHeight, _planLeft, 0))
             drawn.SetSectionStatusDetails(purlin.SectionFailed, purlin.CoverZoneOnPlanToPolygon2DF.ToPolygon2DF_OnScreenPlan(_planHeight, _planLeft, 0))
@@ -743,12 +752,10 @@ Public Class MainWindow
             drawn.SectionName = purlin.SelectedSectionName
             drawn.ViewPurlinCoverZone = True
             AddGraphic(_plan, drawn, purlin, True)
+            If purlin Is purlin.StartPurlin Then AddGraphic(_frames, PurlinSection(purlin), purlin, False)
           Next
         Next
       Next
-      AddGraphic(_frames, New NumberOfFramesGraphic(.WallHeight_mm, .LengthOfFaces1And3_mm, .LengthOfFaces2And4_mm / .NumberOfFrames, .NumberOfFrames, .RoofType, .RoofPitch_degrees, _
-        .Face1RoofPitch_degrees, .Face3RoofPitch_degrees, .ApexHeight_mm, .ApexHeight_mm), _project.BuildingDimensions, False)
-      Bound(_frames, New Rectangle(0, 0, .LengthOfFaces2And4_mm + 30, .ApexHeight_mm + 20))
     End With
     For Each tag As Object In selected
       Dim drawn As GraphicObject = _plan.FindVisibleObjectWithTag(tag)
@@ -758,6 +765,45 @@ Public Class MainWindow
       End If
     Next
   End Sub
+
+  ''' <summary>
+  ''' A model point in the Frames view, which shows the building's width across and its height up
+  ''' (the along view): the outer face 3 at the frames outline's left, the ground at the apex height.
+  ''' </summary>
+  Private Function FramesPoint(ByVal point As TallaTra.Drawing.Point3DR) As TallaTra.Drawing.Point3DR
+    With _project.BuildingDimensions
+      Return point.ToPoint3DR_OnScreenAlong(.ApexHeight_mm, .OffsetFromFace3_mm, 0)
+    End With
+  End Function
+
+  ''' <summary>
+  ''' A frame's rafter, or column seen along its web (its orientation 0 or 180 in the along view), in
+  ''' the Frames view with the building's section for it.
+  ''' </summary>
+  Private Function Member(ByVal support As BaySupport) As GraphicObject
+    Dim start As TallaTra.Drawing.Point3DR = FramesPoint(support.StartCoordinates_mm)
+    Dim [end] As TallaTra.Drawing.Point3DR = FramesPoint(support.EndCoordinates_mm)
+    Dim section As UniversalSection
+    With _project.BuildingDimensions
+      section = If(support.SupportType = BaySupport.SupportTypes.Rafter, .RoofRafterSection, If(support.SectionName = .OuterWallColumnSectionName, .OuterWallColumnSection, .InnerWallColumnSection))
+    End With
+    With section
+      If support.SupportType = BaySupport.SupportTypes.Rafter Then Return New UniversalBeamAcrossGraphic(start, [end], .SectionDepth_mm, .FlangeWidth_mm, .FlangeThickness_mm, .WebThickness_mm, .RootRadius_mm, 0, 0, 0, 0)
+      Return New UniversalColumnAlongGraphic(start, [end], .SectionDepth_mm, .FlangeWidth_mm, .FlangeThickness_mm, .WebThickness_mm, .RootRadius_mm, support.Orientation_Degrees)
+    End With
+  End Function
+
+  ''' <summary>
+  ''' A purlin run's section in the Frames view, on the rafter at its place and slope, red where its
+  ''' section failed, with its distance from the eaves (on the slope) as the dimension.
+  ''' </summary>
+  Private Function PurlinSection(ByVal purlin As BayPurlin) As PurlinElevationGraphic
+    With purlin.SelectedSection
+      Return New PurlinElevationGraphic(FramesPoint(purlin.StartCoordinates_mm), FramesPoint(purlin.EndCoordinates_mm), .SectionDepth_mm, .FlangeWidth_mm, .MiddleWebHeight_mm, _
+        .OverallGaugeThickness_mm, .LipWidth_mm, .LipHeight_mm, .WebArcRadiusOuter_mm, .WebArcRadiusInner_mm, .FlangeArcRadiusOuter_mm, .FlangeArcRadiusInner_mm, .WebIndent_mm, _
+        .OuterWebHeight_mm, purlin.BackOfWebOnLeft, True, True, Format(purlin.DistanceFromEavesOnSlope_mm, "0"), purlin.SectionFailed, purlin.AlongElevationRotation_degrees)
+    End With
+  End Function
 
   ''' <summary>
   ''' A drawing of other bounds is fitted to its view; a redraw at the same bounds keeps the zoom.

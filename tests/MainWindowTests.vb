@@ -29,7 +29,7 @@ Public Class MainWindowTests
   ''' A 30 x 10 m duo-pitched building in 5 bays on a site of Vb 22 m/s, entered as the property
   ''' view enters it, then calculated, and two purlin runs over all five bays added.
   ''' </summary>
-  Private Shared Function DesignedWindow() As MainWindow
+  Friend Shared Function DesignedWindow() As MainWindow
     Dim window As MainWindow = OpenWindow()
     window.NewProject()
     With window.CurrentProject
@@ -143,7 +143,7 @@ Public Class MainWindowTests
     surface.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, New Type() {e.GetType()}, Nothing).Invoke(surface, New Object() {e})
   End Sub
 
-  Private Shared Sub Mouse(ByVal plan As DesignView, ByVal method As String, ByVal at As Point)
+  Friend Shared Sub Mouse(ByVal plan As DesignView, ByVal method As String, ByVal at As Point)
     Raise(plan, method, New MouseEventArgs(MouseButtons.Left, 1, CInt(at.X * plan.Zoom), CInt(at.Y * plan.Zoom), 0))
   End Sub
 
