@@ -143,7 +143,7 @@ Public Class MainWindowTests
     surface.GetType().GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic, Nothing, New Type() {e.GetType()}, Nothing).Invoke(surface, New Object() {e})
   End Sub
 
-  Private Shared Sub Mouse(ByVal plan As DesignView, ByVal method As String, ByVal at As Point)
+  Friend Shared Sub Mouse(ByVal plan As DesignView, ByVal method As String, ByVal at As Point)
     Raise(plan, method, New MouseEventArgs(MouseButtons.Left, 1, CInt(at.X * plan.Zoom), CInt(at.Y * plan.Zoom), 0))
   End Sub
 
