@@ -280,10 +280,12 @@ Public Class MainWindow
 
   ''' <summary>
   ''' Printing, preview and page setup of the open project's report; the report keeps the page
-  ''' settings from one command to the next.
+  ''' settings from one command to the next, but each command starts from the standard print
+  ''' controller, since Mono's print and preview dialogs leave theirs on the report.
   ''' </summary>
   Private Function NewReportOutput() As TallaTra.Reporting.ReportOutput
     _report.Project = _project
+    _report.PrintController = New Printing.StandardPrintController
     Return New TallaTra.Reporting.ReportOutput With {.Report = _report}
   End Function
 

@@ -152,7 +152,8 @@ Public Class ProjectReport
         Next
         If y + height > e.MarginBounds.Bottom AndAlso y > e.MarginBounds.Top Then Exit Do
         For column As Integer = 0 To cells.Length - 1
-          e.Graphics.DrawString(cells(column), font, Brushes.Black, New RectangleF(e.MarginBounds.Left + column * width, y, width, height))
+          e.Graphics.DrawString(cells(column), font, Brushes.Black, New RectangleF(e.MarginBounds.Left + column * width, y, width, height), _
+            New StringFormat(StringFormatFlags.NoClip))
         Next
         y += height
         _line += 1
