@@ -141,18 +141,23 @@ Public Class ProjectReport
   ''' </summary>
   Protected Overrides Sub OnPrintPage(ByVal e As PrintPageEventArgs)
     MyBase.OnPrintPage(e)
-    Dim y As Single = e.MarginBounds.Top
+    ' A printer's page is drawn in points, the margins turned from hundredths of an inch, since
+    ' Mono's printer graphics place text in points whatever the page unit; a preview keeps its own.
+    Dim scale As Single = If(PrintController.IsPreview, 1, 0.72F)
+    If Not PrintController.IsPreview Then e.Graphics.PageUnit = GraphicsUnit.Point
+    Dim bounds As New RectangleF(e.MarginBounds.X * scale, e.MarginBounds.Y * scale, e.MarginBounds.Width * scale, e.MarginBounds.Height * scale)
+    Dim y As Single = bounds.Top
     Using font As New Font(FontFamily.GenericSansSerif, 7)
       Do While _line < _lines.Count
         Dim cells As String() = _lines(_line)
-        Dim width As Single = CSng(e.MarginBounds.Width / cells.Length)
+        Dim width As Single = bounds.Width / cells.Length
         Dim height As Single = 0
         For Each cell As String In cells
           height = Math.Max(height, e.Graphics.MeasureString(cell, font, CInt(width)).Height)
         Next
-        If y + height > e.MarginBounds.Bottom AndAlso y > e.MarginBounds.Top Then Exit Do
+        If y + height > bounds.Bottom AndAlso y > bounds.Top Then Exit Do
         For column As Integer = 0 To cells.Length - 1
-          e.Graphics.DrawString(cells(column), font, Brushes.Black, New RectangleF(e.MarginBounds.Left + column * width, y, width, height), _
+          e.Graphics.DrawString(cells(column), font, Brushes.Black, New RectangleF(bounds.Left + column * width, y, width, height), _
             New StringFormat(StringFormatFlags.NoClip))
         Next
         y += height
