@@ -184,17 +184,7 @@ Public Class MainWindow
       _project.ExternalPressureCoefficients.Calculate()
       _project.InternalPressureCoefficients.Calculate()
       _project.OverallAppliedWindLoads.Calculate()
-      For Each frame As BuildingDimensionsFrame In _project.BuildingDimensions.BuildingDimensionsFrames
-        For Each bays As Bays In New Bays() {frame.BuildingBays.AlongTheBuildingBays, frame.BuildingBays.AcrossTheBuildingBays}
-          For Each bay As Bay In bays
-            For Each purlin As BayPurlin In bay.BayPurlins
-              purlin.UnfactoredDeadLoad_kNm2 = _project.GeneralLoads.UnfactoredDeadLoad_kNm2
-              purlin.UnfactoredServiceLoad_kNm2 = _project.GeneralLoads.UnfactoredServiceLoad_kNm2
-              purlin.UnfactoredSuperimposedLoad_kNm2 = _project.GeneralLoads.UnfactoredSuperimposedLoad_kNm2
-            Next
-          Next
-        Next
-      Next
+      _project.CopyGeneralLoadsToPurlins()
       _project.UpdateBayPurlins(alwaysSelect)
       _project.IsDesignDirty = False
     Finally

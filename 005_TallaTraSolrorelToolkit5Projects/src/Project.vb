@@ -390,6 +390,24 @@ Public NotInheritable Class Project
   End Sub
 
   ''' <summary>
+  ''' Gives each purlin, in bays along and across the building, its own copy of the project's
+  ''' general loads.
+  ''' </summary>
+  Public Sub CopyGeneralLoadsToPurlins()
+    For Each frame As BuildingDimensionsFrame In BuildingDimensions.BuildingDimensionsFrames
+      For Each bays As Bays In New Bays() {frame.BuildingBays.AlongTheBuildingBays, frame.BuildingBays.AcrossTheBuildingBays}
+        For Each frameBay As Bay In bays
+          For Each purlin As BayPurlin In frameBay.BayPurlins
+            purlin.UnfactoredDeadLoad_kNm2 = GeneralLoads.UnfactoredDeadLoad_kNm2
+            purlin.UnfactoredServiceLoad_kNm2 = GeneralLoads.UnfactoredServiceLoad_kNm2
+            purlin.UnfactoredSuperimposedLoad_kNm2 = GeneralLoads.UnfactoredSuperimposedLoad_kNm2
+          Next
+        Next
+      Next
+    Next
+  End Sub
+
+  ''' <summary>
   ''' Returns Nothing, and raises no events, when the file does not exist. Otherwise progress is
   ''' reported as 0, 25, 50, 75 and 100.
   ''' </summary>
@@ -417,28 +435,22 @@ Public NotInheritable Class Project
       ' Parent-dependent values are refreshed from frame down to purlin once the whole tree has
       ' been read. Each purlin also gets its own copy of the project's general loads, for bays
       ' along and across the building alike. UpdateBayPurlins does not copy these loads again.
-      Dim projectLoads As GeneralLoads = _sharedInstance.GeneralLoads
       For Each frame As BuildingDimensionsFrame In _sharedInstance.BuildingDimensions.BuildingDimensionsFrames
         frame.UpdateParentDependentProperties()
         For Each frameBay As Bay In frame.BuildingBays.AlongTheBuildingBays
           frameBay.UpdateParentDependentProperties()
           For Each purlin As BayPurlin In frameBay.BayPurlins
             purlin.UpdateParentDependentProperties()
-            purlin.UnfactoredDeadLoad_kNm2 = projectLoads.UnfactoredDeadLoad_kNm2
-            purlin.UnfactoredServiceLoad_kNm2 = projectLoads.UnfactoredServiceLoad_kNm2
-            purlin.UnfactoredSuperimposedLoad_kNm2 = projectLoads.UnfactoredSuperimposedLoad_kNm2
           Next
         Next
         For Each frameBay As Bay In frame.BuildingBays.AcrossTheBuildingBays
           frameBay.UpdateParentDependentProperties()
           For Each purlin As BayPurlin In frameBay.BayPurlins
             purlin.UpdateParentDependentProperties()
-            purlin.UnfactoredDeadLoad_kNm2 = projectLoads.UnfactoredDeadLoad_kNm2
-            purlin.UnfactoredServiceLoad_kNm2 = projectLoads.UnfactoredServiceLoad_kNm2
-            purlin.UnfactoredSuperimposedLoad_kNm2 = projectLoads.UnfactoredSuperimposedLoad_kNm2
           Next
         Next
       Next
+      _sharedInstance.CopyGeneralLoadsToPurlins()
       RaiseEvent LoadStatusUpdate("Loading project", 75)
 
       fs.Close()
