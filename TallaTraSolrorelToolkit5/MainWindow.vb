@@ -142,6 +142,7 @@ Public Class MainWindow
     End With
     newProject.LoadFactors.SetDefaults()
     newProject.LoadCombinations.SetDefaults()
+    _transfer = Nothing
     ShowProject(newProject)
   End Sub
 
@@ -149,6 +150,7 @@ Public Class MainWindow
     If projectPath = "" Then Return
     ' Snow load cases read the shared project while a file is read, so one must exist first.
     If Project.SharedInstance Is Nothing Then Project.SharedInstance = New Project
+    _transfer = Nothing
     ShowProject(Project.Load(projectPath))
     AddRecent()
   End Sub

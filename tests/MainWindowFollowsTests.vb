@@ -66,4 +66,19 @@ Public Class MainWindowFollowsTests
     End Try
   End Sub
 
+  <Fact>
+  Public Sub AfterAnImportNewLeavesNoPortalTransferInTheTree()
+    Dim file As String = MainWindowTests.TransferFile()
+    Try
+      Using window As MainWindow = MainWindowTests.ImportedWindow(file, True)
+        Dim tree As TreeView = window.Controls.OfType(Of TreeView).Single()
+        Assert.Contains("Portal Transfer", tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+        window.NewProject()
+        Assert.DoesNotContain("Portal Transfer", tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
+      End Using
+    Finally
+      IO.File.Delete(file)
+    End Try
+  End Sub
+
 End Class
