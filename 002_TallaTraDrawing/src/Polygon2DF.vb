@@ -63,8 +63,8 @@ Public Structure Polygon2DF
         Dim intersection_count As Integer = 0
         Dim overlap_intersect As Polygon2DF = Nothing
         Dim VisiblesA, VisiblesB As Integer
-        ' VB sizes arrays by upper bound, so this holds 2*(nA+nB)+1 points.
-        Dim intersections(pointCount_total * 2) As PointF
+        ' VB sizes arrays by upper bound. This holds every vertex plus one crossing per edge pair.
+        Dim intersections(pointCount_total + (pointCount_A + 1) * (pointCount_B + 1)) As PointF
         Dim new_pt As Boolean
 
         ' Has one slot more than edges. Indices 0 to pointCount_A-1 hold the edges, with the
@@ -169,6 +169,10 @@ Public Structure Polygon2DF
             Next
         Next
 
+        thickOutline.Dispose()
+        polygonPath_A.Dispose()
+        polygonPath_B.Dispose()
+
 
         'Sort the intersections based on theta
         If intersection_count > 2 Then
@@ -178,6 +182,7 @@ Public Structure Polygon2DF
             Dim intersectionPath As New GraphicsPath()
             intersectionPath.AddPolygon(intersections)
             Dim PolygonPathBounds As RectangleF = intersectionPath.GetBounds()
+            intersectionPath.Dispose()
             ' Uses the bounding-box centre, not the vertex average. Bounds X 10 and width 20 give
             ' centre x 20.
             sum.X = PolygonPathBounds.X + PolygonPathBounds.Width / 2
