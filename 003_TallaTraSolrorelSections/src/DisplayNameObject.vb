@@ -67,16 +67,15 @@ Public Class DisplayNameObject
 	End Function
 
 	Public Function GetProperties(ByVal attributes() As Attribute) As PropertyDescriptorCollection Implements ICustomTypeDescriptor.GetProperties
-		If displayNameProperties Is Nothing Then
-			Dim originalProperties As PropertyDescriptorCollection
-			originalProperties = TypeDescriptor.GetProperties(Me, attributes, True)
-			displayNameProperties = New PropertyDescriptorCollection(Nothing)
-			For Each pd As PropertyDescriptor In originalProperties
-				' Create a shim.
-				displayNameProperties.Add(New DisplayNamePropertyDescriptor(pd))
-			Next
-		End If
-		Return displayNameProperties
+		Dim filteredProperties As PropertyDescriptorCollection
+		Dim originalProperties As PropertyDescriptorCollection
+		originalProperties = TypeDescriptor.GetProperties(Me, attributes, True)
+		filteredProperties = New PropertyDescriptorCollection(Nothing)
+		For Each pd As PropertyDescriptor In originalProperties
+			' Create a shim.
+			filteredProperties.Add(New DisplayNamePropertyDescriptor(pd))
+		Next
+		Return filteredProperties
 	End Function
 
 	''' <summary>
