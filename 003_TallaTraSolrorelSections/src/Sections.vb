@@ -887,7 +887,12 @@ Public NotInheritable Class Sections
         AddHandler .ValidationEventHandler, AddressOf ImportValidationHandler
 
       End With
-      schemaDoc.Load(xmlValidatingReader)
+      Try
+        schemaDoc.Load(xmlValidatingReader)
+      Finally
+        xmlValidatingReader.Close()
+        xmlSchema.Close()
+      End Try
 
     Else
 
@@ -960,7 +965,12 @@ Public NotInheritable Class Sections
         AddHandler .ValidationEventHandler, AddressOf ImportValidationHandler
 
       End With
-      schemaDoc.Load(xmlValidatingReader)
+      Try
+        schemaDoc.Load(xmlValidatingReader)
+      Finally
+        xmlValidatingReader.Close()
+        xmlSchema.Close()
+      End Try
 
     Else
 
@@ -992,12 +1002,15 @@ Public NotInheritable Class Sections
   End Sub
   Public Shared Sub ImportValidationHandler(ByVal sender As Object, ByVal e As ValidationEventArgs)
 
-    ' Only a message is written to the console. Because a handler is attached,
-    ' XmlValidatingReader reports schema errors here instead of throwing, so the document still
-    ' loads and is imported when it fails validation.
+    ' A message is written to the console. Because a handler is attached,
+    ' XmlValidatingReader reports schema errors here instead of throwing, so an error is thrown
+    ' from here to stop the load; warnings are only written.
     Console.WriteLine("***Validation error")
     Console.WriteLine("Severity:{0}", e.Severity)
     Console.WriteLine("Message:{0}", e.Message)
+    If e.Severity = XmlSeverityType.Error Then
+      Throw New XmlSchemaException(e.Message, e.Exception)
+    End If
 
   End Sub
 
