@@ -51,7 +51,7 @@ Public Class DisplayNameObject
 
     Public Function GetProperties() As PropertyDescriptorCollection Implements ICustomTypeDescriptor.GetProperties
         Dim oProps As PropertyDescriptorCollection
-        ' The wrapped collection is built on the first call of either overload and reused for
+        ' The wrapped collection is built on the first call of this overload and reused for
         ' every later call on this instance.
         If displayNameProperties Is Nothing Then
             ' Passing True skips this object's own type descriptor. Without it the call would
@@ -67,14 +67,12 @@ Public Class DisplayNameObject
 
     Public Function GetProperties(ByVal attributes() As Attribute) As PropertyDescriptorCollection Implements ICustomTypeDescriptor.GetProperties
         Dim oProps As PropertyDescriptorCollection
-        If displayNameProperties Is Nothing Then
-            oProps = TypeDescriptor.GetProperties(Me, attributes, True)
-            displayNameProperties = New PropertyDescriptorCollection(Nothing)
-            For Each oProp As PropertyDescriptor In oProps
-                displayNameProperties.Add(New DisplayNamePropertyDescriptor(oProp))
-            Next
-        End If
-        Return displayNameProperties
+        Dim filteredProperties As New PropertyDescriptorCollection(Nothing)
+        oProps = TypeDescriptor.GetProperties(Me, attributes, True)
+        For Each oProp As PropertyDescriptor In oProps
+            filteredProperties.Add(New DisplayNamePropertyDescriptor(oProp))
+        Next
+        Return filteredProperties
     End Function
 
     ''' <summary>
