@@ -151,8 +151,7 @@ Public Class JackRafter
     End Property
 
     Public Function HitTest(ByVal point As PointF) As Boolean
-        Dim figurePath As New GraphicsPath()
-        Dim pathMatrix As New Matrix()
+        Using figurePath As New GraphicsPath(), pathMatrix As New Matrix()
 
         Dim p1mm As PointF = _startCoordinates_mm.ToPoint3DR.ToPointF()
         Dim p2mm As PointF = _endCoordinates_mm.ToPoint3DR.ToPointF()
@@ -180,6 +179,7 @@ Public Class JackRafter
 
             HitTest = .IsVisible(point)
         End With
+        End Using
     End Function
 
     Public ReadOnly Property RiseHeight_mm() As Double
