@@ -866,6 +866,7 @@ Public Class Purlin
                 purlinEndCoordinates_mm.X = endSupportCoordinates_mm.StartPoint.X - plandDistanceAlongSupportOnPlan_mm
             End If
         End If
+        distanceAlongSupport_ex_mm = purlinTemp
         If endSupportCoordinates_mm.StartPoint.Y > endSupportCoordinates_mm.EndPoint.Y Then
             purlinEndCoordinates_mm.Y = endSupportCoordinates_mm.StartPoint.Y - (distanceAlongSupport_ex_mm - purlinSheetingDimensionOffsetLength_mm)
         Else
