@@ -263,8 +263,7 @@ Public Class Rafter
 
     'Hit Test function
     Public Function HitTest(ByVal point As PointF) As Boolean
-        Dim path As New Drawing2D.GraphicsPath
-        Dim transform As New Drawing2D.Matrix
+        Using path As New Drawing2D.GraphicsPath, transform As New Drawing2D.Matrix
         ' The width of the hit box is the flange width of this section.
         Dim extent As Single = CType(Sections.Sections.SharedInstance.UniversalBeamSections(Me._sectionName), Sections.UniversalSection).FlangeWidth_mm
         ' Length is taken in plan only, so z plays no part in the hit test.
@@ -290,6 +289,7 @@ Public Class Rafter
 
 
         Return path.IsVisible(point)
+        End Using
     End Function
 
     'Calculation properties
