@@ -97,6 +97,7 @@ Public Class MemberPurlinList
 #Region " Friends "
 
 	Friend Overloads Sub [Import] (ByVal parent As PurlinList, ByVal sourceAttributes As XmlAttributeCollection, ByVal sourceNodes As XmlNodeList)
+		_parent = parent
 		For Each sourceAttribute As XmlAttribute In sourceAttributes
 			With sourceAttribute
 				Select Case .Name
