@@ -92,9 +92,12 @@ Public Class PortalTransfers
 
         'Open the file and read values from it.
         fstream = New FileStream(portalTransfersPath, FileMode.OpenOrCreate, FileAccess.Read, FileShare.Read)
-        xs = New XmlSerializer(GetType(PortalTransfers))
-        transfers = DirectCast(xs.Deserialize(fstream), PortalTransfers)
-        fstream.Close()
+        Try
+            xs = New XmlSerializer(GetType(PortalTransfers))
+            transfers = DirectCast(xs.Deserialize(fstream), PortalTransfers)
+        Finally
+            fstream.Close()
+        End Try
         ' Every loaded header goes through Add, so a path already in the list moves to the
         ' front instead of appearing twice.
         For Each header As ProjectHeader In transfers
@@ -108,9 +111,12 @@ Public Class PortalTransfers
         ' FileMode.Create truncates any existing file, so the whole list is rewritten on every
         ' save.
         fstream = New FileStream(portalTransfersPath, FileMode.Create, FileAccess.Write, FileShare.None)
-        xs = New XmlSerializer(GetType(PortalTransfers))
-        xs.Serialize(fstream, Me)
-        fstream.Close()
+        Try
+            xs = New XmlSerializer(GetType(PortalTransfers))
+            xs.Serialize(fstream, Me)
+        Finally
+            fstream.Close()
+        End Try
     End Sub
 End Class
 
