@@ -1193,8 +1193,6 @@ Public Class Bay
 					.ExcludeFrom = BaySupport.ExcludeFromTypes.FastrakTransfer Or BaySupport.ExcludeFromTypes.PlanView Or BaySupport.ExcludeFromTypes.AcrossView
 					.MemberID = ""
 				End If
-				.ExcludeFrom = BaySupport.ExcludeFromTypes.AcrossView
-				.MemberID = _baySupports.NextUniqueColumnID
 				.SectionName = westFaceColumnReference
 				.Orientation_Degrees = 270
 			End With
@@ -1272,13 +1270,13 @@ Public Class Bay
 				If testBay.BayOrigin_mm.X >= leftInterceptX_mm Then
 					jackStartIntercept = False
 
-					If leftInterceptY_mm > hipStartY_mm AndAlso leftInterceptY_mm < hipEndYc_mm Then
+					If leftInterceptY_mm + _parentFrame.Origin_mm.Y > hipStartY_mm AndAlso leftInterceptY_mm + _parentFrame.Origin_mm.Y < hipEndYc_mm Then
 						jackStartIntercept = True
 					ElseIf _bayNumber > 1 Then
 						' Takes the across bay at index _bayNumber - 2. The _bayNumber > 1
 						' guard keeps that index at 0 or above.
 						Dim previousBay As Bay = _parentBuildingBays.AcrossTheBuildingBays(_bayNumber - 2)
-						If leftInterceptY_mm > previousBay.BayOrigin_mm.Y AndAlso leftInterceptY_mm < previousBay.BayOrigin_mm.Y + previousBay.BaySize_mm Then
+						If leftInterceptY_mm + _parentFrame.Origin_mm.Y > previousBay.BayOrigin_mm.Y AndAlso leftInterceptY_mm + _parentFrame.Origin_mm.Y < previousBay.BayOrigin_mm.Y + previousBay.BaySize_mm Then
 							jackStartIntercept = True
 						End If
 					End If
@@ -1352,11 +1350,11 @@ Public Class Bay
 				If testBay.BayOrigin_mm.X + testBay.BaySize_mm <= rightInterceptX_mm Then
 					jackStartIntercept = False
 
-					If leftInterceptY_mm > hipStartY_mm AndAlso leftInterceptY_mm < hipEndYc_mm Then
+					If leftInterceptY_mm + _parentFrame.Origin_mm.Y > hipStartY_mm AndAlso leftInterceptY_mm + _parentFrame.Origin_mm.Y < hipEndYc_mm Then
 						jackStartIntercept = True
 					ElseIf _bayNumber > 1 Then
 						Dim previousBay As Bay = _parentBuildingBays.AcrossTheBuildingBays(_bayNumber - 2)
-						If leftInterceptY_mm > previousBay.BayOrigin_mm.Y AndAlso leftInterceptY_mm < previousBay.BayOrigin_mm.Y + previousBay.BaySize_mm Then
+						If leftInterceptY_mm + _parentFrame.Origin_mm.Y > previousBay.BayOrigin_mm.Y AndAlso leftInterceptY_mm + _parentFrame.Origin_mm.Y < previousBay.BayOrigin_mm.Y + previousBay.BaySize_mm Then
 							jackStartIntercept = True
 						End If
 					End If
@@ -1424,14 +1422,14 @@ Public Class Bay
 	End Function
 
 	''' <summary>
-	''' Plan X of the hip at depth y from the near eaves. It is tan(plan angle) * y up to the
+	''' Plan X of the hip at depth y from the near eaves. It is y / tan(plan angle) up to the
 	''' across distance, then measured from the far eaves. Example: width 12000, across distance
 	''' 6000, 45 degrees: y 2000 and y 10000 both give 2000.
 	''' </summary>
 	Public Function HipXIntersectFromY_mm(ByVal y As Double) As Double
 		Dim hipEndY_mm As Double = _parentFrame.HippedRoofSlopeDistanceAcrossOnPlan_mm
-		If y < hipEndY_mm Then Return Math.Tan(_parentFrame.HippedRoofPlanAngle_radians) * y
-		Return Math.Tan(_parentFrame.HippedRoofPlanAngle_radians) * (_parentFrame.Width_mm - y)
+		If y < hipEndY_mm Then Return y / Math.Tan(_parentFrame.HippedRoofPlanAngle_radians)
+		Return (_parentFrame.Width_mm - y) / Math.Tan(_parentFrame.HippedRoofPlanAngle_radians)
 	End Function
 
 	''' <summary>

@@ -26,9 +26,10 @@ Public Class BaySupports
 
     ''' <summary>
     ''' One more than the highest column member ID in this list, or "1" when there are no
-    ''' columns. Gaps are not refilled: IDs "1" and "4" give "5". Every column MemberID must
-    ''' convert to Integer or this throws. IDs below 1 never raise the result, and rafters are
-    ''' numbered separately.
+    ''' columns. Gaps are not refilled: IDs "1" and "4" give "5". Columns with an empty MemberID
+    ''' (copies left to the next frame) are skipped; every other column MemberID must convert to
+    ''' Integer or this throws. IDs below 1 never raise the result, and rafters are numbered
+    ''' separately.
     ''' </summary>
     Public ReadOnly Property NextUniqueColumnID() As String
         Get
@@ -37,7 +38,7 @@ Public Class BaySupports
             Dim baySupport As BaySupport
             For Each baySupport In Me
                 With baySupport
-                    If (.SupportType = BaySupport.SupportTypes.Column) Then
+                    If (.SupportType = BaySupport.SupportTypes.Column) AndAlso .MemberID <> "" Then
                         If (CType(.MemberID, Integer) > maxFrom) Then
                             maxFrom = CType(.MemberID, Integer)
                         End If
