@@ -1983,20 +1983,26 @@ Public Class BayPurlin
     End If
 
     Dim planDistance_mm As Double
-    ' Only the apex and eaves on-slope types give a plan distance. Any other type leaves it 0, so
-    ' _distanceFrom_mm becomes 0.
+    ' On-plan types are stored the same way as their on-slope counterparts, as a distance on
+    ' slope.
     Select Case _distanceFromType
-      Case DistanceFromTypes.ApexToEavesOnSlope
+      Case DistanceFromTypes.ApexToEavesOnSlope, DistanceFromTypes.ApexToEavesOnPlan
         If _bayPosition = BayPositions.LeftHand Then
           planDistance_mm = _leftHandApexY_mm - _startCoordinates_mm.Y
         Else
           planDistance_mm = _startCoordinates_mm.Y - _rightHandApexY_mm
         End If
-      Case DistanceFromTypes.EavesToApexOnSlope
+      Case DistanceFromTypes.EavesToApexOnSlope, DistanceFromTypes.EavesToApexOnPlan
         If _bayPosition = BayPositions.LeftHand Then
           planDistance_mm = _startCoordinates_mm.Y - _leftHandEavesY_mm
         Else
           planDistance_mm = _rightHandEavesY_mm - _startCoordinates_mm.Y
+        End If
+      Case DistanceFromTypes.SupportStartOnSlope, DistanceFromTypes.SupportStartOnPlan
+        If _bayPosition = BayPositions.LeftHand Then
+          planDistance_mm = _startCoordinates_mm.Y - _span1Bay.AlongLeftHandRafter.StartCoordinates_mm.Y
+        Else
+          planDistance_mm = _span1Bay.AlongRightHandRafter.StartCoordinates_mm.Y - _startCoordinates_mm.Y
         End If
     End Select
 
@@ -2121,13 +2127,13 @@ Public Class BayPurlin
 
     Dim planDistance_mm As Double
     Select Case _distanceFromType
-      Case DistanceFromTypes.ApexToEavesOnSlope
+      Case DistanceFromTypes.ApexToEavesOnSlope, DistanceFromTypes.ApexToEavesOnPlan
         If _bayPosition = BayPositions.LeftHand Then
           planDistance_mm = _leftHandApexX_mm - _startCoordinates_mm.X
         Else
           planDistance_mm = _startCoordinates_mm.X - _rightHandApexX_mm
         End If
-      Case DistanceFromTypes.EavesToApexOnSlope
+      Case DistanceFromTypes.EavesToApexOnSlope, DistanceFromTypes.EavesToApexOnPlan
         If _bayPosition = BayPositions.LeftHand Then
           planDistance_mm = _startCoordinates_mm.X - _leftHandEavesX_mm
         Else
@@ -2206,20 +2212,20 @@ Public Class BayPurlin
     If _isAlongTheBuildingBays Then
       Dim y_mm As Double
       Select Case distanceFromType
-        Case DistanceFromTypes.ApexToEavesOnSlope
-          If _bayPosition = BayPositions.LeftHand Then
+        Case DistanceFromTypes.ApexToEavesOnSlope, DistanceFromTypes.ApexToEavesOnPlan
+          If bayPosition = BayPositions.LeftHand Then
             y_mm = _leftHandApexY_mm - distance_bay_mm
           Else
             y_mm = distance_bay_mm + _rightHandApexY_mm
           End If
-        Case DistanceFromTypes.EavesToApexOnSlope
-          If _bayPosition = BayPositions.LeftHand Then
+        Case DistanceFromTypes.EavesToApexOnSlope, DistanceFromTypes.EavesToApexOnPlan
+          If bayPosition = BayPositions.LeftHand Then
             y_mm = distance_bay_mm + _leftHandEavesY_mm
           Else
             y_mm = _rightHandEavesY_mm - distance_bay_mm
           End If
-        Case DistanceFromTypes.SupportStartOnSlope
-          If _bayPosition = BayPositions.LeftHand Then
+        Case DistanceFromTypes.SupportStartOnSlope, DistanceFromTypes.SupportStartOnPlan
+          If bayPosition = BayPositions.LeftHand Then
             ' Support start distances are measured from the start of the bay's left or right
             ' rafter.
             y_mm = distance_bay_mm + _span1Bay.AlongLeftHandRafter.StartCoordinates_mm.Y
@@ -2231,14 +2237,14 @@ Public Class BayPurlin
     Else
       Dim x_mm As Double
       Select Case distanceFromType
-        Case DistanceFromTypes.ApexToEavesOnSlope
-          If _bayPosition = BayPositions.LeftHand Then
+        Case DistanceFromTypes.ApexToEavesOnSlope, DistanceFromTypes.ApexToEavesOnPlan
+          If bayPosition = BayPositions.LeftHand Then
             x_mm = _leftHandApexX_mm - distance_bay_mm
           Else
             x_mm = distance_bay_mm + _rightHandApexX_mm
           End If
-        Case DistanceFromTypes.EavesToApexOnSlope
-          If _bayPosition = BayPositions.LeftHand Then
+        Case DistanceFromTypes.EavesToApexOnSlope, DistanceFromTypes.EavesToApexOnPlan
+          If bayPosition = BayPositions.LeftHand Then
             x_mm = distance_bay_mm + _leftHandEavesX_mm
           Else
             x_mm = _rightHandEavesX_mm - distance_bay_mm
@@ -2329,19 +2335,19 @@ Public Class BayPurlin
     If _isAlongTheBuildingBays Then
       Dim y_mm As Double
       Select Case _distanceFromType
-        Case DistanceFromTypes.ApexToEavesOnSlope
+        Case DistanceFromTypes.ApexToEavesOnSlope, DistanceFromTypes.ApexToEavesOnPlan
           If _bayPosition = BayPositions.LeftHand Then
             y_mm = _leftHandApexY_mm - distance_bay_mm
           Else
             y_mm = distance_bay_mm + _rightHandApexY_mm
           End If
-        Case DistanceFromTypes.EavesToApexOnSlope
+        Case DistanceFromTypes.EavesToApexOnSlope, DistanceFromTypes.EavesToApexOnPlan
           If _bayPosition = BayPositions.LeftHand Then
             y_mm = distance_bay_mm + _leftHandEavesY_mm
           Else
             y_mm = _rightHandEavesY_mm - distance_bay_mm
           End If
-        Case DistanceFromTypes.SupportStartOnSlope
+        Case DistanceFromTypes.SupportStartOnSlope, DistanceFromTypes.SupportStartOnPlan
           If _bayPosition = BayPositions.LeftHand Then
             y_mm = distance_bay_mm + _span1Bay.AlongLeftHandRafter.StartCoordinates_mm.Y
           Else
@@ -2676,17 +2682,19 @@ Public Class BayPurlin
       restrictToDepth = otherSection.SectionDepth_mm
     Else
       ' For an external purlin, the run's purlin is looked for in the next bay, then in the bay
-      ' after, since a double span purlin covers two bays. Both look-ups index _parentBays
-      ' directly, so those bays must exist whatever the system type.
+      ' after, since a double span purlin covers two bays. Each look-up is made only when that
+      ' bay exists.
       Dim otherBayIndex As Integer = _startBayIndex
       otherBayIndex += 1
-      For Each testBayPurlin As BayPurlin In _parentBays.Item(otherBayIndex).BayPurlins
-        If testBayPurlin.StartBayIndex = _startBayIndex AndAlso testBayPurlin.StartPurlinID = _startPurlinID Then
-          otherBayPurlin = testBayPurlin
-          Exit For
-        End If
-      Next
-      If otherBayPurlin Is Nothing Then
+      If otherBayIndex < _parentBays.Count Then
+        For Each testBayPurlin As BayPurlin In _parentBays.Item(otherBayIndex).BayPurlins
+          If testBayPurlin.StartBayIndex = _startBayIndex AndAlso testBayPurlin.StartPurlinID = _startPurlinID Then
+            otherBayPurlin = testBayPurlin
+            Exit For
+          End If
+        Next
+      End If
+      If otherBayPurlin Is Nothing AndAlso otherBayIndex + 1 < _parentBays.Count Then
         otherBayIndex += 1
         For Each testBayPurlin As BayPurlin In _parentBays.Item(otherBayIndex).BayPurlins
           If testBayPurlin.StartBayIndex = _startBayIndex AndAlso testBayPurlin.StartPurlinID = _startPurlinID Then
@@ -2695,6 +2703,7 @@ Public Class BayPurlin
           End If
         Next
       End If
+      If otherBayPurlin Is Nothing Then otherBayPurlin = Me
     End If
 
     ' Stays True unless some candidate passes. Because SetSectionName runs for each candidate, the
@@ -2732,14 +2741,14 @@ Public Class BayPurlin
                   ' partner, so the partner is selected first. This call runs SelectSection, and
                   ' so UpdateAppliedLoads, on the partner, and expects the partner to have been
                   ' found above.
-                  otherBayPurlin.SelectSection()
+                  If otherBayPurlin IsNot Me Then otherBayPurlin.SelectSection()
                   UpdateSectionCapacityAndDeflection_DoubleSpanContinuousExternal(multibeamSection, otherBayPurlin.SelectedSection, longestspan_mm, longestspan_m, firstSpan_mm, span1_m, secondSpan_mm, span2_m, centres_mm, centres_m, windUpliftModificationFactorApplicable, considerSleeves, equalSpan)
                 End If
               Case SystemTypes.HeavyEndBaySingleSpanLengths
                 If useSectionOfOtherBay Then
                   UpdateSectionCapacityAndDeflection_SingleSpanContinuousInternal(otherSection, multibeamSection, longestspan_mm, longestspan_m, centres_mm, centres_m, windUpliftModificationFactorApplicable, considerSleeves)
                 Else
-                  otherBayPurlin.SelectSection()
+                  If otherBayPurlin IsNot Me Then otherBayPurlin.SelectSection()
                   UpdateSectionCapacityAndDeflection_SingleSpanContinuousExternal(multibeamSection, otherBayPurlin.SelectedSection, longestspan_mm, longestspan_m, centres_mm, centres_m, windUpliftModificationFactorApplicable, considerSleeves)
 
                 End If
@@ -2786,13 +2795,15 @@ Public Class BayPurlin
     Else
       Dim otherBayIndex As Integer = _startBayIndex
       otherBayIndex += 1
-      For Each testBayPurlin As BayPurlin In _parentBays.Item(otherBayIndex).BayPurlins
-        If testBayPurlin.StartBayIndex = _startBayIndex AndAlso testBayPurlin.StartPurlinID = _startPurlinID Then
-          otherBayPurlin = testBayPurlin
-          Exit For
-        End If
-      Next
-      If otherBayPurlin Is Nothing Then
+      If otherBayIndex < _parentBays.Count Then
+        For Each testBayPurlin As BayPurlin In _parentBays.Item(otherBayIndex).BayPurlins
+          If testBayPurlin.StartBayIndex = _startBayIndex AndAlso testBayPurlin.StartPurlinID = _startPurlinID Then
+            otherBayPurlin = testBayPurlin
+            Exit For
+          End If
+        Next
+      End If
+      If otherBayPurlin Is Nothing AndAlso otherBayIndex + 1 < _parentBays.Count Then
         otherBayIndex += 1
         For Each testBayPurlin As BayPurlin In _parentBays.Item(otherBayIndex).BayPurlins
           If testBayPurlin.StartBayIndex = _startBayIndex AndAlso testBayPurlin.StartPurlinID = _startPurlinID Then
@@ -2801,6 +2812,7 @@ Public Class BayPurlin
           End If
         Next
       End If
+      If otherBayPurlin Is Nothing Then otherBayPurlin = Me
     End If
 
     Dim multibeamSection As Solrorel.Sections.MultibeamSection = _selectedSection
@@ -2819,14 +2831,14 @@ Public Class BayPurlin
         Else
           ' For heavy-end external purlins the partner is reselected even in a plain recheck,
           ' which can change the partner's section.
-          otherBayPurlin.SelectSection()
+          If otherBayPurlin IsNot Me Then otherBayPurlin.SelectSection()
           UpdateSectionCapacityAndDeflection_DoubleSpanContinuousExternal(multibeamSection, otherBayPurlin.SelectedSection, longestspan_mm, longestspan_m, firstSpan_mm, span1_m, secondSpan_mm, span2_m, centres_mm, centres_m, windUpliftModificationFactorApplicable, considerSleeves, equalSpan)
         End If
       Case SystemTypes.HeavyEndBaySingleSpanLengths
         If useSectionOfOtherBay Then
           UpdateSectionCapacityAndDeflection_SingleSpanContinuousInternal(otherSection, multibeamSection, longestspan_mm, longestspan_m, centres_mm, centres_m, windUpliftModificationFactorApplicable, considerSleeves)
         Else
-          otherBayPurlin.SelectSection()
+          If otherBayPurlin IsNot Me Then otherBayPurlin.SelectSection()
           UpdateSectionCapacityAndDeflection_SingleSpanContinuousExternal(multibeamSection, otherBayPurlin.SelectedSection, longestspan_mm, longestspan_m, centres_mm, centres_m, windUpliftModificationFactorApplicable, considerSleeves)
 
         End If
