@@ -467,6 +467,14 @@ Public Class Bays
         RaiseEvent ListChanged(Me, New System.ComponentModel.ListChangedEventArgs(System.ComponentModel.ListChangedType.ItemAdded, index))
     End Sub
 
+    ''' <summary>
+    ''' ItemDeleted carries the removed bay's index so a bound grid can drop just that row.
+    ''' </summary>
+    Protected Overrides Sub OnRemoveComplete(ByVal index As Integer, ByVal value As Object)
+        MyBase.OnRemoveComplete(index, value)
+        RaiseEvent ListChanged(Me, New System.ComponentModel.ListChangedEventArgs(System.ComponentModel.ListChangedType.ItemDeleted, index))
+    End Sub
+
 #End Region
 
 
