@@ -431,17 +431,19 @@ Public Class BuildingDimensionsFrame
             End If
         End Get
         Set(ByVal value As String)
-            ' Only the handed section is looked up again. OuterWallColumnSection and
-            ' InnerWallColumnSection are refreshed only through their own name setters.
+            ' The outer or inner section is looked up again through its own name setter, and
+            ' both handed sections are refreshed from the names.
             If _leftHandOuterWall Then
                 If StrComp(value, _outerWallColumnSectionName) <> 0 Then
-                    _outerWallColumnSectionName = value
-                    _leftHandWallColumnSection = Sections.Sections.SharedInstance.UniversalSection(value)
+                    OuterWallColumnSectionName = value
+                    _leftHandWallColumnSection = GetLeftHandWallColumnSection()
+                    _rightHandWallColumnSection = GetRightHandWallColumnSection()
                 End If
             Else
                 If StrComp(value, _innerWallColumnSectionName) <> 0 Then
-                    _innerWallColumnSectionName = value
-                    _leftHandWallColumnSection = Sections.Sections.SharedInstance.UniversalSection(value)
+                    InnerWallColumnSectionName = value
+                    _leftHandWallColumnSection = GetLeftHandWallColumnSection()
+                    _rightHandWallColumnSection = GetRightHandWallColumnSection()
                 End If
             End If
         End Set
@@ -480,13 +482,15 @@ Public Class BuildingDimensionsFrame
         Set(ByVal value As String)
             If _rightHandOuterWall Then
                 If StrComp(value, _outerWallColumnSectionName) <> 0 Then
-                    _outerWallColumnSectionName = value
-                    _rightHandWallColumnSection = Sections.Sections.SharedInstance.UniversalSection(value)
+                    OuterWallColumnSectionName = value
+                    _leftHandWallColumnSection = GetLeftHandWallColumnSection()
+                    _rightHandWallColumnSection = GetRightHandWallColumnSection()
                 End If
             Else
                 If StrComp(value, _innerWallColumnSectionName) <> 0 Then
-                    _innerWallColumnSectionName = value
-                    _rightHandWallColumnSection = Sections.Sections.SharedInstance.UniversalSection(value)
+                    InnerWallColumnSectionName = value
+                    _leftHandWallColumnSection = GetLeftHandWallColumnSection()
+                    _rightHandWallColumnSection = GetRightHandWallColumnSection()
                 End If
             End If
         End Set
@@ -983,12 +987,12 @@ Public Class BuildingDimensionsFrame
                         ctApexHeight_mm = _apexHeight_mm
                         dblRoofHeightOfSlope_mm = ctApexHeight_mm - ctLeftWallHeight_mm
                         dblRoofPitch_rad = _roofPitch_degrees * (Math.PI / 180.0)
-                        ' There is no zero-pitch guard here. A pitch of 0 makes the run infinite,
-                        ' unlike Face1Length_mm, which falls back to half the width.
+                        ' A pitch of 0 falls back to half the width, as Face1Length_mm does.
                         ctRoofFaceLength_mm = CSng(dblRoofHeightOfSlope_mm / Math.Tan(dblRoofPitch_rad))
+                        If dblRoofPitch_rad = 0 Then ctRoofFaceLength_mm = _width_mm / 2
                         ctRightJuncYPos = ctLeftJuncYPos + ctRoofFaceLength_mm
                         ctRightWallHeight_mm = ctLeftWallHeight_mm
-                        ctRoofFaceLength_mm = CSng(dblRoofHeightOfSlope_mm / Math.Tan(dblRoofPitch_rad))
+                        If dblRoofPitch_rad <> 0 Then ctRoofFaceLength_mm = CSng(dblRoofHeightOfSlope_mm / Math.Tan(dblRoofPitch_rad))
                         ' The right apex point is a run of the slope in from the outer right edge.
                         ' For example, total width 21082 and run 5671 put it 15411 mm right of the
                         ' left junction.
@@ -1481,7 +1485,7 @@ Public Class BuildingDimensionsFrame
     ''' </summary>
     Public Function HipZIntersectFromX_mm(ByVal x As Double) As Double
         Dim safetyOffset_mm As Double 'The position within the roof plane of the safety line from the corner.
-        safetyOffset_mm = safetyOffset_mm
+        safetyOffset_mm = HippedRoofSlopeDistanceAlongOnPlan_mm
         If x < safetyOffset_mm Then Return Math.Tan(HippedRoofPitch_radians) * x
         ' This is measured from the far end, so both hip ends fall symmetrically.
         If x > _length_mm - safetyOffset_mm Then
