@@ -238,8 +238,8 @@ Public Class InternalPressureCoefficientFrame
 
             For Each tempFace As InternalPressureCoefficientFace In _internalPressureCoefficientFaces
                 With tempFace
-                    If Not Format(.InternalCoefficientFactor_Cpi_Pressure, "0.000") = "0.200" Or _
-                        Not Format(.InternalCoefficientFactor_Cpi_Suction, "0.000") = "0.000" Then
+                    If Not .InternalCoefficientFactor_Cpi_Pressure.ToString("0.000", System.Globalization.CultureInfo.InvariantCulture) = "0.200" Or _
+                        Not .InternalCoefficientFactor_Cpi_Suction.ToString("0.000", System.Globalization.CultureInfo.InvariantCulture) = "0.000" Then
                         returnSetting = False
                         Exit For
                     End If
@@ -286,8 +286,8 @@ Public Class InternalPressureCoefficientFrame
 
             For Each tempFace As InternalPressureCoefficientFace In _internalPressureCoefficientFaces
                 With tempFace
-                    If Not Format(.InternalCoefficientFactor_Cpi_Pressure, "0.000") = "0.000" Or _
-                        Not Format(.InternalCoefficientFactor_Cpi_Suction, "0.000") = "0.300" Then
+                    If Not .InternalCoefficientFactor_Cpi_Pressure.ToString("0.000", System.Globalization.CultureInfo.InvariantCulture) = "0.000" Or _
+                        Not .InternalCoefficientFactor_Cpi_Suction.ToString("0.000", System.Globalization.CultureInfo.InvariantCulture) = "0.300" Then
                         returnSetting = False
                         Exit For
                     End If
@@ -337,8 +337,8 @@ Public Class InternalPressureCoefficientFrame
             ' no-positive-pressure getters use.
             For Each tempFace As InternalPressureCoefficientFace In _internalPressureCoefficientFaces
                 With tempFace
-                    If Not Format(.InternalCoefficientFactor_Cpi_Pressure, "0.000") = "0.000" Or _
-                        Not Format(.InternalCoefficientFactor_Cpi_Suction, "0.000") = "0.300" Then
+                    If Not .InternalCoefficientFactor_Cpi_Pressure.ToString("0.000", System.Globalization.CultureInfo.InvariantCulture) = "0.000" Or _
+                        Not .InternalCoefficientFactor_Cpi_Suction.ToString("0.000", System.Globalization.CultureInfo.InvariantCulture) = "0.300" Then
                         returnSetting = False
                         Exit For
                     End If
@@ -387,8 +387,8 @@ Public Class InternalPressureCoefficientFrame
 
             For Each tempFace As InternalPressureCoefficientFace In _internalPressureCoefficientFaces
                 With tempFace
-                    If Not Format(.InternalCoefficientFactor_Cpi_Pressure, "0.000") = "0.200" Or _
-                        Not Format(.InternalCoefficientFactor_Cpi_Suction, "0.000") = "0.300" Then
+                    If Not .InternalCoefficientFactor_Cpi_Pressure.ToString("0.000", System.Globalization.CultureInfo.InvariantCulture) = "0.200" Or _
+                        Not .InternalCoefficientFactor_Cpi_Suction.ToString("0.000", System.Globalization.CultureInfo.InvariantCulture) = "0.300" Then
                         returnSetting = False
                         Exit For
                     End If
@@ -436,8 +436,8 @@ Public Class InternalPressureCoefficientFrame
 
             For Each tempFace As InternalPressureCoefficientFace In _internalPressureCoefficientFaces
                 With tempFace
-                    If Not Format(.InternalCoefficientFactor_Cpi_Pressure, "0.000") = "0.000" Or _
-                        Not Format(.InternalCoefficientFactor_Cpi_Suction, "0.000") = "0.300" Then
+                    If Not .InternalCoefficientFactor_Cpi_Pressure.ToString("0.000", System.Globalization.CultureInfo.InvariantCulture) = "0.000" Or _
+                        Not .InternalCoefficientFactor_Cpi_Suction.ToString("0.000", System.Globalization.CultureInfo.InvariantCulture) = "0.300" Then
                         returnSetting = False
                         Exit For
                     End If
