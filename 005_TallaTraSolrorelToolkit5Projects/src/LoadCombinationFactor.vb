@@ -123,11 +123,13 @@ Public Class LoadCombinationFactor
 	End Sub
 
 	Public Sub CancelEdit() Implements System.ComponentModel.IEditableObject.CancelEdit
-		_editing = False
-		_operator = _oldOperator
-		_loadFactorReference = _oldloadFactorReference
-		' Restoring the capacity writes to the combination and so affects every factor in it.
-		Me.AssociatedCapacity = _oldAssociatedCapacity
+		If _editing Then
+			_editing = False
+			_operator = _oldOperator
+			_loadFactorReference = _oldloadFactorReference
+			' Restoring the capacity writes to the combination and so affects every factor in it.
+			Me.AssociatedCapacity = _oldAssociatedCapacity
+		End If
 
 		If _isNew = True Then
 			' Cleared before raising so a second CancelEdit does not ask for removal again.
