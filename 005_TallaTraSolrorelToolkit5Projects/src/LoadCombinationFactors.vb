@@ -109,6 +109,7 @@ Public Class LoadCombinationFactors
         ' Notice that "Me" (the collection) is passed 
         ' in to the LoadCombinationFactor constructor. 
         List.Add(lc)
+        Return lc
     End Function
 
     Public ReadOnly Property AllowEdit() As Boolean Implements System.ComponentModel.IBindingList.AllowEdit
