@@ -186,6 +186,7 @@ Public Class LoadCombinations
         ' Notice that "Me" (the collection) is passed 
         ' in to the LoadCombination constructor. 
         List.Add(lc)
+        Return lc
     End Function
 
     Public ReadOnly Property AllowEdit() As Boolean Implements System.ComponentModel.IBindingList.AllowEdit
