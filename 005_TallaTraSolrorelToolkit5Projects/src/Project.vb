@@ -418,6 +418,7 @@ Public NotInheritable Class Project
       ' even if deserialization then fails.
       UpgradeProjectFile(projectPath)
       Dim fs As New System.IO.FileStream(projectPath, IO.FileMode.OpenOrCreate, IO.FileAccess.Read, IO.FileShare.Read)
+      Try
 
       RaiseEvent LoadStatusUpdate("Loading project", 25)
       Dim xmls As New Xml.Serialization.XmlSerializer(GetType(Project))
@@ -453,7 +454,9 @@ Public NotInheritable Class Project
       _sharedInstance.CopyGeneralLoadsToPurlins()
       RaiseEvent LoadStatusUpdate("Loading project", 75)
 
+      Finally
       fs.Close()
+      End Try
       ' ProjectPath is also written to the file; overwriting it makes it match the path the file
       ' was actually read from.
       _sharedInstance.ProjectPath = projectPath
@@ -473,6 +476,7 @@ Public NotInheritable Class Project
     ' FileMode.Create truncates an existing file, and FileShare.None keeps other readers out until
     ' the stream is closed.
     Dim fs As New System.IO.FileStream(projectPath, IO.FileMode.Create, IO.FileAccess.Write, IO.FileShare.None)
+    Try
 
     RaiseEvent SaveStatusUpdate("Saving project", 25)
     Dim xmls As New Xml.Serialization.XmlSerializer(GetType(Project))
@@ -486,7 +490,9 @@ Public NotInheritable Class Project
     xmls.Serialize(fs, Me)
 
     RaiseEvent SaveStatusUpdate("Saving project", 75)
+    Finally
     fs.Close()
+    End Try
 
     RaiseEvent SaveStatusUpdate("Project save complete", 100)
   End Sub
