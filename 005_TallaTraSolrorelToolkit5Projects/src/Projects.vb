@@ -48,8 +48,12 @@ Public Class Projects
             Dim fs As New FileStream(projectsPath, FileMode.OpenOrCreate, _
                 FileAccess.Read, FileShare.Read)
             Dim xs As New XmlSerializer(GetType(Projects))
-            Dim loadedProjects As Projects = CType(xs.Deserialize(fs), Projects)
-            fs.Close()
+            Dim loadedProjects As Projects = Nothing
+            Try
+                loadedProjects = CType(xs.Deserialize(fs), Projects)
+            Finally
+                fs.Close()
+            End Try
             For Each header As ProjectHeader In loadedProjects
                 Me.Add(header)
             Next
@@ -61,8 +65,11 @@ Public Class Projects
         ' FileMode.Create truncates any existing file before writing.
         Dim fs As New FileStream(projectsPath, FileMode.Create, FileAccess.Write, FileShare.None)
         Dim xs As New XmlSerializer(GetType(Projects))
-        xs.Serialize(fs, Me)
-        fs.Close()
+        Try
+            xs.Serialize(fs, Me)
+        Finally
+            fs.Close()
+        End Try
     End Sub
 
 End Class
