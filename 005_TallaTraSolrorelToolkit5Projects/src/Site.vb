@@ -271,13 +271,19 @@ Public Class Site
                         ' Whether the refinement prompt appears follows RunSiteWizard at the
                         ' moment the reference changes.
                         Dim promptInput As Boolean = Me._runSiteWizard
-                        ' A failure to set SiteID is swallowed, so the exposure update still runs
-                        ' on whatever site the component holds.
+                        ' A failure to set SiteID is swallowed. The exposure update then does not
+                        ' run, and the site is marked as not selected.
+                        Dim siteIdAccepted As Boolean = True
                         Try
                             .BreVeControl.SiteID = Me._gridReference
                         Catch ex As Exception
+                            siteIdAccepted = False
                         End Try
-                        UpdateSite(promptInput)
+                        If siteIdAccepted Then
+                            UpdateSite(promptInput)
+                        Else
+                            Me.SiteSelected = False
+                        End If
                     End With
                 End If
                 ' Raised after the exposure data and SiteSelected have been refreshed, so handlers
