@@ -384,7 +384,7 @@ Public Class SnowLoadCase
                         shapeCoefficient = Math.Min(Math.Min((2 * ObstructionVerticalHeights_ho2_m) / snowLoadCases.SiteSnowLoad_So_kNm2, _
                                                                 (2 * Ho / DriftLength_Ls2_m)), 8.0)
                     Else
-                        shapeCoefficient = Math.Min((2 * ObstructionVerticalHeights_ho2_m), 5.0)
+                        shapeCoefficient = Math.Min((2 * ObstructionVerticalHeights_ho2_m) / snowLoadCases.SiteSnowLoad_So_kNm2, 5.0)
                     End If
             End Select
 
