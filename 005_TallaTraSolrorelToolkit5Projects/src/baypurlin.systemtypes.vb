@@ -35,9 +35,8 @@ Public Class SystemTypeConverter : Inherits System.ComponentModel.TypeConverter
         Case "Heavy End Bay Single Span Lengths" : Return BayPurlin.SystemTypes.HeavyEndBaySingleSpanLengths
         Case "Single Span Lengths" : Return BayPurlin.SystemTypes.SingleSpanLengths
         Case "Single Span Sleeved" : Return BayPurlin.SystemTypes.SingleSpanSleeved
-        ' Unknown text comes back unchanged as a String, not a SystemTypes value, so
-        ' MyBase.ConvertFrom is reached only for non-string input.
-        Case Else : Return value
+        ' Unknown text is passed to MyBase.ConvertFrom, which rejects it as not convertible.
+        Case Else : Return MyBase.ConvertFrom(context, culture, value)
 
       End Select
 
@@ -85,9 +84,9 @@ Public Class SystemTypeConverter : Inherits System.ComponentModel.TypeConverter
 
   Public Overloads Overrides Function GetStandardValues(ByVal context As System.ComponentModel.ITypeDescriptorContext) As System.ComponentModel.TypeConverter.StandardValuesCollection
 
-    ' Entries must be spelled exactly as the ConvertFrom cases, or choosing one yields a String
-    ' instead of an enum value.
-    Dim list As String() = {"Double Span Sleeved", "Heavy End Bay Double Span Lengths", "Heavy End Bay Single Span Lengths", "Single Span Lengths", "Single Span Sleeved"}
+    ' Entries are enum values; the grid shows each through ConvertTo, and choosing one maps its
+    ' label back through ConvertFrom.
+    Dim list As BayPurlin.SystemTypes() = {BayPurlin.SystemTypes.DoubleSpanSleeved, BayPurlin.SystemTypes.HeavyEndBayDoubleSpanLengths, BayPurlin.SystemTypes.HeavyEndBaySingleSpanLengths, BayPurlin.SystemTypes.SingleSpanLengths, BayPurlin.SystemTypes.SingleSpanSleeved}
 
     Return New System.ComponentModel.TypeConverter.StandardValuesCollection(list)
 
