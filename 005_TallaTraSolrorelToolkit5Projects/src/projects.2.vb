@@ -318,6 +318,7 @@ Public Class LoadFactors
 		Dim objNew As New LoadFactor(Me)
 
 		Me.List.Add(objNew)
+		Return objNew
 	End Function
 
 	Public ReadOnly Property AllowEdit() As Boolean Implements System.ComponentModel.IBindingList.AllowEdit
@@ -524,10 +525,10 @@ End Class 'LoadFactors
 	' Local variable objects to hold property values while in Edit mode
 	Private _editing As Boolean = False
 	''' <summary>
-	''' Every instance starts as new, including those built by SetDefaults, so a CancelEdit
-	''' before the first EndEdit removes the item from its list.
+	''' Only instances built with a parent, as AddNew does, start as new, so a CancelEdit
+	''' before the first EndEdit removes such an item from its list.
 	''' </summary>
-	Private _isNew As Boolean = True
+	Private _isNew As Boolean = False
 	Private _oldReference As String
 	Private _oldValue As Double
 	Private _oldAssociatedLoad As AssociatedLoads
@@ -598,6 +599,7 @@ End Class 'LoadFactors
 	Sub New(ByVal parent As Object)
 		MyBase.new()
 		_parent = parent
+		_isNew = True
 	End Sub 'New
 
 
