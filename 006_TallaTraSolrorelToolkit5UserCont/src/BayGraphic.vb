@@ -104,6 +104,8 @@ Public Class BayGraphic
         ' This measured width sets the space reserved for labels in the size worked out at the
         ' end of the constructor.
         _stringwidthf1 = g.MeasureString("00000000", _f1).Width
+        g.Dispose()
+        bmp.Dispose()
         '**************************************************************************************
         Dim half As Integer = _scalingFactor / 2
         Dim count As Single = 0
@@ -188,6 +190,7 @@ Public Class BayGraphic
         Dim f1pen As New Pen(Color.DarkBlue)
         ' Dimension lines and ticks are a fifth of the factor wide, so 36 for a factor of 180.
         Dim rooflnepen As New Pen(Color.DarkBlue, _scalingFactor / 5)
+        Dim nowrapFormat As New System.Drawing.StringFormat(System.Drawing.StringFormatFlags.NoWrap)
         '************************************************************************************
 
         Select Case _RoofType
@@ -242,7 +245,7 @@ Public Class BayGraphic
                         stringacrosbuilding1 = _LengthOfFaces2and4.ToString
                         g.DrawLine(f1pen, 0 + count1, _scalingFactor, 0 + count1, _LengthOfFaces2and4 + _scalingFactor)
                         g.DrawString(stringalongbuilding, _f1, Brushes.DarkBlue, stringalongbuilding5, _
-                                            New System.Drawing.StringFormat(System.Drawing.StringFormatFlags.NoWrap))
+                                            nowrapFormat)
                         g.DrawString(stringacrosbuilding1, _f1, Brushes.DarkBlue, stringacrosbuilding)
 
                         ' Each bay gets an extension line, a 45 degree tick reaching a third
@@ -303,7 +306,7 @@ Public Class BayGraphic
                         g.DrawString(stringacrosbuilding1, _f1, Brushes.DarkBlue, stringacrosbuilding)
                         g.DrawLine(f1pen, 0 + count1, _scalingFactor, 0 + count1, _LengthOfFaces2and4 + _scalingFactor)
                         g.DrawString(stringalongbuilding, _f1, Brushes.DarkBlue, stringalongbuilding5, _
-                                            New System.Drawing.StringFormat(System.Drawing.StringFormatFlags.NoWrap))
+                                            nowrapFormat)
                         g.DrawString(stringacrosbuilding1, _f1, Brushes.DarkBlue, stringacrosbuilding)
 
                         g.DrawLine(rooflnepen, count8, _LengthOfFaces2and4 + _scalingFactor, count8, _LengthOfFaces2and4 + _scalingFactor * 2)
@@ -353,7 +356,7 @@ Public Class BayGraphic
 
                         g.DrawLine(f1pen, 0 + count1, _scalingFactor, 0 + count1, _LengthOfFaces2and4 + _scalingFactor)
                         g.DrawString(stringalongbuilding, _f1, Brushes.DarkBlue, stringalongbuilding5, _
-                                            New System.Drawing.StringFormat(System.Drawing.StringFormatFlags.NoWrap))
+                                            nowrapFormat)
 
                         g.DrawLine(rooflnepen, count8, _LengthOfFaces2and4 + _scalingFactor, count8, _LengthOfFaces2and4 + _scalingFactor * 2)
                         g.DrawLine(rooflnepen, count8 - _scalingFactor / 3, _LengthOfFaces2and4 + _scalingFactor * 2 - _scalingFactor / 3, count8 + _scalingFactor / 3, _LengthOfFaces2and4 + _scalingFactor * 2 + _scalingFactor / 3)
@@ -405,7 +408,7 @@ Public Class BayGraphic
                         stringalongbuilding5 = New PointF((count8 + count1) / 2 - (_scalingFactor), _LengthOfFaces2and4 + _scalingFactor * 2) 'using this point as a reference to center the string
                         g.DrawLine(f1pen, 0 + count1, _scalingFactor, 0 + count1, _LengthOfFaces2and4 + _scalingFactor)
                         g.DrawString(stringalongbuilding, _f1, Brushes.DarkBlue, stringalongbuilding5, _
-                                            New System.Drawing.StringFormat(System.Drawing.StringFormatFlags.NoWrap))
+                                            nowrapFormat)
 
                     Next
                     ' This repeats the cancellation in Converttoplan. For a finite non-zero
@@ -421,7 +424,7 @@ Public Class BayGraphic
                     outputangle2 = outputangle * 180 / Math.PI
 
                     g.DrawLine(rooflnepen, count1 - _scalingFactor / 3, _LengthOfFaces2and4 + _scalingFactor * 2 - _scalingFactor / 3, count1 + _scalingFactor / 3, _LengthOfFaces2and4 + _scalingFactor * 2 + _scalingFactor / 3)
-                    g.DrawLine(rooflnepen, count1, _LengthOfFaces2and4 + _scalingFactor * 2, count1, _LengthOfFaces2and4 + _scalingFactor * 2)
+                    g.DrawLine(rooflnepen, count1, _LengthOfFaces2and4 + _scalingFactor, count1, _LengthOfFaces2and4 + _scalingFactor * 2)
 
 
                     '*********************MONO PITCH FACE 1**** MIDDLE TRIANGLE*****************************
@@ -516,6 +519,9 @@ Public Class BayGraphic
                     End Try
                 End If
         End Select
+        nowrapFormat.Dispose()
+        rooflnepen.Dispose()
+        f1pen.Dispose()
     End Sub
     ''' <summary>
     ''' Snaps a hip x forward to the first along-bay total at or past it. With totals {3000,
