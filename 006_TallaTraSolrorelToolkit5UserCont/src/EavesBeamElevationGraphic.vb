@@ -112,8 +112,7 @@ Public Class EavesBeamElevationGraphic
             g.Transform = mx
         End If
 
-        Dim gp As New GraphicsPath()
-        gp = Path()
+        Dim gp As GraphicsPath = Path()
 
         Dim b As Brush = CurrentFillBrush()
         If Not b Is Nothing Then
@@ -124,6 +123,8 @@ Public Class EavesBeamElevationGraphic
             g.DrawPath(p, gp)
         End If
 
+        gp.Dispose()
+        mx.Dispose()
         g.EndContainer(gc)
     End Sub
 
@@ -234,8 +235,8 @@ Public Class EavesBeamElevationGraphic
             .AddLine(Ptb, Pta)
             .AddLine(Pta, Pt9)
             .AddLine(Pt9, Ptc)
-            .AddLine(Ptc, Ptd)
-            .AddLine(Ptd, Pt6)
+            .AddLine(Ptc, Pt6)
+            .AddLine(Pt6, Ptd)
             .AddArc(ArcRect5, -180, -90)
             .AddLine(Pt12, Pt11)
             .AddArc(ArcRect6, 90, -90)
@@ -252,6 +253,8 @@ Public Class EavesBeamElevationGraphic
             .AddLine(Pt1a, Pt1b)
             .CloseFigure()
         End With
+        backgroundPath.Dispose()
+        transformMatrix.Dispose()
         Return gp
     End Function
 End Class
