@@ -99,7 +99,6 @@ Public Overrides Sub Draw(ByVal g As System.Drawing.Graphics)
 	End If
 
 	Dim path As Drawing2D.GraphicsPath
-	path = New Drawing2D.GraphicsPath
 	path = Me.Path
 
 	Dim brush As Brush
@@ -116,6 +115,7 @@ Public Overrides Sub Draw(ByVal g As System.Drawing.Graphics)
 		g.DrawPath(pen, path)
 	End If
 
+	path.Dispose()
 	g.EndContainer(gc)
 End Sub
 
