@@ -21,7 +21,7 @@ Partial Public MustInherit Class GraphicObject
     Public MustOverride Function Path() As Drawing2D.GraphicsPath
     Public Overridable Function HitTest(ByVal zoom As Single, ByVal pt As Point) As Boolean
         'get object path
-        Dim objectPath As New Drawing2D.GraphicsPath
+        Dim objectPath As Drawing2D.GraphicsPath
         Dim matrix As New Drawing2D.Matrix
         objectPath = Me.Path
         'rotate object path at given angle
@@ -31,11 +31,14 @@ Partial Public MustInherit Class GraphicObject
         ' (100,50) with Rotation 90 swings around that point.
         objectPath.Transform(matrix)
         'return true or false
-        Return objectPath.IsVisible(pt)
+        Dim hit As Boolean = objectPath.IsVisible(pt)
+        objectPath.Dispose()
+        matrix.Dispose()
+        Return hit
     End Function
     Public Overridable Function HitTest(ByVal rect As Rectangle) As Boolean
         'get object path
-        Dim objectPath As New Drawing2D.GraphicsPath
+        Dim objectPath As Drawing2D.GraphicsPath
         Dim bounds As Rectangle
         Dim matrix As New Drawing2D.Matrix
         objectPath = Me.Path
@@ -45,6 +48,8 @@ Partial Public MustInherit Class GraphicObject
         objectPath.Transform(matrix)
         'return true or false
         bounds = Rectangle.Round(objectPath.GetBounds)
+        objectPath.Dispose()
+        matrix.Dispose()
         ' True only when the rotated shape's rounded bounds lie wholly inside rect; a partial
         ' overlap gives False. Rounding example: bounds (10.4, 5.6, 20.2, 3.7) become (10, 6, 20,
         ' 4).
@@ -422,6 +427,7 @@ Public Class GraphicObjects
         End Get
         Set(ByVal value As GraphicObject)
             ' The appropriate item is set in the underlying List object.
+            If Not value.Container Is Me Then value.Container = Me
             Me.List(index) = value
         End Set
     End Property
@@ -461,6 +467,7 @@ Public Class GraphicObjects
     Public Sub Insert(ByVal index As Integer, ByVal value As GraphicObject)
         ' The Insert method calls the corresponding method of the
         ' underlying list.
+        If Not value.Container Is Me Then value.Container = Me
         Me.List.Insert(index, value)
     End Sub
     Public Function GetEnumerator() As GraphicObjectEnumerator
