@@ -20,13 +20,14 @@ Public Class ImageGraphic
     End Sub
 
     ''' <summary>
-    ''' Only records the file name. No image is loaded here, so Image stays Nothing.
+    ''' Loads the image from the file and draws it stretched to the given size.
     ''' </summary>
     Public Sub New(ByVal graphicPosition As Point, ByVal size As Size, ByVal filename As String)
         Me.New()
         Position = graphicPosition
         Me.Size = size
         _filename = filename
+        Me._image = System.Drawing.Image.FromFile(filename)
     End Sub
 
     Public Sub New(ByVal filename As String)
@@ -76,6 +77,7 @@ Public Class ImageGraphic
 #Region " Public methods"
     Public Overrides Sub Draw(ByVal g As Graphics)
 
+        If _image Is Nothing Then Return
         g.DrawImage(_image, Position.X, Position.Y, Size.Width, Size.Height)
 
     End Sub
