@@ -62,13 +62,19 @@ Public Class LineGraphic
         Dim path As New Drawing2D.GraphicsPath
         Dim mx As New Drawing2D.Matrix
         Dim p As Pen = CurrentDrawPen()
+        Dim ownPen As Boolean = False
         If p Is Nothing Then
             p = New Pen(Color.Black, -1)
+            ownPen = True
         End If
         path.AddLine(m_position.X, m_position.Y, m_position.X + m_size.Width, m_position.Y + m_size.Height)
         mx.RotateAt(m_rotation, New PointF(m_position.X, m_position.Y), MatrixOrder.Append)
         path.Transform(mx)
-        Return path.IsOutlineVisible(pt, p)
+        Dim hit As Boolean = path.IsOutlineVisible(pt, p)
+        If ownPen Then p.Dispose()
+        mx.Dispose()
+        path.Dispose()
+        Return hit
 
     End Function
 
