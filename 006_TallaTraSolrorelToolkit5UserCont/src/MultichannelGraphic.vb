@@ -129,7 +129,6 @@ Public Class MultichannelGraphic
             matrix.RotateAt(m_rotation, New PointF(m_position.X, m_position.Y), System.Drawing.Drawing2D.MatrixOrder.Append)
             g.Transform = matrix
         End If
-        shapePath = New System.Drawing.Drawing2D.GraphicsPath
         shapePath = Me.Path
         Dim fillBrush As Brush = Me.CurrentFillBrush
         If Not fillBrush Is Nothing Then
@@ -139,6 +138,7 @@ Public Class MultichannelGraphic
         If Not drawPen Is Nothing Then
             g.DrawPath(drawPen, shapePath)
         End If
+        shapePath.Dispose()
         g.EndContainer(segmentContainer)
     End Sub
     ''' <summary>
