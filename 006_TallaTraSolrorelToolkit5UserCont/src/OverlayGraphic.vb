@@ -66,10 +66,11 @@ Public Class OverlayGraphic
             m.RotateAt(m_rotation, New PointF(m_position.X, m_position.Y), MatrixOrder.Append)
             g.Transform = m
         End If
+        m.Dispose()
 
-        gp = New GraphicsPath
         gp = MyBase.Path
         FillAndDrawPath(g, gp)
+        gp.Dispose()
 
         g.EndContainer(gc)
     End Sub
