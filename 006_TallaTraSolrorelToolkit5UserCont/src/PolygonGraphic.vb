@@ -83,11 +83,10 @@ Public Class PolygonGraphic
         If m_rotation <> 0 Then
             mx.RotateAt(m_rotation, New PointF(m_position.X, m_position.Y), MatrixOrder.Append)
             g.Transform = mx
-            mx.Dispose()
         End If
+        mx.Dispose()
 
-        Dim gp As New GraphicsPath()
-        gp = Path()
+        Dim gp As GraphicsPath = Path()
 
         Dim b As Brush = CurrentFillBrush()
         If Not b Is Nothing Then
