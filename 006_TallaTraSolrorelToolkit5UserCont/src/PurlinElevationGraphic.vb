@@ -79,12 +79,17 @@ Partial Public Class PurlinElevationGraphic
         ' Only the profile's unrotated bounds are tested, with no extra tolerance, so a click
         ' in the open side of the section also counts. The rotation about m_position matches
         ' Draw.
-        path.AddRectangle(Me.Path.GetBounds)
+        Using profile As Drawing2D.GraphicsPath = Me.Path
+            path.AddRectangle(profile.GetBounds)
+        End Using
 
         If (Me.m_rotation <> 0) Then mtx.RotateAt(Me.m_rotation, New PointF(CSng(Me.m_position.X), CSng(Me.m_position.Y)), Drawing2D.MatrixOrder.Append)
 
         path.Transform(mtx)
-        Return path.IsVisible(pt)
+        Dim hit As Boolean = path.IsVisible(pt)
+        path.Dispose()
+        mtx.Dispose()
+        Return hit
 
     End Function
 
@@ -111,7 +116,7 @@ Partial Public Class PurlinElevationGraphic
         End If
 
         path = New Drawing2D.GraphicsPath()
-
+        path.Dispose()
 
         path = Me.Path
 
@@ -120,11 +125,14 @@ Partial Public Class PurlinElevationGraphic
         If (Me._sectionFailed = True AndAlso Me._selected = False) Then
             b = New SolidBrush(Color.FromArgb(150, 255, 0, 0))
             If (IsNothing(b) = False) Then g.FillPath(b, path)
+            b.Dispose()
             pen = New Pen(Color.FromArgb(150, 255, 0, 0), -1)
             If (IsNothing(pen) = False) Then g.DrawPath(pen, path)
+            pen.Dispose()
         Else
             Me.FillAndDrawPath(g, path)
         End If
+        path.Dispose()
 
         ' The dimension is drawn after the section so it lies on top. EndContainer below also
         ' undoes the TextRenderingHint that DrawDimension sets.
@@ -265,7 +273,7 @@ Partial Public Class PurlinElevationGraphic
 
         ' outside of the web
         point39 = New PointF(x + 0, y + Me.m_sectionDepth_mm - Me.m_webArcRadiusOuter_mm)
-        point40 = New PointF(point39.X, point39.Y - webInnerHeight)
+        point40 = New PointF(point39.X, point39.Y - webOuterHeight)
         point41 = New PointF(point40.X, point40.Y)
         point42 = New PointF(point41.X + Me.m_webIndent_mm - Me.m_thickness_mm, point40.Y - distance75mm)
         point43 = New PointF(point42.X, point42.Y)
@@ -461,6 +469,9 @@ Partial Public Class PurlinElevationGraphic
 
         'draw the overall section dimension
         g.DrawString(Me._dimensionText, font, Brushes.Black, bottomDimensionTextPoint)
+
+        font.Dispose()
+        pen.Dispose()
 
     End Sub
 
