@@ -112,7 +112,10 @@ Partial Public Class PurlinPlanGraphic
         Dim path As New Drawing2D.GraphicsPath()
         Dim mtx As New Drawing2D.Matrix()
 
-        Dim pathBounds As RectangleF = Me.Path.GetBounds
+        Dim pathBounds As RectangleF
+        Using purlinPath As Drawing2D.GraphicsPath = Me.Path()
+            pathBounds = purlinPath.GetBounds
+        End Using
         ' Inflating the hit test box accounts for our hit test rectangle being of zero width and/or height, and 
         ' gives a little bit more tolerance
         pathBounds.Inflate(1 / zoom, 1 / zoom)
@@ -126,7 +129,10 @@ Partial Public Class PurlinPlanGraphic
         If (Me.m_rotation <> 0) Then mtx.RotateAt(Me.m_rotation, New PointF(CSng(Me.m_position.X), CSng(Me.m_position.Y)), Drawing2D.MatrixOrder.Append)
 
         path.Transform(mtx)
-        Return path.IsVisible(pt.X, pt.Y)
+        mtx.Dispose()
+        Dim hit As Boolean = path.IsVisible(pt.X, pt.Y)
+        path.Dispose()
+        Return hit
 
     End Function
 
@@ -154,15 +160,15 @@ Partial Public Class PurlinPlanGraphic
         oldTransform = g.Transform
 
         If (Me.m_rotation <> 0) Then
-            ' m and oldTransform are the same Matrix object, which is a copy returned by
-            ' g.Transform. Rotating m therefore rotates oldTransform, and the next line
-            ' assigns the rotated matrix back to the graphics.
-            Dim m As Drawing2D.Matrix = oldTransform
+            ' m is a second copy returned by g.Transform, so oldTransform keeps the unrotated
+            ' transform for the cover zone below.
+            Dim m As Drawing2D.Matrix = g.Transform
             m.RotateAt(m_rotation, New PointF(CSng(m_position.X), CSng(m_position.Y)), Drawing2D.MatrixOrder.Append)
-            g.Transform = oldTransform
+            g.Transform = m
         End If
 
         path = New Drawing2D.GraphicsPath
+        path.Dispose()
 
         path = Me.Path
 
@@ -173,9 +179,12 @@ Partial Public Class PurlinPlanGraphic
             g.FillPath(b, path)
             pen = New Pen(Color.FromArgb(150, 255, 0, 0), -1)
             g.DrawPath(pen, path)
+            pen.Dispose()
+            b.Dispose()
         Else
             Me.FillAndDrawPath(g, path)
         End If
+        path.Dispose()
 
         If (Me._selected = True AndAlso Me._viewPurlinCoverZone = True) Then
 
@@ -183,11 +192,8 @@ Partial Public Class PurlinPlanGraphic
             ' through.
             coverBrush = New SolidBrush(Color.FromArgb(25, 255, 0, 0))
 
-            oldTransform = g.Transform
-
+            ' The cover polygon is given in the drawing's coordinates, so it is filled unrotated.
             If (Me.m_rotation <> 0) Then
-                Dim m As Drawing2D.Matrix = oldTransform
-                m.RotateAt(m_rotation, New PointF(CSng(m_position.X), CSng(m_position.Y)), Drawing2D.MatrixOrder.Append)
                 g.Transform = oldTransform
 
                 oldTransform.Dispose()
@@ -199,6 +205,8 @@ Partial Public Class PurlinPlanGraphic
             path = Me.CoverAreaPath()
 
             g.FillPath(coverBrush, path)
+            path.Dispose()
+            coverBrush.Dispose()
 
         End If
 
@@ -247,7 +255,7 @@ Partial Public Class PurlinPlanGraphic
 
     ''' <summary>
     ''' Builds one closed figure from the cover polygon's points in their given order, in the
-    ''' same coordinates as the purlin path.
+    ''' drawing's coordinates (not turned with the purlin).
     ''' </summary>
     Private Function CoverAreaPath() As System.Drawing.Drawing2D.GraphicsPath
 
