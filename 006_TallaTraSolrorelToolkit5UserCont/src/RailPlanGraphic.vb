@@ -95,6 +95,7 @@ Public Class RailPlanGraphic
             g.Transform = matrix
         End If
         shapePath = New System.Drawing.Drawing2D.GraphicsPath
+        shapePath.Dispose()
         shapePath = Me.Path
         Dim fillBrush As Brush = Me.CurrentFillBrush
         ' A null brush or pen skips that step, so a shape can be drawn as outline only or fill
@@ -107,6 +108,7 @@ Public Class RailPlanGraphic
             g.DrawPath(drawPen, shapePath)
         End If
         g.EndContainer(identContainer)
+        shapePath.Dispose()
     End Sub
     Public Overrides Function Path() As System.Drawing.Drawing2D.GraphicsPath
         Dim shapePath As New System.Drawing.Drawing2D.GraphicsPath
