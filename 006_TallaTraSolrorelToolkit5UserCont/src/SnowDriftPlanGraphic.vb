@@ -90,9 +90,9 @@ Public Class SnowDriftPlanGraphic
             g.Transform = m
         End If
 
-        gp = New GraphicsPath
         gp = MyBase.Path
         FillAndDrawPath(g, gp)
+        gp.Dispose()
 
         g.EndContainer(gc)
     End Sub
