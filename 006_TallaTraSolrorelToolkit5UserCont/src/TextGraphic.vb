@@ -103,11 +103,15 @@ Public Class TextGraphic
             sizeF = g.MeasureString(m_Text, m_Font)
             Me.m_size.Width = sizeF.Width
             Me.m_size.Height = sizeF.Height
-            g.DrawString(m_Text, m_Font, New SolidBrush(m_Color), m_position.X, m_position.Y)
+            Using brush As New SolidBrush(m_Color)
+                g.DrawString(m_Text, m_Font, brush, m_position.X, m_position.Y)
+            End Using
         Else
             ' With AutoSize off the text wraps inside the stored size and is clipped to it.
             Dim rect As New RectangleF(m_position.X, m_position.Y, m_size.Width, m_size.Height)
-            g.DrawString(m_Text, m_Font, New SolidBrush(m_Color), rect)
+            Using brush As New SolidBrush(m_Color)
+                g.DrawString(m_Text, m_Font, brush, rect)
+            End Using
         End If
 
         g.EndContainer(gc)
