@@ -52,7 +52,10 @@ Public Class UniversalBeamAcrossGraphic
             matrix.RotateAt(m_rotation, New PointF(m_position.X, m_position.Y), System.Drawing.Drawing2D.MatrixOrder.Append)
             shapePath.Transform(matrix)
         End If
-        Return shapePath.GetBounds
+        Dim bounds As System.Drawing.RectangleF = shapePath.GetBounds
+        matrix.Dispose()
+        shapePath.Dispose()
+        Return bounds
     End Function
     Public Overrides Sub Draw(ByVal g As System.Drawing.Graphics)
         Dim beamContainer As System.Drawing.Drawing2D.GraphicsContainer
@@ -71,6 +74,7 @@ Public Class UniversalBeamAcrossGraphic
             g.Transform = matrix
         End If
         shapePath = New System.Drawing.Drawing2D.GraphicsPath
+        shapePath.Dispose()
         shapePath = Me.Path
         Dim fillBrush As Brush = Me.CurrentFillBrush
         If Not fillBrush Is Nothing Then
