@@ -42,7 +42,7 @@ Public Class UniversalBeamElevationGraphic
             matrix.RotateAt(m_rotation, New PointF(m_position.X, m_position.Y), System.Drawing.Drawing2D.MatrixOrder.Append)
             g.Transform = matrix
         End If
-        shapePath = New System.Drawing.Drawing2D.GraphicsPath
+        matrix.Dispose()
         shapePath = Me.Path
         Dim fillBrush As Brush = Me.CurrentFillBrush
         If Not fillBrush Is Nothing Then
@@ -52,6 +52,7 @@ Public Class UniversalBeamElevationGraphic
         If Not drawPen Is Nothing Then
             g.DrawPath(drawPen, shapePath)
         End If
+        shapePath.Dispose()
         g.EndContainer(identContainer)
     End Sub
     Public Overrides Function Path() As System.Drawing.Drawing2D.GraphicsPath
