@@ -228,7 +228,7 @@ Public Class UniversalBeamPlanGraphic
             g.Transform = currentMatrix
         End If
 
-        Dim path As New GraphicsPath
+        Dim path As GraphicsPath
         path = Me.Path
 
         Dim fillBrush As Brush = Me.CurrentFillBrush
@@ -338,7 +338,10 @@ Public Class UniversalColumnAcrossGraphic
 
         ' Path builds a new GraphicsPath on each call, so transforming it here leaves nothing
         ' stored on the object changed.
-        Return path.GetBounds
+        Dim bounds As RectangleF = path.GetBounds
+        matrix.Dispose()
+        path.Dispose()
+        Return bounds
     End Function
 
     ''' <summary>
@@ -361,7 +364,7 @@ Public Class UniversalColumnAcrossGraphic
             g.Transform = currentMatrix
         End If
 
-        Dim path As New GraphicsPath
+        Dim path As GraphicsPath
         path = Me.Path
 
         Dim fillBrush As Brush = Me.CurrentFillBrush
@@ -375,6 +378,8 @@ Public Class UniversalColumnAcrossGraphic
         End If
 
         g.EndContainer(container)
+
+        path.Dispose()
     End Sub
 
     Public Overrides Function Path() As GraphicsPath
@@ -478,7 +483,10 @@ Public Class UniversalColumnAlongGraphic
             path.Transform(matrix)
         End If
 
-        Return path.GetBounds
+        Dim bounds As RectangleF = path.GetBounds
+        matrix.Dispose()
+        path.Dispose()
+        Return bounds
     End Function
 
     ''' <summary>
@@ -501,7 +509,7 @@ Public Class UniversalColumnAlongGraphic
             g.Transform = currentMatrix
         End If
 
-        Dim path As New GraphicsPath
+        Dim path As GraphicsPath
         path = Me.Path
 
         Dim fillBrush As Brush = Me.CurrentFillBrush
@@ -766,7 +774,7 @@ Public Class UniversalColumnPlanGraphic
             g.Transform = currentMatrix
         End If
 
-        Dim path As New GraphicsPath
+        Dim path As GraphicsPath
         path = Me.Path
 
 
@@ -781,6 +789,8 @@ Public Class UniversalColumnPlanGraphic
         End If
 
         g.EndContainer(container)
+
+        path.Dispose()
     End Sub
 
     ''' <summary>
