@@ -209,7 +209,7 @@ Public Class ProjectReport
     Fill(_word)
   End Sub
 
-  Private Function GetPicture(ByVal pictureName As String, ByVal cancel As Boolean) As Image Implements IWordReports.GetPicture
+  Private Function GetPicture(ByVal pictureName As String, ByRef cancel As Boolean) As Image Implements IWordReports.GetPicture
     Return Nothing
   End Function
 

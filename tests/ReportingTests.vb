@@ -86,7 +86,7 @@ Public Class ReportingTests
     End Get
   End Property
 
-  Private Function GetPicture(pictureName As String, cancel As Boolean) As Image Implements IWordReports.GetPicture
+  Private Function GetPicture(pictureName As String, ByRef cancel As Boolean) As Image Implements IWordReports.GetPicture
     Return Nothing
   End Function
 

@@ -3,7 +3,7 @@
 ''' content. Each ByRef cancel lets the implementer stop the report.
 ''' </summary>
 Public Interface IWordReports
-    Function GetPicture(ByVal pictureName As String, ByVal cancel As Boolean) As Image
+    Function GetPicture(ByVal pictureName As String, ByRef cancel As Boolean) As Image
     Function GetTemplateLocation(ByVal reportName As String, ByRef cancel As Boolean) As String
     Function GetDestinationLocation(ByVal reportName As String, ByRef cancel As Boolean) As String
     Function GetTemplateData(ByVal reportName As String, ByRef cancel As Boolean) As Byte()
