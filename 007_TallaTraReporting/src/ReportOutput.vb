@@ -21,6 +21,8 @@ Public NotInheritable Class ReportOutput
     ''' Declared as Object so Word members bind at run time through late binding.
     ''' </summary>
     Private _objword As Object
+    Private _startedWord As Boolean
+    Private _wordWasVisible As Boolean
     Private _previewDialogWindowState As Windows.Forms.FormWindowState = Windows.Forms.FormWindowState.Maximized
     Private _report As IReport
 
@@ -89,6 +91,7 @@ Public NotInheritable Class ReportOutput
                 ' Any exception here, such as Word not being installed or registered, means Word
                 ' is unavailable.
                 Dim wd As Object = New Microsoft.Office.Interop.Word.ApplicationClass
+                wd.Quit()
                 wd = Nothing
                 Return True
             Catch ex As Exception
@@ -118,9 +121,10 @@ Public NotInheritable Class ReportOutput
 
         If pd.ShowDialog() = Windows.Forms.DialogResult.OK Then
             Try
-                ' Print errors are swallowed, so the caller gets no signal.
+                ' Print errors are passed on to the caller.
                 CType(_report, PrintDocument).Print()
             Catch ex As Exception
+                Throw
             End Try
         End If
 
@@ -186,12 +190,18 @@ Public NotInheritable Class ReportOutput
             .AddExtension = True
             If .ShowDialog = Windows.Forms.DialogResult.OK Then
                 ' Repaginate runs before saving so page layout is current in the saved file.
-                ' _objword is cleared only when the user confirms the dialog.
+                ' _objword is cleared whether or not the user confirms the dialog.
                 _objword.ActiveDocument.Repaginate()
                 _objword.Visible = False
                 _objword.ActiveDocument.SaveAs(.FileName)
-                _objword = Nothing
             End If
+            _objword.ActiveDocument.Close(SaveChanges:=False)
+            If _startedWord Then
+                _objword.Quit(SaveChanges:=False)
+            Else
+                _objword.Visible = _wordWasVisible
+            End If
+            _objword = Nothing
         End With
 
 
@@ -569,9 +579,9 @@ Public NotInheritable Class ReportOutput
         Try
             Log("DoWordOutput B")
             ' With no path, GetObject attaches to a running Word and throws if there is none. If a
-            ' WordObject was set beforehand, it is used only when no running Word is found,
-            ' because a running instance replaces it.
-            _objword = CType(GetObject(, "Word.Application"), Microsoft.Office.Interop.Word.Application)
+            ' WordObject was set beforehand, it is used and no running Word is looked up.
+            _startedWord = False
+            If _objword Is Nothing Then _objword = CType(GetObject(, "Word.Application"), Microsoft.Office.Interop.Word.Application)
             Log("DoWordOutput C")
         Catch ex As Exception
             Log("DoWordOutput D")
@@ -581,6 +591,7 @@ Public NotInheritable Class ReportOutput
                     ' Starts a new Word when none is running. If that also fails, _objword stays
                     ' Nothing and no output is produced.
                     _objword = CreateObject("Word.Application")
+                    _startedWord = True
                 Catch
                     _objword = Nothing
                 End Try
@@ -598,6 +609,7 @@ Public NotInheritable Class ReportOutput
 
         Dim strTemp = _objword
         Log("DoWordOutput K")
+        _wordWasVisible = strTemp.Visible
         strTemp.Visible = False
         Log("DoWordOutput L")
         Dim obj As New Object

@@ -69,7 +69,7 @@ Public Class Document
     ''' <summary>
     ''' Closes the document unsaved; the last one opened before it becomes the active document.
     ''' </summary>
-    Public Sub Close()
+    Public Sub Close(Optional SaveChanges As Object = Nothing)
         App.Documents.List.Remove(Me)
         If App.Active Is Me Then App.Active = App.Documents.List.LastOrDefault()
     End Sub
