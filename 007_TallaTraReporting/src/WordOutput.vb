@@ -10,6 +10,7 @@ Partial Public Class WordOutput
     Private m_strPathToWordTemplates As String
     Private bStayOpen As Boolean = False
     Private blnCreated As Boolean = False
+    Private m_strTemplateReport As String
 
     Public Property Report() As String
         Get
@@ -37,15 +38,24 @@ Partial Public Class WordOutput
     Public Sub OutputToWordDocument(ByVal print As Boolean, ByVal showPrintDialog As Boolean)
         Dim blnCancel As Boolean
         bStayOpen = True
-        OutputToWord()
+        If OutputToWord() = False Then
+            If blnCreated = True AndAlso m_objword IsNot Nothing Then
+                m_objword.Quit(0)
+            End If
+            m_objword = Nothing
+            Exit Sub
+        End If
         On Error Resume Next
         With m_objword
+            Dim strDestination As String = _objreports.GetDestinationLocation(m_strReport, blnCancel)
             ' Named arguments are passed only when the version is 10 or above. Lower versions get
             ' a positional argument or PrintOut2000.
-            If .Application.Version >= 10 Then
-                .ActiveDocument.SaveAs(FileName:=_objreports.GetDestinationLocation(m_strReport, blnCancel))
-            Else
-                .ActiveDocument.SaveAs(_objreports.GetDestinationLocation(m_strReport, blnCancel))
+            If blnCancel = False Then
+                If .Application.Version >= 10 Then
+                    .ActiveDocument.SaveAs(FileName:=strDestination)
+                Else
+                    .ActiveDocument.SaveAs(strDestination)
+                End If
             End If
 
             If print = True Then
@@ -95,8 +105,10 @@ Partial Public Class WordOutput
         If m_objword Is Nothing Then
             Return False
         End If
-        ' Word stays hidden while the template is filled.
-        m_objword.Visible = False
+        ' Word that this class started stays hidden while the template is filled.
+        If blnCreated = True Then
+            m_objword.Visible = False
+        End If
         'Perform On Single Report Group
         ExecuteReport(m_strReport, blnCancel)
         If blnCancel = False Then
@@ -112,6 +124,7 @@ Partial Public Class WordOutput
         If _objreports Is Nothing Then Exit Sub
         Dim strTemplate As String = _objreports.GetTemplateLocation(ReportName, Cancel)
         If Cancel = True Then Exit Sub
+        m_strTemplateReport = ReportName
         If TemplateAvailable(strTemplate) = True Then
             m_objword.Documents.Add(strTemplate)
             m_objword.ActiveDocument.Repaginate()
@@ -163,8 +176,8 @@ Partial Public Class WordOutput
         Dim objFileStream As FileStream
 
         Dim blnCancel As Boolean
-        ' The data is requested for the Report property, not for the name passed to ExecuteReport.
-        bytData = _objreports.GetTemplateData(m_strReport, blnCancel)
+        ' The data is requested for the name passed to ExecuteReport.
+        bytData = _objreports.GetTemplateData(m_strTemplateReport, blnCancel)
         If blnCancel = False Then
 
             intFile = FreeFile()
