@@ -10,7 +10,7 @@ Public Class ChildFormBase
 
     ''' <summary>
     ''' Shows the form as a borderless child that fills parent; the parent's existing controls are
-    ''' removed first.
+    ''' removed and disposed first.
     ''' </summary>
     Public Overloads Sub Show(ByVal parent As Control)
 
@@ -18,7 +18,11 @@ Public Class ChildFormBase
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
 
         With parent.Controls
-            .Clear()
+            For i As Integer = .Count - 1 To 0 Step -1
+                Dim old As Control = .Item(i)
+                .RemoveAt(i)
+                If old IsNot Me Then old.Dispose()
+            Next
             .Add(Me)
         End With
 
