@@ -148,7 +148,9 @@ Public Class DataGridLabelColumn
     Protected Overloads Overrides Sub Paint(ByVal g As Graphics, ByVal bounds As Rectangle, ByVal source As CurrencyManager, ByVal rowNum As Integer, ByVal alignToRight As Boolean)
         ' The back colour brush is passed as the text brush, so without UseForeColor the text
         ' is drawn in BackColor on a red fill.
-        Me.Paint(g, bounds, source, rowNum, Brushes.Red, New SolidBrush(_backColor), alignToRight)
+        Using sbBackColor As New SolidBrush(_backColor)
+            Me.Paint(g, bounds, source, rowNum, Brushes.Red, sbBackColor, alignToRight)
+        End Using
     End Sub
 
 
@@ -193,7 +195,9 @@ Public Class DataGridLabelColumn
                 g.FillRectangle(sbSelectedRow, recBounds)
                 sbSelectedRow.Dispose()
             Else
-                g.FillRectangle(backBrush, recBounds)
+                Using sbBackColor As New SolidBrush(_backColor)
+                    g.FillRectangle(sbBackColor, recBounds)
+                End Using
             End If
         Else
             Dim sbBackground As New SolidBrush(_backColor)
@@ -258,8 +262,8 @@ Public Class DataGridLabelColumn
 
         End If
 
-        ' With UseForeColor set, the brush was always created above and is released here.
-        If _useForeColor Then
+        ' A brush created above, rather than the one passed in, is released here.
+        If actualforeBrush IsNot foreBrush Then
             actualforeBrush.Dispose()
         End If
 
