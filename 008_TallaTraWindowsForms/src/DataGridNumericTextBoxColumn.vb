@@ -75,6 +75,8 @@ Public Class DataGridNumericTextBoxColumn
     Protected Overrides Sub Abort(ByVal rowNum As Integer)
         _isEditing = False
         RemoveHandler _numerictextbox.TextChanged, AddressOf Me.TextChanged
+        _numerictextbox.Bounds = Rectangle.Empty
+        _numerictextbox.Text = _oldValue
         Invalidate()
     End Sub
 
@@ -150,7 +152,11 @@ Public Class DataGridNumericTextBoxColumn
         End If
 
         objProperty = GetColumnValueAtRow(source, rowNum)
-        strtmp = CStr(objProperty)
+        If IsDBNull(objProperty) Then
+            strtmp = ""
+        Else
+            strtmp = CStr(objProperty)
+        End If
 
         ' Kept for the comparison in Commit.
         _oldValue = strtmp
@@ -211,8 +217,11 @@ Public Class DataGridNumericTextBoxColumn
         Dim objValue As Object
 
 
-        ' In numeric mode the cell is converted with CDbl, so it must hold a number.
-        If _numerictextbox.Numeric Then
+        ' A null cell is drawn empty; otherwise in numeric mode the cell is converted with CDbl,
+        ' so it must hold a number.
+        If IsDBNull(GetColumnValueAtRow(source, rowNum)) Then
+            objValue = String.Empty
+        ElseIf _numerictextbox.Numeric Then
             objValue = CDbl(GetColumnValueAtRow(source, rowNum))
         Else
             objValue = CStr(GetColumnValueAtRow(source, rowNum))
@@ -245,8 +254,8 @@ Public Class DataGridNumericTextBoxColumn
             g.FillRectangle(backBrush, r)
         End If
 
-        ' The unformatted value is measured, so formatted text can be wider than this.
-        Dim textSizeF As SizeF = g.MeasureString(objValue.ToString(), DataGridTableStyle.DataGrid.Font)
+        ' The formatted text is measured, so the box fits what is drawn.
+        Dim textSizeF As SizeF = g.MeasureString(String.Format(formatString, objValue), DataGridTableStyle.DataGrid.Font)
 
         If Alignment = HorizontalAlignment.Right Then
             Dim charRanges As Region()
