@@ -9,13 +9,13 @@ Imports mshtml
 ''' </summary>
 <ComImport(), InterfaceType(ComInterfaceType.InterfaceIsIUnknown), Guid("b722bccb-4e68-101b-a2bc-00aa00404770")> _
 Public Interface IOleCommandTarget
-	Sub QueryStatus(ByRef pguidCmdGroup As Guid, ByVal cCmds As UInteger, <MarshalAs(UnmanagedType.LPArray, SizeParamIndex:=1)> ByVal prgCmds As OLECMD, ByRef pCmdText As OLECMDTEXT)
-	Sub Exec(ByRef pguidCmdGroup As Guid, ByVal nCmdId As Long, ByVal nCmdExecOpt As Long, ByRef pvaIn As Object, ByRef pvaOut As Object)
+	Sub QueryStatus(ByRef pguidCmdGroup As Guid, ByVal cCmds As UInteger, ByRef prgCmds As OLECMD, ByRef pCmdText As OLECMDTEXT)
+	Sub Exec(ByRef pguidCmdGroup As Guid, ByVal nCmdId As UInteger, ByVal nCmdExecOpt As UInteger, ByRef pvaIn As Object, ByRef pvaOut As Object)
 End Interface
 
 Public Structure OLECMD
-	Public cmdID As Long
-	Public cmdf As ULong
+	Public cmdID As UInteger
+	Public cmdf As UInteger
 End Structure
 
 Public Structure OLECMDTEXT
