@@ -135,13 +135,14 @@ Public Class NumericTextBox
 
     Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
 
-        ' Val reads only the leading number, with "." as the decimal separator. "12.5abc" becomes
+        ' Typed text is read with "." as the decimal separator, formatted text in the current
+        ' culture, and anything else by its leading number only. "12.5abc" becomes
         ' 12.5, which is then shown as "12.50" with FormatString "0.00".
         If Numeric Then
-            If Val(Text) = 0 AndAlso _formatZeroAsBlank Then
+            If ParseValue(Text) = 0 AndAlso _formatZeroAsBlank Then
                 Text = ""
             Else
-                Text = Format(Val(Text), FormatString)
+                Text = Format(ParseValue(Text), FormatString)
             End If
 
         End If
@@ -153,7 +154,7 @@ Public Class NumericTextBox
     Public ReadOnly Property Value() As Double
         Get
             If _numeric Then
-                Return Val(Text)
+                Return ParseValue(Text)
             Else
                 Return 0
             End If
@@ -173,14 +174,21 @@ Public Class NumericTextBox
     End Property
     Public Function FormattedText(ByVal unformatedText As String) As String
         If _numeric Then
-            If Val(unformatedText) = 0 AndAlso _formatZeroAsBlank Then
+            If ParseValue(unformatedText) = 0 AndAlso _formatZeroAsBlank Then
                 Return ""
             Else
-                Return Format(Val(unformatedText), _formatString)
+                Return Format(ParseValue(unformatedText), _formatString)
             End If
         Else
             Return unformatedText
         End If
+    End Function
+
+    Private Function ParseValue(ByVal s As String) As Double
+        Dim d As Double
+        If Double.TryParse(s, NumberStyles.Float, CultureInfo.InvariantCulture, d) Then Return d
+        If Double.TryParse(s, NumberStyles.Any, CultureInfo.CurrentCulture, d) Then Return d
+        Return Val(s)
     End Function
 
     Const WM_KEYUP As Integer = &H101
@@ -352,6 +360,7 @@ Public Class TextBoxEx
         End Get
         Set(ByVal Value As String)
             Me._validString = Value
+            Me._validExpression = Nothing
             If Not Value Is Nothing Then
                 If Value.Length > 0 Then
                     Me._validExpression = Nothing
@@ -462,7 +471,7 @@ Public Class TextBoxEx
 
         Next
 
-        Me.SelectionLength = iCurrentPos + 1
+        Me.SelectionLength = 0
         Return False
 
     End Function
