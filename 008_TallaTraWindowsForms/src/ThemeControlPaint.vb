@@ -22,7 +22,7 @@ Public Module ThemeControlPaint
     Public Const S_OK As Integer = 0
     Public Const HWND_DESKTOP As Integer = 0
     Public Const BKMODE_TRANSPARENT As Integer = 1
-    Public Const BKMODE_OPAQUE As Integer = 1
+    Public Const BKMODE_OPAQUE As Integer = 2
 
 #End Region
 
@@ -178,10 +178,10 @@ Public Module ThemeControlPaint
             contentRect.X += 2
             contentRect.Y += 2
 
-            gfx.FillRectangle(New SolidBrush(System.Drawing.Color.FromKnownColor(KnownColor.Window)), rect)
+            gfx.FillRectangle(SystemBrushes.Window, rect)
             If state = ThemeEditState.ETS_FOCUSED Then
-                gfx.FillRectangle(New SolidBrush(System.Drawing.Color.FromKnownColor(KnownColor.Highlight)), contentRect)
-                gfx.DrawString(text, parentControl.Font, New SolidBrush(System.Drawing.Color.FromKnownColor(KnownColor.HighlightText)), New RectangleF(contentRect.X, contentRect.Y + 4, contentRect.Width, contentRect.Height))
+                gfx.FillRectangle(SystemBrushes.Highlight, contentRect)
+                gfx.DrawString(text, parentControl.Font, SystemBrushes.HighlightText, New RectangleF(contentRect.X, contentRect.Y + 4, contentRect.Width, contentRect.Height))
             Else
 
                 ' When the box is not focused the inset shrinks to 1 px, giving 97x17 at (1,1).
@@ -206,7 +206,7 @@ Public Module ThemeControlPaint
 
         Dim oldState As ButtonState
 
-        If Not DrawTheme(parentControl, gfx, rect, UXTHEMEBUTTONCLASS, TP_BUTTON, state, True, "Fred", contentRect) Then
+        If Not DrawTheme(parentControl, gfx, rect, UXTHEMEBUTTONCLASS, TP_BUTTON, state, True, parentControl.Text, contentRect) Then
             ' Defaulted and disabled both map to Inactive, and hot maps to Checked. Any other
             ' state leaves oldState at its default, Normal.
             Select Case state
@@ -273,7 +273,7 @@ Public Module ThemeControlPaint
                                ByVal bDrawText As Boolean, ByVal text As String, ByVal contentRect As System.Drawing.Rectangle) As Boolean
 
         Dim theme As IntPtr = OpenThemeData(parentControl.Handle, ThemeClass)
-        If theme.ToInt32 <> 0 Then
+        If theme <> IntPtr.Zero Then
 
             Dim hDC As IntPtr = gfx.GetHdc
             Dim r As New RECT
@@ -290,13 +290,14 @@ Public Module ThemeControlPaint
             DrawThemeBackground(theme, hDC, partid, stateid, r, r)
             GetThemeBackgroundContentRect(theme, hDC, partid, stateid, r, q)
             If bDrawText Then
-                Dim fnt As IntPtr = SelectObject(hDC, parentControl.Font.ToHfont())
+                Dim hFont As IntPtr = parentControl.Font.ToHfont()
+                Dim fnt As IntPtr = SelectObject(hDC, hFont)
 
-                ' Highlight area: 2 px in from contentRect's left, top and bottom, with the right
-                ' edge taken from its Width. For (0,0,100,20) this gives (2,2)-(98,18).
+                ' Highlight area: 2 px in from contentRect's left, top, right and bottom.
+                ' For (0,0,100,20) this gives (2,2)-(98,18).
                 q.left = contentRect.Left + 2
                 q.top = contentRect.Top + 2
-                q.right = contentRect.Width - 2
+                q.right = contentRect.Right - 2
                 q.bottom = contentRect.Bottom - 2
 
                 ' The highlight fill and the plain GDI text path apply only to the edit class in
@@ -309,11 +310,11 @@ Public Module ThemeControlPaint
                 End If
                 q.left = contentRect.Left + 3
                 q.top = contentRect.Top + 3
-                q.right = contentRect.Width - 3
+                q.right = contentRect.Right - 3
                 q.bottom = contentRect.Bottom - 3
 
                 If stateid = TS_CHECKED And partid = 1 And ThemeClass = UXTHEMEEDITCLASS Then
-                    SetBkMode(hDC, 0)
+                    SetBkMode(hDC, BKMODE_TRANSPARENT)
                     SetTextColor(hDC, GetSysColor(14))
                     ' A count of -1 makes the API measure the null-terminated text. DT_VCENTER
                     ' works only with DT_SINGLELINE, which also makes DT_WORDBREAK have no effect.
@@ -322,7 +323,8 @@ Public Module ThemeControlPaint
 
                     DrawThemeText(theme, hDC, partid, stateid, text, -1, DT_WORDBREAK Or DT_SINGLELINE Or DT_VCENTER, 0, q)
                 End If
-                DeleteObject(fnt)
+                SelectObject(hDC, fnt)
+                DeleteObject(hFont)
 
 
             End If
