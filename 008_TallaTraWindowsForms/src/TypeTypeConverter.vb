@@ -21,7 +21,7 @@ Public Class TypeTypeConverter
     End Function
 
     Public Overrides Function CanConvertTo(ByVal context As ITypeDescriptorContext, ByVal destinationType As Type) As Boolean
-        If (TypeOf CObj(destinationType) Is String) Then
+        If (destinationType Is GetType(String) OrElse destinationType Is GetType(InstanceDescriptor)) Then
             Return True
         End If
         Return MyBase.CanConvertTo(context, destinationType)
@@ -52,10 +52,10 @@ Public Class TypeTypeConverter
         If (destinationType Is GetType(String)) Then
             ' For a Type, ToString gives the name without the assembly, for example
             ' "System.Drawing.Color".
-            Return value.ToString()
+            Return If(value Is Nothing, String.Empty, value.ToString())
         End If
-        If (TypeOf CObj(destinationType) Is InstanceDescriptor) Then
-            Dim ci As ConstructorInfo = GetType(Type).GetConstructor(New Type() {GetType(String)})
+        If (destinationType Is GetType(InstanceDescriptor)) Then
+            Dim ci As MemberInfo = GetType(Type).GetMethod("GetType", New Type() {GetType(String)})
             Return New InstanceDescriptor(ci, New Object() {value.ToString()})
         End If
         ' Any other destination returns Nothing instead of deferring to the base converter.
