@@ -102,6 +102,20 @@ Public Class DesignViewTests
   End Sub
 
   <Fact>
+  Public Sub CoverZoneOfATurnedPurlinIsDrawnWhereItLies()
+    ' A selected purlin down the page (90 degrees), its cover zone given 1 m either side of it.
+    Dim p As New PurlinPlanGraphic(New TallaTra.Drawing.Point3DR(36000, 2000, 0), New TallaTra.Drawing.Point3DR(36000, 14000, 0))
+    p.CoverAreaPolygon = New TallaTra.Drawing.Polygon2DF(New PointF() {New PointF(35000, 2000), New PointF(37000, 2000), New PointF(37000, 14000), New PointF(35000, 14000)})
+    p.ViewPurlinCoverZone = True
+    p.Selected = True
+    _view.DrawingObjects.Add(p)
+    Dim bmp As New Bitmap(_surface.ClientSize.Width, _surface.ClientSize.Height)
+    _surface.DrawToBitmap(bmp, _surface.ClientRectangle)
+    ' Tinted at x = 35500, y = 8000 mm, in the zone; not at x = 38000 beside it.
+    Assert.NotEqual(bmp.GetPixel(760, 160).ToArgb(), bmp.GetPixel(710, 160).ToArgb())
+  End Sub
+
+  <Fact>
   Public Sub ZoomAllInOutWindowBackForward()
     Click(5)                                  ' zoom to page
     Dim all As Single = _view.Zoom
