@@ -185,4 +185,12 @@ Public Class DesignViewTests
     Assert.Equal(0, image.GetPixel(5, 5).A)
   End Sub
 
+  <Fact>
+  Public Sub EavesBeamSectionInnerWebFollowsTheIndent()
+    ' 200 deep, 2 thick, 40 + 10 + 100 + 10 + 40 down the web, indented 10 mm.
+    Dim section As New EavesBeamElevationGraphic(Point.Empty, 200, 2, 60, 15, 60, 15, 100, 0, 40, 3, 1, 0, 10, 40, 10)
+    Assert.True(section.Path().IsVisible(1, 175))     ' the 2 mm web below the indent
+    Assert.False(section.Path().IsVisible(3, 175))    ' inside the section, not steel
+  End Sub
+
 End Class
