@@ -193,4 +193,18 @@ Public Class DesignViewTests
     Assert.False(section.Path().IsVisible(3, 175))    ' inside the section, not steel
   End Sub
 
+  <Fact>
+  Public Sub ImageGraphicFromAFileDrawsTheImage()
+    Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "ImageGraphicFromAFile.png")
+    Using red As New Bitmap(2, 2), paint As Graphics = Graphics.FromImage(red)
+      paint.Clear(Color.Red)
+      red.Save(file, Imaging.ImageFormat.Png)
+    End Using
+    Dim bmp As New Bitmap(40, 40)
+    Using g As Graphics = Graphics.FromImage(bmp)
+      Call New ImageGraphic(New Point(10, 10), New Size(20, 20), file).Draw(g)
+    End Using
+    Assert.Equal(Color.Red.ToArgb(), bmp.GetPixel(20, 20).ToArgb())
+  End Sub
+
 End Class
