@@ -101,4 +101,17 @@ Public Class ProjectsTests
     End Try
   End Sub
 
+  <Fact>
+  Public Sub SecondObstructionDriftUnderOneMetreIsScaledBySiteSnowLoad()
+    StandInLicence.Register()
+    Dim p As New Project()
+    Project.SharedInstance = p
+    p.Site.SiteAltitude_m = 100
+    p.Site.BasicSnowLoad_Sb_kNm2 = 0.5
+    Dim drift As New SnowLoadCase(p.SnowLoadCases)
+    drift.DriftScenario = SnowLoadCase.DriftScenarios.SignificantObstructionOnFlatRoof
+    drift.ObstructionVerticalHeights_ho2_mm = 800
+    Assert.Equal(3.2, drift.ShapeCoefficient_u2, 9)
+  End Sub
+
 End Class
