@@ -114,4 +114,12 @@ Public Class ProjectsTests
     Assert.Equal(3.2, drift.ShapeCoefficient_u2, 9)
   End Sub
 
+  <Fact>
+  Public Sub PurlinSystemTypesOfferedInTheDropDownShowAsLabels()
+    Dim converter As System.ComponentModel.TypeConverter = System.ComponentModel.TypeDescriptor.GetConverter(GetType(BayPurlin.SystemTypes))
+    For Each systemType As Object In converter.GetStandardValues()
+      Assert.Equal(systemType, converter.ConvertFromString(converter.ConvertToString(systemType)))
+    Next
+  End Sub
+
 End Class
