@@ -122,4 +122,16 @@ Public Class ProjectsTests
     Next
   End Sub
 
+  <Fact>
+  Public Sub CancelledEditKeepsALoadFactorButDropsANewRow()
+    Dim factors As New LoadFactors()
+    factors.SetDefaults()
+    CType(factors(1), System.ComponentModel.IEditableObject).BeginEdit()
+    CType(factors(1), System.ComponentModel.IEditableObject).CancelEdit()
+    Dim added As LoadFactor = CType(factors.AddNew(), LoadFactor)
+    Assert.Same(factors(14), added)
+    CType(added, System.ComponentModel.IEditableObject).CancelEdit()
+    Assert.Equal(14, factors.Count)
+  End Sub
+
 End Class
