@@ -148,7 +148,24 @@ Public Class WindowsFormsTests
     End Using
   End Sub
 
-  Private Shared Function ShowGrid(ByVal form As Form, ByVal rows As List(Of Purlin), ByVal ParamArray columns As DataGridColumnStyle()) As DataGrid
+  <Fact>
+  Public Sub NumericColumnPaintsAndEditsAnEmptyDatabaseCell()
+    ' Named as its type, the name ShowGrid maps the table style to.
+    Dim table As New Data.DataTable("DataTable")
+    table.Columns.Add("Span", GetType(Double))
+    table.Rows.Add(DBNull.Value)
+    Dim numeric As New DataGridNumericTextBoxColumn With {.MappingName = "Span"}
+    Using form As New Form With {.Size = New Size(300, 200)}
+      Dim grid As DataGrid = ShowGrid(form, table, numeric)
+      Using picture As New Bitmap(grid.Width, grid.Height)
+        grid.DrawToBitmap(picture, New Rectangle(0, 0, grid.Width, grid.Height))
+      End Using
+      grid.CurrentCell = New DataGridCell(0, 0)
+      Assert.Equal("", numeric.NumericTextBox.Text)
+    End Using
+  End Sub
+
+  Private Shared Function ShowGrid(ByVal form As Form, ByVal rows As Object, ByVal ParamArray columns As DataGridColumnStyle()) As DataGrid
     Dim grid As New DataGrid With {.Dock = DockStyle.Fill}
     Dim style As New DataGridTableStyle With {.MappingName = rows.GetType().Name}
     style.GridColumnStyles.AddRange(columns)
