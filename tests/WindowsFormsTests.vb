@@ -44,6 +44,15 @@ Public Class WindowsFormsTests
   End Sub
 
   <Fact>
+  Public Sub NumericTextBoxKeepsAThousandsFormattedValue()
+    Using box As New NumericTextBox With {.Numeric = True, .FormatString = "#,##0.00", .Text = "1234.5"}
+      GetType(Control).GetMethod("OnLostFocus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(box, New Object() {EventArgs.Empty})
+      Assert.Equal("1,234.50", box.Text)
+      Assert.Equal(1234.5, box.Value)
+    End Using
+  End Sub
+
+  <Fact>
   Public Sub MaskedTextBoxFiltersKeysAndValidates()
     Using box As New TextBoxEx With {.InputMask = "99-99", .validExpression = "^\d\d-\d\d$"}
       For Each key As Char In "12-34"
