@@ -71,6 +71,14 @@ Public Class WindowsFormsTests
   End Sub
 
   <Fact>
+  Public Sub ClearedValidExpressionNoLongerValidates()
+    Using box As New TextBoxEx With {.validExpression = "^\d$", .Text = "x"}
+      box.validExpression = ""
+      Assert.True(Validates(box))
+    End Using
+  End Sub
+
+  <Fact>
   Public Sub DataGridColumnStylesPaintAndCommitEdits()
     Dim rows As New List(Of Purlin) From {New Purlin With {.Reference = "P170/120", .Span = 1.5, .Kind = "X"}, New Purlin With {.Reference = "P200/140", .Span = 2, .Kind = "Y"}}
     Dim label As New DataGridLabelColumn With {.MappingName = "Reference"}
