@@ -18,6 +18,7 @@ Public Class ReportingTests
   Private ReadOnly _folder As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
   Private ReadOnly _wordOutput As New WordOutput With {.Reports = Me, .Report = "Purlins"}
   Private _word As Microsoft.Office.Interop.Word.Application
+  Private _cancelDestination As Boolean
 
   <Fact>
   Public Sub WordDocumentHoldsHeaderAndTableRows()
@@ -27,6 +28,13 @@ Public Class ReportingTests
     Assert.Equal("Job J-42 for Acme Farms, Telephone: 01 234, ", saved.SelectSingleNode("//p").InnerText)
     Assert.Equal({"PurlinSpan", "Z1506000", "Z2007200"}, From row As XmlNode In saved.SelectNodes("//tr") Select row.InnerText)
     Assert.Null(saved.SelectSingleNode("//a"))
+  End Sub
+
+  <Fact>
+  Public Sub CancelledDestinationSavesNoDocument()
+    _cancelDestination = True
+    _wordOutput.OutputToWordDocument(False, False)
+    Assert.False(File.Exists(Path.Combine(_folder, "Purlins.doc")))
   End Sub
 
   <Fact>
@@ -65,6 +73,7 @@ Public Class ReportingTests
   End Function
 
   Private Function GetDestinationLocation(reportName As String, ByRef cancel As Boolean) As String Implements IWordReports.GetDestinationLocation
+    cancel = _cancelDestination
     Return Path.Combine(_folder, reportName & ".doc")
   End Function
 
