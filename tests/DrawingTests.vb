@@ -42,6 +42,15 @@ Public Class DrawingTests
     Assert.Equal(-100, a.Area(), 6)
   End Sub
 
+  <Fact>
+  Public Sub PolygonOverlapWithSharedVertices()
+    ' A square with a point in the middle of each side, over itself: many pairs of edges meet
+    ' at its corners.
+    Dim b As New Polygon2DF(New PointF() {New PointF(10, 10), New PointF(15, 10), New PointF(20, 10), New PointF(20, 15), _
+                                          New PointF(20, 20), New PointF(15, 20), New PointF(10, 20), New PointF(10, 15)})
+    Assert.Equal(100, -b.Intersect(b).Area(), 3)
+  End Sub
+
   ' Each Area counts the edge from the last point back to the first.
   <Fact>
   Public Sub PolygonAreasCloseTheOutline()
