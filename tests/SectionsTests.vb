@@ -21,6 +21,17 @@ Public Class SectionsTests
   End Sub
 
   <Fact>
+  Public Sub SectionsFileThatBreaksItsSchemaIsRefused()
+    Dim invalid As String = Path.GetTempFileName()
+    File.WriteAllText(invalid, "<Sections><Purlins /></Sections>")
+    Try
+      Assert.Throws(Of Schema.XmlSchemaException)(Sub() _catalogue.Import(invalid, Path.Combine(DataFolder, "Sections.xsd"), invalid, ""))
+    Finally
+      File.Delete(invalid)
+    End Try
+  End Sub
+
+  <Fact>
   Public Sub SectionLooksUpByReference()
     ' The defaults of the building dimensions, and a Mark 3 name from a transfer.
     Assert.Equal(398.0F, _catalogue.UniversalSection("UB 406x140x39").SectionDepth_mm)
