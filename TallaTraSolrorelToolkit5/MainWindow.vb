@@ -566,7 +566,11 @@ Public Class MainWindow
 #Region " Tree and views "
 
   Private Sub ShowProject(ByVal openProject As Project)
-    If Not openProject Is _project Then pnl.Controls.Clear()
+    If Not openProject Is _project Then
+      For i As Integer = pnl.Controls.Count - 1 To 0 Step -1
+        pnl.Controls(i).Dispose()
+      Next
+    End If
     _project = openProject
     _site = _project.Site
     Me.Text = "Solrorel Toolkit 5 - " & If(_project.ProjectPath = "", "New Project", _project.ProjectPath)
