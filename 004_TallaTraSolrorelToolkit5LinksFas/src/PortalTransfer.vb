@@ -210,7 +210,12 @@ Public Class PortalTransfer
       .ValidationType = ValidationType.Schema
       AddHandler .ValidationEventHandler, AddressOf ImportValidationHandler
     End With
-    xmlFastrak.Load(xmlFastrakValidated)
+    Try
+      xmlFastrak.Load(xmlFastrakValidated)
+    Finally
+      xmlFastrakStream.Close()
+      xmlFastrakSchemaStream.Close()
+    End Try
     Dim xmlElement As XmlNode
     Dim xmlElementChild As XmlNode
     Dim xmlElementChildNodeName As String
@@ -248,8 +253,6 @@ Public Class PortalTransfer
         End Select
       End With
     Next
-    ' The document reader is closed only after Load has read all of it.
-    xmlFastrakStream.Close()
     RaiseEvent ImportStatusUpdate("Import complete", _statusMaximum)
   End Sub
 
