@@ -15,10 +15,10 @@ Public Class LoadCombinationFactor
 
 	Private _editing As Boolean = False
 	''' <summary>
-	''' Stays True until the first EndEdit, whether the factor came from the grid or from code, so a
-	''' CancelEdit before that removes it.
+	''' Only factors built with a parent, as AddNew does, start as new, so a CancelEdit before the
+	''' first EndEdit removes such a factor from its list.
 	''' </summary>
-	Private _isNew As Boolean = True
+	Private _isNew As Boolean = False
 
 	Private _oldOperator As Operators
 	Private _oldloadFactorReference As String
@@ -108,6 +108,7 @@ Public Class LoadCombinationFactor
 	Public Sub New(ByVal parent As Object)
 		MyClass.New()
 		_parent = parent
+		_isNew = True
 	End Sub
 
 	Public Sub BeginEdit() Implements System.ComponentModel.IEditableObject.BeginEdit
