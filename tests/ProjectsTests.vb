@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Linq
 Imports BreComponents
 Imports TallaTra.Solrorel.Toolkit5.Projects
 
@@ -70,6 +71,53 @@ Public Class ProjectsTests
       IO.File.Delete(file)
     End Try
   End Sub
+
+  ''' <summary>
+  ''' A hipped frame that starts away from Y 0 continues its jack rafters past the hip as the first frame does.
+  ''' </summary>
+  <Fact>
+  Public Sub HippedFrameAwayFromTheOriginGetsTheFirstFramesJackRafters()
+    Dim p As Project = Designed(BuildingDimensions.RoofTypes.Hipped, 2, 5)
+    Dim jacks As Func(Of Integer, Integer()) = Function(f) p.BuildingDimensions.BuildingDimensionsFrames(f).BuildingBays.AcrossTheBuildingBays.Cast(Of Bay)() _
+      .Select(Function(b) b.BaySupports.Cast(Of BaySupport)().Count(Function(s) s.SupportType = BaySupport.SupportTypes.JackRafter)).ToArray()
+    Assert.Equal(jacks(0), jacks(1))
+  End Sub
+
+  ''' <summary>
+  ''' A building of 6 m bays, 15 m wide a frame, three across a hipped one, calculated as the program calculates it.
+  ''' </summary>
+  Private Shared Function Designed(roofType As BuildingDimensions.RoofTypes, frames As Integer, bays As Integer) As Project
+    StandInLicence.Register()
+    Catalogue.EnsureImported()
+    Dim p As New Project()
+    Project.SharedInstance = p
+    With p.BuildingDimensions
+      .RoofType = roofType
+      .NumberOfFrames = frames
+      .LengthOfFaces1And3_mm = 6000 * bays
+      .LengthOfFaces2And4_mm = 15000 * frames
+      .WallHeight_mm = 6000
+      .ApexHeight_mm = 7320
+      .Face1RoofPitch_degrees = 10
+      .Face3RoofPitch_degrees = 10
+      .HippedRoofPitch_degrees = 10
+      .UpdateFrames()
+      .BuildingBays.NumberOfBaysAlongTheBuilding = bays
+      .BuildingBays.UpdateBaysAlongTheBuilding()
+      .BuildingBays.NumberOfBaysAcrossTheBuilding = If(roofType = BuildingDimensions.RoofTypes.Hipped, 3, 0)
+      .BuildingBays.UpdateBaysAcrossTheBuilding()
+      .UpdateAndDuplicateGeneralBays()
+      .UpdateBaySupports()
+    End With
+    p.Site.BasicWindSpeed_Vb_ms = 23
+    p.LoadFactors.SetDefaults()
+    p.LoadCombinations.SetDefaults()
+    p.DynamicPressures.Calculate()
+    p.ExternalPressureCoefficients.Calculate()
+    p.InternalPressureCoefficients.Calculate()
+    p.OverallAppliedWindLoads.Calculate()
+    Return p
+  End Function
 
   Private Shared Function Written(p As Project) As String
     Dim text As New StringWriter()
