@@ -83,6 +83,14 @@ Public Class ProjectsTests
     Assert.Equal(jacks(0), jacks(1))
   End Sub
 
+  <Theory>
+  <InlineData(BayPurlin.DistanceFromTypes.SupportStartOnSlope)>
+  <InlineData(BayPurlin.DistanceFromTypes.EavesToApexOnPlan)>
+  Public Sub PurlinRunPlacedFromAnyReferenceKeepsItsDistance(fromType As BayPurlin.DistanceFromTypes)
+    Dim run As BayPurlin = AddRun(Designed(BuildingDimensions.RoofTypes.DuoPitched, 1, 3), BayPurlin.SystemTypes.SingleSpanLengths, 3, fromType)
+    Assert.Equal(1500, run.DistanceFrom_mm, 3)
+  End Sub
+
   ''' <summary>
   ''' A building of 6 m bays, 15 m wide a frame, three across a hipped one, calculated as the program calculates it.
   ''' </summary>
@@ -117,6 +125,11 @@ Public Class ProjectsTests
     p.InternalPressureCoefficients.Calculate()
     p.OverallAppliedWindLoads.Calculate()
     Return p
+  End Function
+
+  Private Shared Function AddRun(p As Project, systemType As BayPurlin.SystemTypes, spans As Integer, fromType As BayPurlin.DistanceFromTypes) As BayPurlin
+    Dim bays As Bays = p.BuildingDimensions.BuildingBays.AlongTheBuildingBays
+    Return bays.AddPurlinRun(bays(0).BayPurlins, systemType, spans, BayPurlin.SpanTypes.SingleSpan, BayPurlin.BayPositions.LeftHand, fromType, 1500, False, 0, 180, 150, False)
   End Function
 
   Private Shared Function Written(p As Project) As String
