@@ -91,6 +91,14 @@ Public Class ProjectsTests
     Assert.Equal(1500, run.DistanceFrom_mm, 3)
   End Sub
 
+  <Fact>
+  Public Sub PurlinRunSetToTheRightHandSideMovesThere()
+    Dim run As BayPurlin = AddRun(Designed(BuildingDimensions.RoofTypes.DuoPitched, 1, 3), BayPurlin.SystemTypes.SingleSpanLengths, 3, BayPurlin.DistanceFromTypes.EavesToApexOnSlope)
+    run.BayPosition = BayPurlin.BayPositions.RightHand
+    Assert.Equal(BayPurlin.BayPositions.RightHand, run.BayPosition)
+    Assert.Equal(1500, run.DistanceFrom_mm, 3)
+  End Sub
+
   ''' <summary>
   ''' A building of 6 m bays, 15 m wide a frame, three across a hipped one, calculated as the program calculates it.
   ''' </summary>
