@@ -99,6 +99,16 @@ Public Class ProjectsTests
     Assert.Equal(1500, run.DistanceFrom_mm, 3)
   End Sub
 
+  <Theory>
+  <InlineData(BayPurlin.SystemTypes.DoubleSpanSleeved)>
+  <InlineData(BayPurlin.SystemTypes.HeavyEndBaySingleSpanLengths)>
+  Public Sub PurlinOfASingleBayBuildingGetsAndRechecksASection(systemType As BayPurlin.SystemTypes)
+    Dim run As BayPurlin = AddRun(Designed(BuildingDimensions.RoofTypes.DuoPitched, 1, 1), systemType, 1, BayPurlin.DistanceFromTypes.EavesToApexOnSlope)
+    run.SelectSection()
+    run.SelectedSectionName = "M235065160"
+    Assert.Equal("M235065160", run.SelectedSectionName)
+  End Sub
+
   ''' <summary>
   ''' A building of 6 m bays, 15 m wide a frame, three across a hipped one, calculated as the program calculates it.
   ''' </summary>
