@@ -110,6 +110,18 @@ Public Class ProjectsTests
   End Sub
 
   ''' <summary>
+  ''' The far purlin of a heavy-end run of two single spans is external too, and finds itself as its partner.
+  ''' </summary>
+  <Fact>
+  Public Sub HeavyEndPurlinAtTheFarEndKeepsTheSectionItIsGiven()
+    Dim p As Project = Designed(BuildingDimensions.RoofTypes.DuoPitched, 1, 2)
+    AddRun(p, BayPurlin.SystemTypes.HeavyEndBaySingleSpanLengths, 2, BayPurlin.DistanceFromTypes.EavesToApexOnSlope)
+    Dim farEnd As BayPurlin = p.BuildingDimensions.BuildingBays.AlongTheBuildingBays(1).BayPurlins(0)
+    farEnd.SelectedSectionName = "M235065160"
+    Assert.Equal("M235065160", farEnd.SelectedSectionName)
+  End Sub
+
+  ''' <summary>
   ''' A building of 6 m bays, 15 m wide a frame, three across a hipped one, calculated as the program calculates it.
   ''' </summary>
   Private Shared Function Designed(roofType As BuildingDimensions.RoofTypes, frames As Integer, bays As Integer) As Project
