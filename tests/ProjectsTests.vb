@@ -121,6 +121,19 @@ Public Class ProjectsTests
     Assert.Equal("M235065160", farEnd.SelectedSectionName)
   End Sub
 
+  <Fact>
+  Public Sub EnclosedBuildingCaseReadsBackUnderADecimalComma()
+    Dim frame As InternalPressureCoefficientFrame = Designed(BuildingDimensions.RoofTypes.DuoPitched, 1, 1).InternalPressureCoefficients.InternalPressureCoefficientFrames(0)
+    Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+    Try
+      Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+      frame.EnclosedBuilding_WindNormalToPermeableFace = True
+      Assert.True(frame.EnclosedBuilding_WindNormalToPermeableFace)
+    Finally
+      Threading.Thread.CurrentThread.CurrentCulture = culture
+    End Try
+  End Sub
+
   ''' <summary>
   ''' A building of 6 m bays, 15 m wide a frame, three across a hipped one, calculated as the program calculates it.
   ''' </summary>
