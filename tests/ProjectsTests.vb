@@ -134,6 +134,15 @@ Public Class ProjectsTests
     End Try
   End Sub
 
+  <Fact>
+  Public Sub GridNewRowGetsTheNewCombinationAndFactor()
+    Dim combinations As LoadCombinations = Designed(BuildingDimensions.RoofTypes.DuoPitched, 1, 1).LoadCombinations
+    Dim combination As Object = CType(combinations, System.ComponentModel.IBindingList).AddNew()
+    Assert.Same(combinations(5), combination)
+    Dim factor As Object = CType(combinations(5).LoadCombinationFactors, System.ComponentModel.IBindingList).AddNew()
+    Assert.Same(combinations(5).LoadCombinationFactors(0), factor)
+  End Sub
+
   ''' <summary>
   ''' A building of 6 m bays, 15 m wide a frame, three across a hipped one, calculated as the program calculates it.
   ''' </summary>
