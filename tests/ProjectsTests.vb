@@ -143,6 +143,16 @@ Public Class ProjectsTests
     Assert.Same(combinations(5).LoadCombinationFactors(0), factor)
   End Sub
 
+  <Fact>
+  Public Sub CancelWithNoEditOpenLeavesTheFactorAsEdited()
+    Dim factor As LoadCombinationFactor = Designed(BuildingDimensions.RoofTypes.DuoPitched, 1, 1).LoadCombinations(0).LoadCombinationFactors(0)
+    factor.BeginEdit()
+    factor.Operator = LoadCombinationFactor.Operators.Subtraction
+    factor.EndEdit()
+    factor.CancelEdit()
+    Assert.Equal(LoadCombinationFactor.Operators.Subtraction, factor.Operator)
+  End Sub
+
   ''' <summary>
   ''' A building of 6 m bays, 15 m wide a frame, three across a hipped one, calculated as the program calculates it.
   ''' </summary>
