@@ -153,6 +153,15 @@ Public Class ProjectsTests
     Assert.Equal(LoadCombinationFactor.Operators.Subtraction, factor.Operator)
   End Sub
 
+  <Fact>
+  Public Sub CancelledEditOfADefaultFactorKeepsItsRow()
+    Dim factors As LoadCombinationFactors = Designed(BuildingDimensions.RoofTypes.DuoPitched, 1, 1).LoadCombinations(0).LoadCombinationFactors
+    Dim count As Integer = factors.Count
+    factors(0).BeginEdit()
+    factors(0).CancelEdit()
+    Assert.Equal(count, factors.Count)
+  End Sub
+
   ''' <summary>
   ''' A building of 6 m bays, 15 m wide a frame, three across a hipped one, calculated as the program calculates it.
   ''' </summary>
