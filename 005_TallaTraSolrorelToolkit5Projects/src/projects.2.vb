@@ -615,12 +615,14 @@ End Class 'LoadFactors
 	End Sub
 
 	Public Sub CancelEdit() Implements System.ComponentModel.IEditableObject.CancelEdit
-		_editing = False
-		_reference = _oldReference
-		_value = _oldValue
-		' Fields are restored directly, bypassing the setters, so no range check runs and no
-		' ListChanged Reset is raised on cancel.
-		_associatedLoad = _oldAssociatedLoad
+		If _editing Then
+			_editing = False
+			_reference = _oldReference
+			_value = _oldValue
+			' Fields are restored directly, bypassing the setters, so no range check runs and no
+			' ListChanged Reset is raised on cancel.
+			_associatedLoad = _oldAssociatedLoad
+		End If
 
 		If _isNew Then
 			' forces item to be removed if it was new
