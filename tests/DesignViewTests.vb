@@ -102,6 +102,20 @@ Public Class DesignViewTests
   End Sub
 
   <Fact>
+  Public Sub CoverZoneOfATurnedPurlinIsDrawnWhereItLies()
+    ' A selected purlin down the page (90 degrees), its cover zone given 1 m either side of it.
+    Dim p As New PurlinPlanGraphic(New TallaTra.Drawing.Point3DR(36000, 2000, 0), New TallaTra.Drawing.Point3DR(36000, 14000, 0))
+    p.CoverAreaPolygon = New TallaTra.Drawing.Polygon2DF(New PointF() {New PointF(35000, 2000), New PointF(37000, 2000), New PointF(37000, 14000), New PointF(35000, 14000)})
+    p.ViewPurlinCoverZone = True
+    p.Selected = True
+    _view.DrawingObjects.Add(p)
+    Dim bmp As New Bitmap(_surface.ClientSize.Width, _surface.ClientSize.Height)
+    _surface.DrawToBitmap(bmp, _surface.ClientRectangle)
+    ' Tinted at x = 35500, y = 8000 mm, in the zone; not at x = 38000 beside it.
+    Assert.NotEqual(bmp.GetPixel(760, 160).ToArgb(), bmp.GetPixel(710, 160).ToArgb())
+  End Sub
+
+  <Fact>
   Public Sub ZoomAllInOutWindowBackForward()
     Click(5)                                  ' zoom to page
     Dim all As Single = _view.Zoom
@@ -169,6 +183,28 @@ Public Class DesignViewTests
     Assert.Equal(Color.PowderBlue.ToArgb(), image.GetPixel(180, 100).ToArgb())
     Assert.Equal(Color.PowderBlue.ToArgb(), image.GetPixel(60, 5).ToArgb())
     Assert.Equal(0, image.GetPixel(5, 5).A)
+  End Sub
+
+  <Fact>
+  Public Sub EavesBeamSectionInnerWebFollowsTheIndent()
+    ' 200 deep, 2 thick, 40 + 10 + 100 + 10 + 40 down the web, indented 10 mm.
+    Dim section As New EavesBeamElevationGraphic(Point.Empty, 200, 2, 60, 15, 60, 15, 100, 0, 40, 3, 1, 0, 10, 40, 10)
+    Assert.True(section.Path().IsVisible(1, 175))     ' the 2 mm web below the indent
+    Assert.False(section.Path().IsVisible(3, 175))    ' inside the section, not steel
+  End Sub
+
+  <Fact>
+  Public Sub ImageGraphicFromAFileDrawsTheImage()
+    Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "ImageGraphicFromAFile.png")
+    Using red As New Bitmap(2, 2), paint As Graphics = Graphics.FromImage(red)
+      paint.Clear(Color.Red)
+      red.Save(file, Imaging.ImageFormat.Png)
+    End Using
+    Dim bmp As New Bitmap(40, 40)
+    Using g As Graphics = Graphics.FromImage(bmp)
+      Call New ImageGraphic(New Point(10, 10), New Size(20, 20), file).Draw(g)
+    End Using
+    Assert.Equal(Color.Red.ToArgb(), bmp.GetPixel(20, 20).ToArgb())
   End Sub
 
 End Class

@@ -44,6 +44,15 @@ Public Class WindowsFormsTests
   End Sub
 
   <Fact>
+  Public Sub NumericTextBoxKeepsAThousandsFormattedValue()
+    Using box As New NumericTextBox With {.Numeric = True, .FormatString = "#,##0.00", .Text = "1234.5"}
+      GetType(Control).GetMethod("OnLostFocus", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(box, New Object() {EventArgs.Empty})
+      Assert.Equal("1,234.50", box.Text)
+      Assert.Equal(1234.5, box.Value)
+    End Using
+  End Sub
+
+  <Fact>
   Public Sub MaskedTextBoxFiltersKeysAndValidates()
     Using box As New TextBoxEx With {.InputMask = "99-99", .validExpression = "^\d\d-\d\d$"}
       For Each key As Char In "12-34"
@@ -58,6 +67,14 @@ Public Class WindowsFormsTests
       Assert.False(Press(box, "x"c))
       Assert.True(Press(box, "4"c))
       Assert.False(Validates(box))
+    End Using
+  End Sub
+
+  <Fact>
+  Public Sub ClearedValidExpressionNoLongerValidates()
+    Using box As New TextBoxEx With {.validExpression = "^\d$", .Text = "x"}
+      box.validExpression = ""
+      Assert.True(Validates(box))
     End Using
   End Sub
 
@@ -148,7 +165,24 @@ Public Class WindowsFormsTests
     End Using
   End Sub
 
-  Private Shared Function ShowGrid(ByVal form As Form, ByVal rows As List(Of Purlin), ByVal ParamArray columns As DataGridColumnStyle()) As DataGrid
+  <Fact>
+  Public Sub NumericColumnPaintsAndEditsAnEmptyDatabaseCell()
+    ' Named as its type, the name ShowGrid maps the table style to.
+    Dim table As New Data.DataTable("DataTable")
+    table.Columns.Add("Span", GetType(Double))
+    table.Rows.Add(DBNull.Value)
+    Dim numeric As New DataGridNumericTextBoxColumn With {.MappingName = "Span"}
+    Using form As New Form With {.Size = New Size(300, 200)}
+      Dim grid As DataGrid = ShowGrid(form, table, numeric)
+      Using picture As New Bitmap(grid.Width, grid.Height)
+        grid.DrawToBitmap(picture, New Rectangle(0, 0, grid.Width, grid.Height))
+      End Using
+      grid.CurrentCell = New DataGridCell(0, 0)
+      Assert.Equal("", numeric.NumericTextBox.Text)
+    End Using
+  End Sub
+
+  Private Shared Function ShowGrid(ByVal form As Form, ByVal rows As Object, ByVal ParamArray columns As DataGridColumnStyle()) As DataGrid
     Dim grid As New DataGrid With {.Dock = DockStyle.Fill}
     Dim style As New DataGridTableStyle With {.MappingName = rows.GetType().Name}
     style.GridColumnStyles.AddRange(columns)

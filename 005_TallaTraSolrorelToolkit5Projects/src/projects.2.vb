@@ -318,6 +318,7 @@ Public Class LoadFactors
 		Dim objNew As New LoadFactor(Me)
 
 		Me.List.Add(objNew)
+		Return objNew
 	End Function
 
 	Public ReadOnly Property AllowEdit() As Boolean Implements System.ComponentModel.IBindingList.AllowEdit
@@ -524,10 +525,10 @@ End Class 'LoadFactors
 	' Local variable objects to hold property values while in Edit mode
 	Private _editing As Boolean = False
 	''' <summary>
-	''' Every instance starts as new, including those built by SetDefaults, so a CancelEdit
-	''' before the first EndEdit removes the item from its list.
+	''' Only instances built with a parent, as AddNew does, start as new, so a CancelEdit
+	''' before the first EndEdit removes such an item from its list.
 	''' </summary>
-	Private _isNew As Boolean = True
+	Private _isNew As Boolean = False
 	Private _oldReference As String
 	Private _oldValue As Double
 	Private _oldAssociatedLoad As AssociatedLoads
@@ -598,6 +599,7 @@ End Class 'LoadFactors
 	Sub New(ByVal parent As Object)
 		MyBase.new()
 		_parent = parent
+		_isNew = True
 	End Sub 'New
 
 
@@ -613,12 +615,14 @@ End Class 'LoadFactors
 	End Sub
 
 	Public Sub CancelEdit() Implements System.ComponentModel.IEditableObject.CancelEdit
-		_editing = False
-		_reference = _oldReference
-		_value = _oldValue
-		' Fields are restored directly, bypassing the setters, so no range check runs and no
-		' ListChanged Reset is raised on cancel.
-		_associatedLoad = _oldAssociatedLoad
+		If _editing Then
+			_editing = False
+			_reference = _oldReference
+			_value = _oldValue
+			' Fields are restored directly, bypassing the setters, so no range check runs and no
+			' ListChanged Reset is raised on cancel.
+			_associatedLoad = _oldAssociatedLoad
+		End If
 
 		If _isNew Then
 			' forces item to be removed if it was new
