@@ -459,9 +459,9 @@ Partial Public Class DesignSurface
         Me.dragging = False
         Me.selectionDragging = False
         Me.rotating = False
-        Dim gsService As System.Drawing.Point
-        gsService = gscTogoc(e.X, e.Y)
-        m_objGO = Me.m_drawingObjects.FindObjectAtPoint(Me.m_zoom, gsService, False)
+        Dim goPoint As System.Drawing.Point
+        goPoint = gscTogoc(e.X, e.Y)
+        m_objGO = Me.m_drawingObjects.FindObjectAtPoint(Me.m_zoom, goPoint, False)
 
         If e.Button = Windows.Forms.MouseButtons.Left AndAlso _
           Me.m_Mode = SelectionMode.Select Then
@@ -490,21 +490,21 @@ Partial Public Class DesignSurface
                         ' coordinates. Adding it back on each move keeps the grab point under the
                         ' cursor. For example, an object at X 200 grabbed at 210 gives an offset
                         ' of -10.
-                        Me.dragOffset.X = Me.m_objGO.X - gsService.X
-                        Me.dragOffset.Y = Me.m_objGO.Y - gsService.Y
+                        Me.dragOffset.X = Me.m_objGO.X - goPoint.X
+                        Me.dragOffset.Y = Me.m_objGO.Y - goPoint.Y
                     End If
                     Me.Invalidate()
                 ElseIf Not Me.bControlOn AndAlso Me.m_objGO.Selected Then
                     If Me.m_objGO.AllowMove Then
-                        Me.dragOffset.X = Me.m_objGO.X - gsService.X
-                        Me.dragOffset.Y = Me.m_objGO.Y - gsService.Y
+                        Me.dragOffset.X = Me.m_objGO.X - goPoint.X
+                        Me.dragOffset.Y = Me.m_objGO.Y - goPoint.Y
                     End If
 
                 End If
             ElseIf m_objGO Is Nothing Then ' Mouse clicked on a blank area
 
                 ' Get the Highlighted Object if any at the point clicked.
-                m_objGO = Me.m_drawingObjects.FindObjectAtPoint(Me.m_zoom, gsService, True)
+                m_objGO = Me.m_drawingObjects.FindObjectAtPoint(Me.m_zoom, goPoint, True)
                 If Not m_objGO Is Nothing Then
                     If m_objGO.AllowHighlight Then
                         Dim g As GraphicObject
@@ -525,7 +525,7 @@ Partial Public Class DesignSurface
                 selectionRect.Y = e.Y
                 selectionRect.Height = 0
                 selectionRect.Width = 0
-                Me.m_nonAutoScrollPoint = New Point(gsService.X, gsService.Y)
+                Me.m_nonAutoScrollPoint = New Point(goPoint.X, goPoint.Y)
                 Me.m_originalPoint = New Point(e.X, e.Y)
             End If
         ElseIf e.Button = Windows.Forms.MouseButtons.Right AndAlso _
@@ -535,7 +535,7 @@ Partial Public Class DesignSurface
                 If m_objGO.AllowRotation Then
                     ' Rotation is measured relative to the angle at mouse down, so the object does
                     ' not jump to the cursor's absolute angle.
-                    startingRotation = AngleToPoint(m_objGO.Position, gsService)
+                    startingRotation = AngleToPoint(m_objGO.Position, goPoint)
                     originalRotation = m_objGO.Rotation
                 End If
             End If
@@ -547,7 +547,7 @@ Partial Public Class DesignSurface
             selectionRect.Y = e.Y
             selectionRect.Height = 0
             selectionRect.Width = 0
-            Me.m_nonAutoScrollPoint = New Point(gsService.X, gsService.Y)
+            Me.m_nonAutoScrollPoint = New Point(goPoint.X, goPoint.Y)
             Me.m_originalPoint = New Point(e.X, e.Y)
         End If
     End Sub
@@ -604,9 +604,9 @@ Partial Public Class DesignSurface
     End Sub
 
     Private Sub GraphicsSurface_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
-        Dim gsService As System.Drawing.Point
-        gsService = gscTogoc(e.X, e.Y)
-        RaiseEvent StatusUpdate(Me, New StatusUpdateEventArgs(StatusUpdateType.MouseMoved, m_objGO, String.Format("Mouse Moved to {0},{1}", gsService.X, gsService.Y), gsService, 0))
+        Dim goPoint As System.Drawing.Point
+        goPoint = gscTogoc(e.X, e.Y)
+        RaiseEvent StatusUpdate(Me, New StatusUpdateEventArgs(StatusUpdateType.MouseMoved, m_objGO, String.Format("Mouse Moved to {0},{1}", goPoint.X, goPoint.Y), goPoint, 0))
         If Me.m_Mode = SelectionMode.Select And e.Button = Windows.Forms.MouseButtons.Left Then
             If m_objGO Is Nothing And Not Me.bControlOn Then
 
@@ -663,12 +663,12 @@ Partial Public Class DesignSurface
             ElseIf (Me.m_objGO Is Nothing And Me.bControlOn) Then
                 'mouse down - do nothing
             ElseIf Not Me.m_objGO Is Nothing And Not Me.bControlOn Then
-                gsService.Offset(Me.dragOffset.X, Me.dragOffset.Y)
+                goPoint.Offset(Me.dragOffset.X, Me.dragOffset.Y)
 
                 ' Returning when the position is unchanged avoids raising moving events and
                 ' repainting for nothing.
-                If m_objGO.Position.X = gsService.X AndAlso _
-                   m_objGO.Position.Y = gsService.Y Then
+                If m_objGO.Position.X = goPoint.X AndAlso _
+                   m_objGO.Position.Y = goPoint.Y Then
                     Exit Sub
                 End If
 
@@ -677,7 +677,7 @@ Partial Public Class DesignSurface
                 dragging = True
 
                 Dim oldLocation As Point = Me.m_objGO.Position
-                Dim oma As New ObjectMovingEventArgs(m_objGO, gsService)
+                Dim oma As New ObjectMovingEventArgs(m_objGO, goPoint)
                 If Me.m_objGO.AllowMove Then
                     'Raise the ObjectMoving event for the main object
                     RaiseEvent ObjectMoving(Me, oma)
@@ -711,7 +711,7 @@ Partial Public Class DesignSurface
             If Not Me.m_objGO Is Nothing Then
                 If m_objGO.AllowRotation Then
                     rotating = True
-                    Dim tempRot As Single = AngleToPoint(Me.m_objGO.Position, gsService)
+                    Dim tempRot As Single = AngleToPoint(Me.m_objGO.Position, goPoint)
                     ' Mod 360 keeps the result within -360 to 360, and CInt rounds it to whole
                     ' degrees. For example, a start of 30, a current angle of 100 and an original
                     ' rotation of 350 give 420, which becomes 60.
@@ -929,14 +929,14 @@ Partial Public Class DesignSurface
     End Property
 
     Public Sub DeleteSelectedObject()
-        Dim nDeLo As GraphicObject = Me.SelectedObject
-        If Not nDeLo Is Nothing Then
-            If Me.m_drawingObjects.Contains(nDeLo) Then
+        Dim objectToDelete As GraphicObject = Me.SelectedObject
+        If Not objectToDelete Is Nothing Then
+            If Me.m_drawingObjects.Contains(objectToDelete) Then
                 ' Removal comes first, and then the selection is cleared through the property so
                 ' its events fire. Container is detached last.
-                Me.m_drawingObjects.Remove(nDeLo)
+                Me.m_drawingObjects.Remove(objectToDelete)
                 Me.SelectedObject = Nothing
-                nDeLo.Container = Nothing
+                objectToDelete.Container = Nothing
                 Me.Invalidate()
             End If
         End If
