@@ -157,7 +157,7 @@ Partial Public Class PurlinElevationGraphic
         Dim point13, point14, point15, point16, point17, point18, point19, point20, point21, point22, point23, point24 As PointF
         Dim point25, point26, point27, point28, point29, point30, point31, point32, point33, point34, point35, point36 As PointF
         Dim point37, point38, point39, point40, point41, point42, point43, point44, point45, point46, point47, point48 As PointF
-        Dim flangeInnerWidth, lipInnerHeight, lipInnerWidth, webInnerHeight, webIndentInner, flangeOuterWidth, lipOuterHeight, lipOuterWidth, webOuterHeight, distance75mm As Single
+        Dim flangeInnerWidth, lipInnerHeight, lipInnerWidth, webInnerHeight, webIndentInner, flangeOuterWidth, lipOuterHeight, lipOuterWidth, webOuterHeight, slopedWebRise As Single
         Dim innerArcFlangeBottomRightRectangle, innerArcFlangeRectangle, innerBottomCornerFlangeTopRectangle, innerArcLipRectangle, innerArcWebRectangle, innerArcRectangle As RectangleF
         Dim outerArcFlangeBottomRightRectangle, outerArcFlangeTopRightRectangle, outerBottomRightCornerFlangeTopRectangle, outerArcLipRectangle, outerArcWebBottomRectangle, outerArcRectangle As RectangleF
 
@@ -188,7 +188,7 @@ Partial Public Class PurlinElevationGraphic
         ' This is the vertical rise of each sloped web segment, one above and one below the
         ' middle web. For example, depth 200, outer web height 60 and middle web 40 give (200
         ' - 120 - 40) / 2 = 20.
-        distance75mm = ((Me.m_sectionDepth_mm - (Me.m_outerWebHeight_mm * 2) - Me.m_middleWebHeight_mm) / 2)
+        slopedWebRise = ((Me.m_sectionDepth_mm - (Me.m_outerWebHeight_mm * 2) - Me.m_middleWebHeight_mm) / 2)
 
         ' Both the inner and outer web step sideways by webIndent minus thickness (see
         ' point42), so the inner and outer sloped segments stay parallel.
@@ -243,11 +243,11 @@ Partial Public Class PurlinElevationGraphic
         point15 = New PointF(x + Me.m_thickness_mm, y + Me.m_thickness_mm + Me.m_webArcRadiusInner_mm)
         point16 = New PointF(x + Me.m_thickness_mm, point15.Y + webInnerHeight)
         point17 = New PointF(point16.X, point16.Y)
-        point18 = New PointF(point17.X + webIndentInner, point16.Y + distance75mm)
+        point18 = New PointF(point17.X + webIndentInner, point16.Y + slopedWebRise)
         point19 = New PointF(point18.X, point18.Y)
         point20 = New PointF(point19.X, point19.Y + Me.m_middleWebHeight_mm)
         point21 = New PointF(point20.X, point20.Y)
-        point22 = New PointF(point20.X - webIndentInner, point20.Y + distance75mm)
+        point22 = New PointF(point20.X - webIndentInner, point20.Y + slopedWebRise)
         point23 = New PointF(point22.X, point22.Y)
         point24 = New PointF(point22.X, point22.Y + webInnerHeight)
 
@@ -275,11 +275,11 @@ Partial Public Class PurlinElevationGraphic
         point39 = New PointF(x + 0, y + Me.m_sectionDepth_mm - Me.m_webArcRadiusOuter_mm)
         point40 = New PointF(point39.X, point39.Y - webOuterHeight)
         point41 = New PointF(point40.X, point40.Y)
-        point42 = New PointF(point41.X + Me.m_webIndent_mm - Me.m_thickness_mm, point40.Y - distance75mm)
+        point42 = New PointF(point41.X + Me.m_webIndent_mm - Me.m_thickness_mm, point40.Y - slopedWebRise)
         point43 = New PointF(point42.X, point42.Y)
         point44 = New PointF(point43.X, point43.Y - Me.m_middleWebHeight_mm)
         point45 = New PointF(point44.X, point44.Y)
-        point46 = New PointF(point45.X - Me.m_webIndent_mm + Me.m_thickness_mm, point45.Y - distance75mm)
+        point46 = New PointF(point45.X - Me.m_webIndent_mm + Me.m_thickness_mm, point45.Y - slopedWebRise)
         point47 = New PointF(point46.X, point46.Y)
         point48 = New PointF(point46.X, point46.Y - webOuterHeight)
 
