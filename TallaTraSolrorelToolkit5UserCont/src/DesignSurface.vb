@@ -1191,7 +1191,7 @@ Partial Public Class DesignSurface
         ' Builds a rectangle with the control's aspect ratio and the full page height, so ZoomIt
         ' fits the height. For example, a control of 800 by 400 and a page height of 1000 give a
         ' width of 2000.
-        Dim Ratio As Double = CDbl(Me.Width / Me.Height)
+        Dim Ratio As Double = Me.Width / Me.Height
         Dim newWidth As Integer = CInt(Me.m_surfaceBounds.Height * Ratio)
         Me.ZoomIt(New Rectangle(0, 0, newWidth, Me.m_surfaceBounds.Height))
         Me.m_zoomHistory.Add(Me.m_zoom, New Point(0, 0))
@@ -1199,7 +1199,7 @@ Partial Public Class DesignSurface
     Public Sub ZoomWidth()
         ' This mirrors ZoomHeight: the full page width with a height taken from the control's
         ' aspect ratio.
-        Dim Ratio As Double = CDbl(Me.Height / Me.Width)
+        Dim Ratio As Double = Me.Height / Me.Width
         Dim newHeight As Integer = CInt(Me.m_surfaceBounds.Width * Ratio)
         Me.ZoomIt(New Rectangle(0, 0, Me.m_surfaceBounds.Width, newHeight))
         Me.m_zoomHistory.Add(Me.m_zoom, New Point(0, 0))

@@ -126,7 +126,7 @@ End Sub
 Public Overrides Function Path() As System.Drawing.Drawing2D.GraphicsPath
 	Dim gp As New System.Drawing.Drawing2D.GraphicsPath()
        Dim length As Single = TallaTra.Drawing.Line2DF.LengthF(m_startCoordinates_mm.ToPointF, m_endCoordinates_mm.ToPointF)
-	Dim boundingRectangle As New System.Drawing.RectangleF(m_position.X, m_position.Y, length, CSng(m_topFlangeWidth_mm))
+	Dim boundingRectangle As New System.Drawing.RectangleF(m_position.X, m_position.Y, length, m_topFlangeWidth_mm)
 
 	With gp
 		' Build path

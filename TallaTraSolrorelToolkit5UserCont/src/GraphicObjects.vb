@@ -291,8 +291,8 @@ Public Class GraphicObjects
             For i = Me.InnerList.Count - 1 To 0 Step -1
                 obj = CType(Me.InnerList(i), GraphicObject)
                 If obj.Visible Then
-                    If searchNonSelectableObjects Or CType(obj, GraphicObject).AllowSelection Then
-                        If CType(obj, GraphicObject).HitTest(zoom, pt) Then
+                    If searchNonSelectableObjects Or obj.AllowSelection Then
+                        If obj.HitTest(zoom, pt) Then
                             Return obj
                         End If
                     End If
