@@ -246,41 +246,33 @@ Partial Public Class DesignSurface
     ''' round trips through DeZoomRectangle can drift by a pixel.
     ''' </summary>
     Protected Function ZoomRectangle(ByVal originalRect As Rectangle) As Rectangle
-        Dim zr_returnRect As New Rectangle
-        zr_returnRect = New Rectangle(CInt(originalRect.X * Me.m_zoom), _
+        Return New Rectangle(CInt(originalRect.X * Me.m_zoom), _
                                     CInt(originalRect.Y * Me.m_zoom), _
                                     CInt(originalRect.Width * Me.m_zoom), _
                                     CInt(originalRect.Height * Me.m_zoom))
-        Return zr_returnRect
     End Function
     Protected Function ZoomRectangle(ByVal originalRect As RectangleF) As Rectangle
-        Dim zr_returnRect As New Rectangle
-        zr_returnRect = New Rectangle(CInt(originalRect.X * Me.m_zoom), _
+        Return New Rectangle(CInt(originalRect.X * Me.m_zoom), _
                                     CInt(originalRect.Y * Me.m_zoom), _
                                     CInt(originalRect.Width * Me.m_zoom), _
                                     CInt(originalRect.Height * Me.m_zoom))
-        Return zr_returnRect
     End Function
 
     ''' <summary>
     ''' Divides by m_zoom, so the zoom must be non-zero.
     ''' </summary>
     Protected Function DeZoomRectangle(ByVal originalRect As Rectangle) As Rectangle
-        Dim dzr_returnRect As New Rectangle
-        dzr_returnRect = New Rectangle(CInt(originalRect.X / Me.m_zoom), _
+        Return New Rectangle(CInt(originalRect.X / Me.m_zoom), _
                                     CInt(originalRect.Y / Me.m_zoom), _
                                     CInt(originalRect.Width / Me.m_zoom), _
                                     CInt(originalRect.Height / Me.m_zoom))
-        Return dzr_returnRect
     End Function
 
     Protected Function DeZoomRectangle(ByVal originalRect As RectangleF) As Rectangle
-        Dim dzr_returnRect As New Rectangle
-        dzr_returnRect = New Rectangle(CInt(originalRect.X / Me.m_zoom), _
+        Return New Rectangle(CInt(originalRect.X / Me.m_zoom), _
                                     CInt(originalRect.Y / Me.m_zoom), _
                                     CInt(originalRect.Width / Me.m_zoom), _
                                     CInt(originalRect.Height / Me.m_zoom))
-        Return dzr_returnRect
     End Function
 
     Protected Overridable Sub DrawGrid(ByVal g As Graphics)
@@ -977,8 +969,7 @@ Partial Public Class DesignSurface
     Private Function AngleToPoint(ByVal Origin As Point, ByVal Target As Point) As Single
         Target.X -= Origin.X
         Target.Y -= Origin.Y
-        Dim Angle As Single = CSng(Math.Atan2(Target.Y, Target.X) / (Math.PI / 180))
-        Return Angle
+        Return CSng(Math.Atan2(Target.Y, Target.X) / (Math.PI / 180))
     End Function
 
     Private Sub DesignSurface_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
@@ -1028,9 +1019,7 @@ Partial Public Class DesignSurface
 
 #Region "Find"
     Public Function FindObjectAtPoint(ByVal pt As Point) As GraphicObject
-        Dim tmpGO As GraphicObject
-        tmpGO = Me.m_drawingObjects.FindObjectAtPoint(Me.m_zoom, pt)
-        Return tmpGO
+        Return Me.m_drawingObjects.FindObjectAtPoint(Me.m_zoom, pt)
     End Function
 
     Public Function FindAnyObjectWithTag(ByVal tag As Object) As GraphicObject
@@ -1078,7 +1067,6 @@ Partial Public Class DesignSurface
         Dim g As GraphicObject
 
         For Each g In Me.m_selectedObjects
-            t_path = New GraphicsPath
             t_matrix = New Matrix
             t_path = g.Path
             ' Bounds are taken after rotation about the position, so a rotated object's full
@@ -1109,13 +1097,11 @@ Partial Public Class DesignSurface
           t_X_Left(0), t_Y_Right(0), _
           t_X_Right(0) - t_X_Left(0), _
           t_Y_Left(0) - t_Y_Right(0))
-        Dim tempR As New Rectangle
-        tempR = t_Rect
         Me.m_useAutoScroll = False
-        ZoomIt(tempR)
+        ZoomIt(t_Rect)
 
         Me.OnPaint(New System.Windows.Forms.PaintEventArgs(Me.CreateGraphics(), Me.ClientRectangle))
-        If Not (tempR.Height < 0) AndAlso Not (tempR.Width < 0) Then
+        If Not (t_Rect.Height < 0) AndAlso Not (t_Rect.Width < 0) Then
             Me.m_zoomHistory.Add(Me.m_zoom, Me.AutoScrollPosition)
         End If
     End Sub

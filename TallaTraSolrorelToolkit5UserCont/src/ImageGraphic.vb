@@ -38,8 +38,7 @@ Public Class ImageGraphic
         Me._image = System.Drawing.Image.FromFile(filename)
         If Not Me.Image Is Nothing Then
             MyBase.Size = _image.Size
-            Dim MyLoc As Point = New Point(0, 0)
-            MyBase.Position = MyLoc
+            MyBase.Position = New Point(0, 0)
         End If
     End Sub
 
@@ -53,14 +52,12 @@ Public Class ImageGraphic
             Me._image = System.Drawing.Image.FromStream(resource)
             If Not Me.Image Is Nothing Then
                 MyBase.Size = _image.Size
-                Dim MyLoc As Point = New Point(0, 0)
-                MyBase.Position = MyLoc
+                MyBase.Position = New Point(0, 0)
             End If
         Else
             Me._image = New Bitmap(100, 100)
             MyBase.Size = _image.Size
-            Dim MyLoc As Point = New Point(0, 0)
-            MyBase.Position = MyLoc
+            MyBase.Position = New Point(0, 0)
         End If
 
     End Sub

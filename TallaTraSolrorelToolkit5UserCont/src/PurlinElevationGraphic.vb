@@ -115,9 +115,6 @@ Partial Public Class PurlinElevationGraphic
             g.Transform = oldTransform
         End If
 
-        path = New Drawing2D.GraphicsPath()
-        path.Dispose()
-
         path = Me.Path
 
         ' A failed section is shown in translucent red only while unselected. Once selected it

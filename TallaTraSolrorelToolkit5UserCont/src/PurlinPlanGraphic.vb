@@ -167,9 +167,6 @@ Partial Public Class PurlinPlanGraphic
             g.Transform = m
         End If
 
-        path = New Drawing2D.GraphicsPath
-        path.Dispose()
-
         path = Me.Path
 
         ' A failed section is painted translucent red only while unselected. Once selected it

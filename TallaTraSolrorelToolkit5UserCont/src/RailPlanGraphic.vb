@@ -94,8 +94,6 @@ Public Class RailPlanGraphic
             matrix.RotateAt(m_rotation, New PointF(m_position.X, m_position.Y), System.Drawing.Drawing2D.MatrixOrder.Append)
             g.Transform = matrix
         End If
-        shapePath = New System.Drawing.Drawing2D.GraphicsPath
-        shapePath.Dispose()
         shapePath = Me.Path
         Dim fillBrush As Brush = Me.CurrentFillBrush
         ' A null brush or pen skips that step, so a shape can be drawn as outline only or fill

@@ -73,8 +73,6 @@ Public Class UniversalBeamAcrossGraphic
             matrix.RotateAt(m_rotation, New PointF(m_position.X, m_position.Y), System.Drawing.Drawing2D.MatrixOrder.Append)
             g.Transform = matrix
         End If
-        shapePath = New System.Drawing.Drawing2D.GraphicsPath
-        shapePath.Dispose()
         shapePath = Me.Path
         Dim fillBrush As Brush = Me.CurrentFillBrush
         If Not fillBrush Is Nothing Then
