@@ -253,9 +253,9 @@ Imports TallaTra.Solrorel.Toolkit5.UserControls.DesignView.Objects.Graphical
         ' Zoom to Selected Object(s) is usable only while something is selected.
         ' InitializeComponent also starts it disabled.
         If e.SelectedObjects.Count = 0 Then
-            Me.tbr.Buttons(6).Enabled = False
+            Me.tbr.Buttons(ToolBarButtons.btnZoomToObject).Enabled = False
         Else
-            Me.tbr.Buttons(6).Enabled = True
+            Me.tbr.Buttons(ToolBarButtons.btnZoomToObject).Enabled = True
         End If
 
         RaiseEvent SelectionsChanged(sender, e)
@@ -395,30 +395,30 @@ Imports TallaTra.Solrorel.Toolkit5.UserControls.DesignView.Objects.Graphical
 
     Private Sub DesignView_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Indices match ToolBarButtons. Separators get no tooltip.
-        tbr.Buttons(0).ToolTipText = "Zoom to Window"
-        tbr.Buttons(2).ToolTipText = "Zoom In (Ctrl++)"
-        tbr.Buttons(3).ToolTipText = "Zoom Out (Ctrl+-)"
-        tbr.Buttons(5).ToolTipText = "Zoom to Page"
-        tbr.Buttons(6).ToolTipText = "Zoom to Selected Object(s)"
-        tbr.Buttons(8).ToolTipText = "Back to Previous Zoom"
-        tbr.Buttons(9).ToolTipText = "Forward to Next Zoom"
+        tbr.Buttons(ToolBarButtons.btnZoomToWindow).ToolTipText = "Zoom to Window"
+        tbr.Buttons(ToolBarButtons.btnZoomIn).ToolTipText = "Zoom In (Ctrl++)"
+        tbr.Buttons(ToolBarButtons.btnZoomOut).ToolTipText = "Zoom Out (Ctrl+-)"
+        tbr.Buttons(ToolBarButtons.btnZoomToPage).ToolTipText = "Zoom to Page"
+        tbr.Buttons(ToolBarButtons.btnZoomToObject).ToolTipText = "Zoom to Selected Object(s)"
+        tbr.Buttons(ToolBarButtons.btnZoomBack).ToolTipText = "Back to Previous Zoom"
+        tbr.Buttons(ToolBarButtons.btnZoomForward).ToolTipText = "Forward to Next Zoom"
     End Sub
 
     Private Sub dsu_ZoomHistoryPositionChanged(ByVal sender As Object, ByVal e As TallaTra.ComponentModel.PositionChangedEventArgs) Handles dsu.ZoomHistoryPositionChanged
         ' Back (8) and Forward (9) follow the history position. At the last entry Forward is
         ' off, at the first entry Back is off, and a single entry turns both off.
         If e.NewPosition = dsu.ZoomHistory.Count - 1 AndAlso e.NewPosition <> 0 Then
-            tbr.Buttons(9).Enabled = False
-            tbr.Buttons(8).Enabled = True
+            tbr.Buttons(ToolBarButtons.btnZoomForward).Enabled = False
+            tbr.Buttons(ToolBarButtons.btnZoomBack).Enabled = True
         ElseIf e.NewPosition = dsu.ZoomHistory.Count - 1 AndAlso e.NewPosition = 0 Then
-            tbr.Buttons(9).Enabled = False
-            tbr.Buttons(8).Enabled = False
+            tbr.Buttons(ToolBarButtons.btnZoomForward).Enabled = False
+            tbr.Buttons(ToolBarButtons.btnZoomBack).Enabled = False
         ElseIf (e.NewPosition = 0 AndAlso dsu.ZoomHistory.Count > 0) Then
-            tbr.Buttons(9).Enabled = True
-            tbr.Buttons(8).Enabled = False
+            tbr.Buttons(ToolBarButtons.btnZoomForward).Enabled = True
+            tbr.Buttons(ToolBarButtons.btnZoomBack).Enabled = False
         Else
-            tbr.Buttons(9).Enabled = True
-            tbr.Buttons(8).Enabled = True
+            tbr.Buttons(ToolBarButtons.btnZoomForward).Enabled = True
+            tbr.Buttons(ToolBarButtons.btnZoomBack).Enabled = True
         End If
     End Sub
 
@@ -427,10 +427,10 @@ Imports TallaTra.Solrorel.Toolkit5.UserControls.DesignView.Objects.Graphical
             ' This is an exact float comparison: Zoom Out is disabled only when the level
             ' equals 0.001 exactly.
             If e.ZoomLevel = 0.001F Then
-                Me.tbr.Buttons(3).Enabled = False
+                Me.tbr.Buttons(ToolBarButtons.btnZoomOut).Enabled = False
             Else
                 If Me.tbr.Buttons.Count >= 3 Then
-                    Me.tbr.Buttons(3).Enabled = True
+                    Me.tbr.Buttons(ToolBarButtons.btnZoomOut).Enabled = True
                 End If
             End If
         End If
@@ -438,9 +438,9 @@ Imports TallaTra.Solrorel.Toolkit5.UserControls.DesignView.Objects.Graphical
 
     Private Sub dsu_ModeChanged(ByVal sender As Object, ByVal e As ModeChangedEventArgs) Handles dsu.ModeChanged
         If e.Mode = DesignSurface.SelectionMode.Select Then
-            Me.tbr.Buttons(0).Pushed = False
+            Me.tbr.Buttons(ToolBarButtons.btnZoomToWindow).Pushed = False
         Else
-            Me.tbr.Buttons(0).Pushed = True
+            Me.tbr.Buttons(ToolBarButtons.btnZoomToWindow).Pushed = True
         End If
     End Sub
 #End Region
