@@ -110,7 +110,7 @@ Public Class UniversalBeamAcrossGraphic
             endCutback = CSng(Me._endConnectionCutback_mm)
             rotation_degrees = Me.m_rotation
             ' Degrees to radians (pi / 180).
-            rotation_radians = 0.017453292519943295 * rotation_degrees
+            rotation_radians = DEGREE_TO_RADIANS_CONVERSION_FACTOR * rotation_degrees
             beamHeight_mm = body.Height
             ' Each end face is skewed by half of depth × tan(rotation) at top and bottom. After
             ' Draw turns the shape by the same angle, the end faces come out parallel to the world
