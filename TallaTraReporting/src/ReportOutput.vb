@@ -151,19 +151,19 @@ Public NotInheritable Class ReportOutput
         DoWordOutput()
         If _objword Is Nothing Then Exit Sub
 
-        Dim currentweb As Object = _objword.ActiveWindow
+        Dim activeWindow As Object = _objword.ActiveWindow
         ' A split window takes the view type on the window, an unsplit one on the active pane.
         ' Print view is applied both before and after SeekView.
-        If currentweb.View.SplitSpecial = wdPaneNone Then
-            currentweb.ActivePane.View.Type = wdPrintView
+        If activeWindow.View.SplitSpecial = wdPaneNone Then
+            activeWindow.ActivePane.View.Type = wdPrintView
         Else
-            currentweb.View.Type = wdPrintView
+            activeWindow.View.Type = wdPrintView
         End If
-        currentweb.ActivePane.View.SeekView = wdSeekMainDocument
-        If currentweb.View.SplitSpecial = wdPaneNone Then
-            currentweb.ActivePane.View.Type = wdPrintView
+        activeWindow.ActivePane.View.SeekView = wdSeekMainDocument
+        If activeWindow.View.SplitSpecial = wdPaneNone Then
+            activeWindow.ActivePane.View.Type = wdPrintView
         Else
-            currentweb.View.Type = wdPrintView
+            activeWindow.View.Type = wdPrintView
         End If
         ' Word is hidden during population and shown only here.
         _objword.Visible = True
@@ -405,7 +405,7 @@ Public NotInheritable Class ReportOutput
     Public Function PopulateBookMarksInTable(ByVal BookMarkNames() As String, ByVal BookMarkValues(,) As String) As Boolean
         Dim bmks As Object
         Dim i, j As Integer
-        Dim col, rows, tab As Object
+        Dim selection, rows, tab As Object
         Dim rowNumber, colNumber As Integer
         ' The first dimension of BookMarkValues is the row and the second is the position of the
         ' name in BookMarkNames, so the second dimension must cover the index range of
@@ -415,13 +415,13 @@ Public NotInheritable Class ReportOutput
             For i = LBound(BookMarkNames) To UBound(BookMarkNames)
                 If bmks.Exists(BookMarkNames(i)) Then
                     bmks.Item(BookMarkNames(i)).Select()
-                    col = _objword.Selection
-                    colNumber = col.Columns.Item(1).Index
+                    selection = _objword.Selection
+                    colNumber = selection.Columns.Item(1).Index
                     ' Row index of the bookmark's cell plus j. For example, a bookmark in table
                     ' row 2 with j = 3 writes to row 5. With a zero-based array, j = 0 writes into
                     ' the bookmark's own row.
-                    rowNumber = j + col.Rows.Item(1).Index
-                    tab = col.Tables.Item(1)
+                    rowNumber = j + selection.Rows.Item(1).Index
+                    tab = selection.Tables.Item(1)
                     rows = tab.Rows
                     'Make sure there are enough rows
                     If rowNumber > rows.Count Then
@@ -432,7 +432,7 @@ Public NotInheritable Class ReportOutput
                     rows = Nothing
                     tab.Cell(rowNumber, colNumber).Range.Text = BookMarkValues(j, i)
                     tab = Nothing
-                    col = Nothing
+                    selection = Nothing
                 End If
             Next i
             bmks = Nothing
@@ -607,10 +607,10 @@ Public NotInheritable Class ReportOutput
 
         Log("DoWordOutput J")
 
-        Dim strTemp = _objword
+        Dim wordApp = _objword
         Log("DoWordOutput K")
-        _wordWasVisible = strTemp.Visible
-        strTemp.Visible = False
+        _wordWasVisible = wordApp.Visible
+        wordApp.Visible = False
         Log("DoWordOutput L")
         Dim obj As New Object
         Log("DoWordOutput M - strPath [" & strPath & "]")
@@ -618,13 +618,13 @@ Public NotInheritable Class ReportOutput
         Log("DoWordOutput N - obj [" + obj + "]")
         ' Creates a new document based on the template file. The template itself is not opened for
         ' editing.
-        strTemp.Documents.Add(obj)
+        wordApp.Documents.Add(obj)
         Log("DoWordOutput O")
-        strTemp.ActiveDocument.Repaginate()
+        wordApp.ActiveDocument.Repaginate()
         Log("DoWordOutput P")
-        strTemp.ActiveWindow.View.Type = 3 'Microsoft.Office.Interop.Word.WdViewType.wdPrintView
+        wordApp.ActiveWindow.View.Type = 3 'Microsoft.Office.Interop.Word.WdViewType.wdPrintView
         Log("DoWordOutput Q")
-        strTemp = Nothing
+        wordApp = Nothing
         Log("DoWordOutput R")
         ' The generated document is captured before the report callback, which can merge, paste or
         ' switch documents. Reactivating it afterwards makes ToWord and ToWordDocument act on the

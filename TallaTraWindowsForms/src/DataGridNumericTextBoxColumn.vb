@@ -81,7 +81,7 @@ Public Class DataGridNumericTextBoxColumn
     End Sub
 
     Protected Overrides Function Commit(ByVal dataSource As System.Windows.Forms.CurrencyManager, ByVal rowNum As Integer) As Boolean
-        Dim objEohlValue As Object
+        Dim objValue As Object
         Dim strtmp As String
         Dim strNew As String
         Dim tc As System.ComponentModel.TypeConverter
@@ -115,8 +115,8 @@ Public Class DataGridNumericTextBoxColumn
                         dataSource.Position = rowNum
                     End If
                 End If
-                objEohlValue = tc.ConvertFrom(strtmp)
-                SetColumnValueAtRow(dataSource, rowNum, objEohlValue)
+                objValue = tc.ConvertFrom(strtmp)
+                SetColumnValueAtRow(dataSource, rowNum, objValue)
             End If
 
             Invalidate()

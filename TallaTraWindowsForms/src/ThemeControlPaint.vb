@@ -165,7 +165,7 @@ Public Module ThemeControlPaint
         ByRef pContentRect As RECT) As Integer
 
     Declare Unicode Function GetThemeSysColorBrush Lib "uxtheme.dll" Alias "GetThemeSysColorBrush" _
-        (ByVal hteme As IntPtr, ByVal iColorId As Integer) As IntPtr
+        (ByVal hTheme As IntPtr, ByVal iColorId As Integer) As IntPtr
 #End Region
 
     Public Sub DrawEdit(ByVal parentControl As System.Windows.Forms.Control, ByVal gfx As System.Drawing.Graphics, ByVal rect As System.Drawing.Rectangle, ByVal state As ThemeEditState, ByVal text As String, ByVal contentRect As System.Drawing.Rectangle)
