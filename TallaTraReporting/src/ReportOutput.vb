@@ -622,7 +622,7 @@ Public NotInheritable Class ReportOutput
         Log("DoWordOutput O")
         wordApp.ActiveDocument.Repaginate()
         Log("DoWordOutput P")
-        wordApp.ActiveWindow.View.Type = 3 'Microsoft.Office.Interop.Word.WdViewType.wdPrintView
+        wordApp.ActiveWindow.View.Type = wdPrintView
         Log("DoWordOutput Q")
         wordApp = Nothing
         Log("DoWordOutput R")

@@ -302,8 +302,8 @@ Public Module ThemeControlPaint
 
                 ' The highlight fill and the plain GDI text path apply only to the edit class in
                 ' the TS_CHECKED state.
-                If stateid = TS_CHECKED And partid = 1 And ThemeClass = UXTHEMEEDITCLASS Then
-                    Dim br As IntPtr = GetThemeSysColorBrush(theme, 13)
+                If stateid = TS_CHECKED And partid = EP_EDITTEXT And ThemeClass = UXTHEMEEDITCLASS Then
+                    Dim br As IntPtr = GetThemeSysColorBrush(theme, ThemeColors.TMT_HIGHLIGHT)
                     FillRect(hDC, q, br)
                     DeleteObject(br)
 
@@ -313,9 +313,9 @@ Public Module ThemeControlPaint
                 q.right = contentRect.Right - 3
                 q.bottom = contentRect.Bottom - 3
 
-                If stateid = TS_CHECKED And partid = 1 And ThemeClass = UXTHEMEEDITCLASS Then
+                If stateid = TS_CHECKED And partid = EP_EDITTEXT And ThemeClass = UXTHEMEEDITCLASS Then
                     SetBkMode(hDC, BKMODE_TRANSPARENT)
-                    SetTextColor(hDC, GetSysColor(14))
+                    SetTextColor(hDC, GetSysColor(ThemeColors.TMT_HIGHLIGHTTEXT))
                     ' A count of -1 makes the API measure the null-terminated text. DT_VCENTER
                     ' works only with DT_SINGLELINE, which also makes DT_WORDBREAK have no effect.
                     DrawText(hDC, text, -1, q, DT_WORDBREAK Or DT_SINGLELINE Or DT_VCENTER)
