@@ -612,7 +612,7 @@ Public NotInheritable Class ReportOutput
         _wordWasVisible = wordApp.Visible
         wordApp.Visible = False
         Log("DoWordOutput L")
-        Dim obj As New Object
+        Dim obj As Object
         Log("DoWordOutput M - strPath [" & strPath & "]")
         obj = strPath
         Log("DoWordOutput N - obj [" + obj + "]")

@@ -305,9 +305,7 @@ Public Class DataGridComboBoxColumn
 
     Protected Overloads Overrides Function GetPreferredSize(ByVal g As Graphics, ByVal value As Object) As Size
         ' The width is fixed at 100 whatever the value.
-        Dim result As New Size(100, _comboBox.PreferredHeight + 4)
-
-        Return result
+        Return New Size(100, _comboBox.PreferredHeight + 4)
     End Function
 
     Protected Overloads Overrides Sub Paint(ByVal g As Graphics, ByVal bounds As Rectangle, ByVal source As CurrencyManager, ByVal rowNum As Integer)
@@ -520,9 +518,7 @@ Public Class DataGridComboBoxColumn
 
                     ' Passing Nothing for context and culture lets the converter use the
                     ' current culture.
-                    Dim result As Object = tc.ConvertFrom(Nothing, Nothing, _comboBox.SelectedItem)
-
-                    Return result
+                    Return tc.ConvertFrom(Nothing, Nothing, _comboBox.SelectedItem)
 
                 Else
 
@@ -536,8 +532,7 @@ Public Class DataGridComboBoxColumn
                     ' the item's own converter is asked to produce the property type.
                     If tc.CanConvertTo(PropertyDescriptor.PropertyType) Then
 
-                        Dim result As Object = tc.ConvertTo(_comboBox.SelectedItem, PropertyDescriptor.PropertyType)
-                        Return result
+                        Return tc.ConvertTo(_comboBox.SelectedItem, PropertyDescriptor.PropertyType)
 
                     End If
                 End If

@@ -136,9 +136,7 @@ Public Class DataGridLabelColumn
     End Function
 
     Protected Overloads Overrides Function GetPreferredSize(ByVal g As Graphics, ByVal value As Object) As Drawing.Size
-        Dim result As New Size(100, FontHeight + 8)
-
-        Return result
+        Return New Size(100, FontHeight + 8)
     End Function
 
     Protected Overloads Overrides Sub Paint(ByVal g As Graphics, ByVal bounds As Rectangle, ByVal source As CurrencyManager, ByVal rowNum As Integer)
