@@ -785,7 +785,7 @@ Public Class BuildingDimensionsFrame
 
     Public ReadOnly Property Face1Length_mm() As Single
         Get
-            Dim myBuildingDimensions As BuildingDimensions = CType(_parentBuildingDimensions, BuildingDimensions)
+            Dim myBuildingDimensions As BuildingDimensions = _parentBuildingDimensions
             ' Any roof type not listed returns 0, the default for Single.
             Select Case _roofType
                 Case BuildingDimensions.RoofTypes.FlatWithCurvedEaves, _
@@ -816,7 +816,7 @@ Public Class BuildingDimensionsFrame
 
     Public ReadOnly Property Face3Length_mm() As Single
         Get
-            Dim myBuildingDimensions As BuildingDimensions = CType(_parentBuildingDimensions, BuildingDimensions)
+            Dim myBuildingDimensions As BuildingDimensions = _parentBuildingDimensions
             Select Case _roofType
                 Case BuildingDimensions.RoofTypes.FlatWithCurvedEaves, _
                     BuildingDimensions.RoofTypes.FlatWithMansardEaves, _
@@ -961,7 +961,7 @@ Public Class BuildingDimensionsFrame
     Public ReadOnly Property AlongToPolygon2DF() As TallaTra.Drawing.Polygon2DF
         Get
             Dim rv As TallaTra.Drawing.Polygon2DF
-            Dim myBuildingDimensions As BuildingDimensions = CType(_parentBuildingDimensions, BuildingDimensions)
+            Dim myBuildingDimensions As BuildingDimensions = _parentBuildingDimensions
 
             Select Case _roofType
                 Case BuildingDimensions.RoofTypes.FlatWithCurvedEaves, _
@@ -1118,7 +1118,7 @@ Public Class BuildingDimensionsFrame
     Public ReadOnly Property AcrossToPolygon2DF() As TallaTra.Drawing.Polygon2DF
         Get
             Dim rv As TallaTra.Drawing.Polygon2DF
-            Dim myBuildingDimensions As BuildingDimensions = CType(_parentBuildingDimensions, BuildingDimensions)
+            Dim myBuildingDimensions As BuildingDimensions = _parentBuildingDimensions
 
             Select Case _roofType
                 Case BuildingDimensions.RoofTypes.Hipped
@@ -1179,7 +1179,7 @@ Public Class BuildingDimensionsFrame
 
     Public Sub UpdateBaySupports(ByVal lastFrame As Boolean)
 
-        Dim myBuildingDimensions As BuildingDimensions = CType(_parentBuildingDimensions, BuildingDimensions)
+        Dim myBuildingDimensions As BuildingDimensions = _parentBuildingDimensions
         Dim rafterSectionName As String = myBuildingDimensions.RoofRafterSectionName
         ' This holds half the rafter depth. The two column values below are also halves.
         Dim rafterSectionDepth_mm As Double = myBuildingDimensions.RoofRafterSectionDepth / 2.0

@@ -80,7 +80,7 @@ Public Class OverallAppliedWindLoadZone
     ''' </summary>
     Public ReadOnly Property ZoneDimensionsString() As String
         Get
-            ZoneDimensionsString = (CType(Me._zoneDimensions, ZoneDimensions).DimensionString)
+            ZoneDimensionsString = (Me._zoneDimensions.DimensionString)
         End Get
     End Property
 

@@ -145,7 +145,7 @@ Public Class ProjectHeader
     For i As Integer = 0 To sourceProperties.Count - 1
       destinationProperties.Item(i).SetValue(destination, Nothing)
 
-      If CType(destinationProperties.Item(i), ComponentModel.MemberDescriptor).Name = CType(sourceProperties.Item(i), ComponentModel.MemberDescriptor).Name Then
+      If destinationProperties.Item(i).Name = sourceProperties.Item(i).Name Then
         destinationProperties.Item(i).SetValue(destination, sourceProperties.Item(i).GetValue(Me))
       End If
     Next
@@ -181,7 +181,7 @@ Public Class ProjectHeader
 
     ' Loop through each of the properties comparing the string items
     For i As Integer = 0 To compareSourceProperties.Count - 1
-      If CType(compareSourceProperties.Item(i), ComponentModel.MemberDescriptor).Name = CType(compareDestinationProperties.Item(i), ComponentModel.MemberDescriptor).Name Then
+      If compareSourceProperties.Item(i).Name = compareDestinationProperties.Item(i).Name Then
         Dim propertyType As String = compareSourceProperties.Item(i).PropertyType.Name.ToUpper
         If propertyType = "STRING" Then
           If CStr(compareSourceProperties.Item(i).GetValue(Me)) <> CStr(compareDestinationProperties.Item(i).GetValue(obj)) Then
