@@ -555,7 +555,7 @@ Public NotInheritable Class Project
     Dim value As Single = 0
     Dim bdframes As BuildingDimensionsFrames = BuildingDimensions.BuildingDimensionsFrames
     Dim frameCount As Integer = bdframes.Count
-    Dim tmpval As Single = 1000
+    Dim tmpval As Single = _statusMaximum
     ' A zero count leaves the share undivided, and nothing is reported from that share because
     ' there is nothing below it to loop over.
     If frameCount <> 0 Then tmpval /= frameCount
