@@ -555,10 +555,10 @@ Public NotInheritable Class Project
     Dim value As Single = 0
     Dim bdframes As BuildingDimensionsFrames = BuildingDimensions.BuildingDimensionsFrames
     Dim frameCount As Integer = bdframes.Count
-    Dim tmpval As Single = _statusMaximum
+    Dim frameProgressShare As Single = _statusMaximum
     ' A zero count leaves the share undivided, and nothing is reported from that share because
     ' there is nothing below it to loop over.
-    If frameCount <> 0 Then tmpval /= frameCount
+    If frameCount <> 0 Then frameProgressShare /= frameCount
 
     ' Prepare values
     For Each bdframe As BuildingDimensionsFrame In bdframes
@@ -579,16 +579,16 @@ Public NotInheritable Class Project
 
     ' Calculate loads
     For Each bdframe As BuildingDimensionsFrame In bdframes
-      Dim bayCount As Single = tmpval
+      Dim bayProgressShare As Single = frameProgressShare
       Dim totalCount As Integer = bdframe.BuildingBays.AlongTheBuildingBays.Count + bdframe.BuildingBays.AcrossTheBuildingBays.Count
-      If totalCount <> 0 Then bayCount /= totalCount
+      If totalCount <> 0 Then bayProgressShare /= totalCount
 
       For Each frameBay As Bay In bdframe.BuildingBays.AlongTheBuildingBays
-        Dim tmp2 As Single = bayCount
-        Dim prlinCount As Integer = frameBay.BayPurlins.Count
-        If prlinCount <> 0 Then tmp2 /= prlinCount
+        Dim purlinProgressShare As Single = bayProgressShare
+        Dim purlinCount As Integer = frameBay.BayPurlins.Count
+        If purlinCount <> 0 Then purlinProgressShare /= purlinCount
         For Each purlin As BayPurlin In frameBay.BayPurlins
-          value += tmp2
+          value += purlinProgressShare
 
           OnStatusUpdate(New StatusUpdateEventArgs(String.Format("Updating Section: Frame {0}, Bay {1}, Purlin Run {2}", bdframe.FrameNumber, frameBay.BayNumber, purlin.PurlinRunNumber), CInt(value)))
           ' A purlin gets a new section when selection is forced or when its section name is no
@@ -605,11 +605,11 @@ Public NotInheritable Class Project
       Next
 
       For Each frameBay As Bay In bdframe.BuildingBays.AcrossTheBuildingBays
-        Dim tmp2 As Single = bayCount
-        Dim prlinCount As Integer = frameBay.BayPurlins.Count
-        If prlinCount <> 0 Then tmp2 /= prlinCount
+        Dim purlinProgressShare As Single = bayProgressShare
+        Dim purlinCount As Integer = frameBay.BayPurlins.Count
+        If purlinCount <> 0 Then purlinProgressShare /= purlinCount
         For Each purlin As BayPurlin In frameBay.BayPurlins
-          value += tmp2
+          value += purlinProgressShare
 
           OnStatusUpdate(New StatusUpdateEventArgs(String.Format("Updating Section: Frame {0}, Bay {1}, Purlin Run {2}", bdframe.FrameNumber, frameBay.BayNumber, purlin.PurlinRunNumber), CInt(value)))
           If alwaysSelect OrElse (sectionList.Item(purlin.SelectedSectionName) Is Nothing) Then
