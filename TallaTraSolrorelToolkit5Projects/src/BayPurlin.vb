@@ -2563,7 +2563,7 @@ Public Class BayPurlin
     _worstCaseAppliedLoadCombination_Factored_Upward_kNm2 = 0
     Dim criticalDeadFactor As Double
     Dim totalUnfactoredLoad_kNm2 As Double
-    Dim totaliFactoredLoad_kNm2 As Double
+    Dim totalFactoredLoad_kNm2 As Double
     ' Only selected combinations count. Each one sums the worst-case loads of its factors, added
     ' or subtracted by the factor's operator.
     For Each loadCombination As LoadCombination In Project.SharedInstance.LoadCombinations
@@ -2572,7 +2572,7 @@ Public Class BayPurlin
         ' combination is then kept.
         criticalDeadFactor = -1
         totalUnfactoredLoad_kNm2 = 0
-        totaliFactoredLoad_kNm2 = 0
+        totalFactoredLoad_kNm2 = 0
         For Each loadCombinationFactor As LoadCombinationFactor In loadCombination.LoadCombinationFactors
           ' Wind pressure factors are left out of every combination unless
           ' ApplyWindPressuresToPurlins is set.
@@ -2589,10 +2589,10 @@ Public Class BayPurlin
               Select Case loadCombinationFactor.Operator
                 Case LoadCombinationFactor.Operators.Addition
                   totalUnfactoredLoad_kNm2 += unfactoredLoad_kNm2
-                  totaliFactoredLoad_kNm2 += factoredLoad_kNm2
+                  totalFactoredLoad_kNm2 += factoredLoad_kNm2
                 Case LoadCombinationFactor.Operators.Subtraction
                   totalUnfactoredLoad_kNm2 -= unfactoredLoad_kNm2
-                  totaliFactoredLoad_kNm2 -= factoredLoad_kNm2
+                  totalFactoredLoad_kNm2 -= factoredLoad_kNm2
               End Select
             End If
           End If
@@ -2602,17 +2602,17 @@ Public Class BayPurlin
         ' worst case, and upward combinations are compared as positive totals too. For example,
         ' dead 0.21 + service 0.955 = 1.165 kN/m² factored downward.
         If loadCombination.AssociatedCapacity = LoadCombination.AssociatedCapacities.Downward Then
-          If totaliFactoredLoad_kNm2 > _worstCaseAppliedLoadCombination_Factored_Downward_kNm2 Then
+          If totalFactoredLoad_kNm2 > _worstCaseAppliedLoadCombination_Factored_Downward_kNm2 Then
             _worstCaseAppliedLoadCombination_Unfactored_Downward_kNm2 = totalUnfactoredLoad_kNm2
-            _worstCaseAppliedLoadCombination_Factored_Downward_kNm2 = totaliFactoredLoad_kNm2
+            _worstCaseAppliedLoadCombination_Factored_Downward_kNm2 = totalFactoredLoad_kNm2
             ' The critical dead factor follows only the worst downward combination. It is later
             ' passed to every downward capacity calculation.
             If criticalDeadFactor <> -1 Then Me._criticalDeadLoadFactor = criticalDeadFactor
           End If
         Else
-          If totaliFactoredLoad_kNm2 > _worstCaseAppliedLoadCombination_Factored_Upward_kNm2 Then
+          If totalFactoredLoad_kNm2 > _worstCaseAppliedLoadCombination_Factored_Upward_kNm2 Then
             _worstCaseAppliedLoadCombination_Unfactored_Upward_kNm2 = totalUnfactoredLoad_kNm2
-            _worstCaseAppliedLoadCombination_Factored_Upward_kNm2 = totaliFactoredLoad_kNm2
+            _worstCaseAppliedLoadCombination_Factored_Upward_kNm2 = totalFactoredLoad_kNm2
           End If
         End If
       End If

@@ -705,8 +705,8 @@ Public Class ExternalPressureCoefficientZones
         With breCpControl
             Dim windwardSlopeDegreesAngle As Single = 0.0
             Dim leewardSlopeDegreesAngle As Single = 0.0
-            Dim windwardReRoofPitchDegrees As Single = 0.0
-            Dim leewardRefRoofPitchDegrees As Single = 0.0
+            Dim windwardReversedRoofPitchDegrees As Single = 0.0
+            Dim leewardReversedRoofPitchDegrees As Single = 0.0
 
             Select Case .TypeIndex
                 Case BreApps.BreCpBuildingTypes.FlatRoof
@@ -745,8 +745,8 @@ Public Class ExternalPressureCoefficientZones
             ' The reversed variants use the negated pitch, for example 15 degrees becomes -15.
             ' That gives four variants per zone: normal windward, normal leeward, reversed
             ' windward and reversed leeward.
-            windwardReRoofPitchDegrees = -windwardSlopeDegreesAngle
-            leewardRefRoofPitchDegrees = -leewardSlopeDegreesAngle
+            windwardReversedRoofPitchDegrees = -windwardSlopeDegreesAngle
+            leewardReversedRoofPitchDegrees = -leewardSlopeDegreesAngle
 
             ' The windward pitch is set before Valid and ZoneString are read. The zone's existence
             ' and name therefore come from the windward case, and ZoneDimensions below is built
@@ -818,7 +818,7 @@ Public Class ExternalPressureCoefficientZones
                     End If
 
                     'add windward slope ext pRESSURE ZONES TO COLLECTION
-                    .Roof_Pitch = windwardReRoofPitchDegrees
+                    .Roof_Pitch = windwardReversedRoofPitchDegrees
                     ezvar.RoofPitch_Original_ReversedWindward = .Roof_Pitch
                     .Suction = False '(+ve cpe_pressure = pressure / upwards load)
                     If .Cpe < 0.0 Then
@@ -834,7 +834,7 @@ Public Class ExternalPressureCoefficientZones
                     End If
 
                     'add leeward slope ext SUCTION ZONES TO COLLECTION
-                    .Roof_Pitch = leewardRefRoofPitchDegrees
+                    .Roof_Pitch = leewardReversedRoofPitchDegrees
                     ' After AddZone the control is left at the reversed leeward pitch. Code that
                     ' queries the control afterwards sets Roof_Pitch itself.
                     ezvar.RoofPitch_Original_ReversedLeeward = .Roof_Pitch
