@@ -171,8 +171,7 @@ Public Class Bay
 	Public ReadOnly Property BayOrigin_m() As Point3DF
 		Get
 			' Each axis is divided by 1000, so (6000, 0, 4500) mm becomes (6, 0, 4.5).
-			Dim temp As New Point3DF(_bayOrigin_mm.X / 1000, _bayOrigin_mm.Y / 1000, _bayOrigin_mm.Z / 1000)
-			Return temp
+			Return New Point3DF(_bayOrigin_mm.X / 1000, _bayOrigin_mm.Y / 1000, _bayOrigin_mm.Z / 1000)
 		End Get
 	End Property
 

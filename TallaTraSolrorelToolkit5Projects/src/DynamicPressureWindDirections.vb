@@ -328,8 +328,7 @@ Public Class DynamicPressureWindDirections
 
 	Public Function GetItemProperties(ByVal listAccessors() As System.ComponentModel.PropertyDescriptor) As System.ComponentModel.PropertyDescriptorCollection Implements System.ComponentModel.ITypedList.GetItemProperties
 		' Grid columns always come from the item type, whatever the accessors are.
-		Dim retpd As PropertyDescriptorCollection = TypeDescriptor.GetProperties(GetType(DynamicPressureWindDirection))
-		Return retpd
+		Return TypeDescriptor.GetProperties(GetType(DynamicPressureWindDirection))
 	End Function
 
 	Public Function GetListName(ByVal listAccessors() As System.ComponentModel.PropertyDescriptor) As String Implements System.ComponentModel.ITypedList.GetListName
