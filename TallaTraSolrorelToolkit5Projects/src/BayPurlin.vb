@@ -2467,9 +2467,9 @@ Public Class BayPurlin
   ''' </summary>
   Public Sub UpdateAppliedLoads()
 
-    Dim proje As Project = Project.SharedInstance
-    Dim overallAppliedWindLoads As OverallAppliedWindLoads = proje.OverallAppliedWindLoads
-    Dim snowLoadCases As SnowLoadCases = proje.SnowLoadCases
+    Dim sharedProject As Project = Project.SharedInstance
+    Dim overallAppliedWindLoads As OverallAppliedWindLoads = sharedProject.OverallAppliedWindLoads
+    Dim snowLoadCases As SnowLoadCases = sharedProject.SnowLoadCases
 
     ' The plan cover zone is built before the loop because the snow case needs it. The zone
     ' depends on where the neighbouring purlins currently sit.

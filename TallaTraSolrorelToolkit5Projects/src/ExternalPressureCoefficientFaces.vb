@@ -52,16 +52,16 @@ Public Class ExternalPressureCoefficientFaces
 #Region "Calculate Functions"
        Public Sub Calculate(ByVal parentProject As Project, ByVal frameNumber As Integer)
            Dim externalPressureCoefficientFace As ExternalPressureCoefficientFace
-           Dim countProblem As Boolean
+           Dim addingFaces As Boolean
            Dim face As Project.Faces
 
            ' Only an empty collection is filled. Otherwise one item per value from Face1 to Face4
            ' must already exist, or Item(face) throws.
-           countProblem = (Me.Count = 0)
+           addingFaces = (Me.Count = 0)
 
            ' Inclusive range, so all four face values are visited in enum order.
            For face = Project.Faces.Face1 To Project.Faces.Face4
-               If countProblem = True Then
+               If addingFaces = True Then
                    externalPressureCoefficientFace = New ExternalPressureCoefficientFace()
                    Me.Add(externalPressureCoefficientFace)
                Else

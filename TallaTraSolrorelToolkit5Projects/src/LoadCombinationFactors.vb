@@ -65,8 +65,8 @@ Public Class LoadCombinationFactors
     End Sub
 
     Protected Overrides Sub OnClear()
-        For Each mat As LoadCombinationFactor In List
-            mat.Parent = Nothing
+        For Each factor As LoadCombinationFactor In List
+            factor.Parent = Nothing
         Next
     End Sub
 
