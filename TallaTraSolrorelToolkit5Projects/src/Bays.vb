@@ -98,8 +98,8 @@ Public Class Bays
     ''' </summary>
     Public ReadOnly Property IsAlongTheBuildingBays() As Boolean
         Get
-            Dim alongTheBuildingBays As BuildingBays = CType(Me._parent, BuildingBays)
-            If Me Is alongTheBuildingBays.AlongTheBuildingBays Then Return True
+            Dim parentBuildingBays As BuildingBays = CType(Me._parent, BuildingBays)
+            If Me Is parentBuildingBays.AlongTheBuildingBays Then Return True
         End Get
     End Property
 
@@ -109,8 +109,8 @@ Public Class Bays
     ''' </summary>
     Public ReadOnly Property IsAcrossTheBuildingBays() As Boolean
         Get
-            Dim acrossTheBuildingBays As BuildingBays = CType(Me._parent, BuildingBays)
-            If Me Is acrossTheBuildingBays.AcrossTheBuildingBays Then Return True
+            Dim parentBuildingBays As BuildingBays = CType(Me._parent, BuildingBays)
+            If Me Is parentBuildingBays.AcrossTheBuildingBays Then Return True
         End Get
     End Property
 
