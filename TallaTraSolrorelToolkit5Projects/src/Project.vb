@@ -510,7 +510,7 @@ Public NotInheritable Class Project
     For i As Integer = 0 To sourceProperties.Count - 1
       destinationProperties.Item(i).SetValue(destinationObject, Nothing)
 
-      If CType(destinationProperties.Item(i), ComponentModel.MemberDescriptor).Name = CType(sourceProperties.Item(i), ComponentModel.MemberDescriptor).Name Then
+      If destinationProperties.Item(i).Name = sourceProperties.Item(i).Name Then
         destinationProperties.Item(i).SetValue(destinationObject, sourceProperties.Item(i).GetValue(Me))
       End If
     Next
@@ -528,7 +528,7 @@ Public NotInheritable Class Project
 
     ' Loop through each of the properties comparing the string items
     For i As Integer = 0 To compareSourceProperties.Count - 1
-      If CType(compareSourceProperties.Item(i), ComponentModel.MemberDescriptor).Name = CType(compareDestinationProperties.Item(i), ComponentModel.MemberDescriptor).Name Then
+      If compareSourceProperties.Item(i).Name = compareDestinationProperties.Item(i).Name Then
         Dim propertyType As String = compareSourceProperties.Item(i).PropertyType.Name.ToUpper
         If propertyType = "STRING" Then
           If CStr(compareSourceProperties.Item(i).GetValue(Me)) <> CStr(compareDestinationProperties.Item(i).GetValue(obj)) Then
@@ -555,10 +555,10 @@ Public NotInheritable Class Project
     Dim value As Single = 0
     Dim bdframes As BuildingDimensionsFrames = BuildingDimensions.BuildingDimensionsFrames
     Dim frameCount As Integer = bdframes.Count
-    Dim tmpval As Single = 1000
+    Dim frameProgressShare As Single = _statusMaximum
     ' A zero count leaves the share undivided, and nothing is reported from that share because
     ' there is nothing below it to loop over.
-    If frameCount <> 0 Then tmpval /= frameCount
+    If frameCount <> 0 Then frameProgressShare /= frameCount
 
     ' Prepare values
     For Each bdframe As BuildingDimensionsFrame In bdframes
@@ -579,16 +579,16 @@ Public NotInheritable Class Project
 
     ' Calculate loads
     For Each bdframe As BuildingDimensionsFrame In bdframes
-      Dim bayCount As Single = tmpval
+      Dim bayProgressShare As Single = frameProgressShare
       Dim totalCount As Integer = bdframe.BuildingBays.AlongTheBuildingBays.Count + bdframe.BuildingBays.AcrossTheBuildingBays.Count
-      If totalCount <> 0 Then bayCount /= totalCount
+      If totalCount <> 0 Then bayProgressShare /= totalCount
 
       For Each frameBay As Bay In bdframe.BuildingBays.AlongTheBuildingBays
-        Dim tmp2 As Single = bayCount
-        Dim prlinCount As Integer = frameBay.BayPurlins.Count
-        If prlinCount <> 0 Then tmp2 /= prlinCount
+        Dim purlinProgressShare As Single = bayProgressShare
+        Dim purlinCount As Integer = frameBay.BayPurlins.Count
+        If purlinCount <> 0 Then purlinProgressShare /= purlinCount
         For Each purlin As BayPurlin In frameBay.BayPurlins
-          value += tmp2
+          value += purlinProgressShare
 
           OnStatusUpdate(New StatusUpdateEventArgs(String.Format("Updating Section: Frame {0}, Bay {1}, Purlin Run {2}", bdframe.FrameNumber, frameBay.BayNumber, purlin.PurlinRunNumber), CInt(value)))
           ' A purlin gets a new section when selection is forced or when its section name is no
@@ -605,11 +605,11 @@ Public NotInheritable Class Project
       Next
 
       For Each frameBay As Bay In bdframe.BuildingBays.AcrossTheBuildingBays
-        Dim tmp2 As Single = bayCount
-        Dim prlinCount As Integer = frameBay.BayPurlins.Count
-        If prlinCount <> 0 Then tmp2 /= prlinCount
+        Dim purlinProgressShare As Single = bayProgressShare
+        Dim purlinCount As Integer = frameBay.BayPurlins.Count
+        If purlinCount <> 0 Then purlinProgressShare /= purlinCount
         For Each purlin As BayPurlin In frameBay.BayPurlins
-          value += tmp2
+          value += purlinProgressShare
 
           OnStatusUpdate(New StatusUpdateEventArgs(String.Format("Updating Section: Frame {0}, Bay {1}, Purlin Run {2}", bdframe.FrameNumber, frameBay.BayNumber, purlin.PurlinRunNumber), CInt(value)))
           If alwaysSelect OrElse (sectionList.Item(purlin.SelectedSectionName) Is Nothing) Then
