@@ -107,8 +107,8 @@ Public Structure Line2D
     End Function
 
     Public Overloads Shared Function LengthR(ByVal startPoint As Point, ByVal endPoint As Point) As Double
-        Return CDbl(Math.Sqrt(Math.Pow(CDbl(System.Math.Abs(endPoint.X - startPoint.X)), CDbl(2)) + _
-        Math.Pow(CDbl(System.Math.Abs(endPoint.Y - startPoint.Y)), CDbl(2))))
+        Return Math.Sqrt(Math.Pow(CDbl(System.Math.Abs(endPoint.X - startPoint.X)), CDbl(2)) + _
+        Math.Pow(CDbl(System.Math.Abs(endPoint.Y - startPoint.Y)), CDbl(2)))
     End Function
 
     Public Overloads Function LengthR() As Double

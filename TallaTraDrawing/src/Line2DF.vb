@@ -132,7 +132,7 @@ Public Structure Line2DF
     Public Shared Function LengthR(ByVal startPoint As PointF, ByVal endPoint As PointF) As Double
         Dim rX As Double = endPoint.X - startPoint.X    'real length of x coordinate change
         Dim rY As Double = endPoint.Y - startPoint.Y    'real length of y coordinate change
-        Return CDbl(Math.Sqrt(Math.Pow(Math.Abs(rX), 2) + Math.Pow(Math.Abs(rY), 2)))    'use pythagoras to find the length
+        Return Math.Sqrt(Math.Pow(Math.Abs(rX), 2) + Math.Pow(Math.Abs(rY), 2))    'use pythagoras to find the length
     End Function
     ''' <summary>Find the real length of this line.</summary>
     Public Function LengthR() As Double

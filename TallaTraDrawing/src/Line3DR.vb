@@ -60,7 +60,7 @@ Public Structure Line3DR
 
     Public Overloads Shared Function LengthR(ByVal startPoint As Point3DR, ByVal endPoint As Point3DR) As Double
         Dim retVal As Double
-        retVal = CDbl(Math.Sqrt((Math.Pow(Math.Abs(endPoint.X - startPoint.X), 2)) + (Math.Pow(Math.Abs(endPoint.Y - startPoint.Y), 2)) + (Math.Pow(Math.Abs(endPoint.Z - startPoint.Z), 2))))
+        retVal = Math.Sqrt((Math.Pow(Math.Abs(endPoint.X - startPoint.X), 2)) + (Math.Pow(Math.Abs(endPoint.Y - startPoint.Y), 2)) + (Math.Pow(Math.Abs(endPoint.Z - startPoint.Z), 2)))
         Return retVal
     End Function
 

@@ -909,7 +909,7 @@ Public NotInheritable Class Sections
       ' other root are skipped.
       For Each node In .ChildNodes
         tempNode = node
-        Select Case CType(tempNode, XmlNode).Name
+        Select Case tempNode.Name
 
           Case "Sections"
 

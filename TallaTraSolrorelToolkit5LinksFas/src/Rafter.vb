@@ -265,7 +265,7 @@ Public Class Rafter
     Public Function HitTest(ByVal point As PointF) As Boolean
         Using path As New Drawing2D.GraphicsPath, transform As New Drawing2D.Matrix
         ' The width of the hit box is the flange width of this section.
-        Dim extent As Single = CType(Sections.Sections.SharedInstance.UniversalBeamSections(Me._sectionName), Sections.UniversalSection).FlangeWidth_mm
+        Dim extent As Single = Sections.Sections.SharedInstance.UniversalBeamSections(Me._sectionName).FlangeWidth_mm
         ' Length is taken in plan only, so z plays no part in the hit test.
         Dim length As Single = Line2DF.LengthF(_startCoordinates_mm.ToPoint3DR.ToPointF, _endCoordinates_mm.ToPoint3DR.ToPointF)
         Dim bounds As New RectangleF( _

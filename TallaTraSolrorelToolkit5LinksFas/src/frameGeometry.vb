@@ -125,7 +125,7 @@ Public Class FrameGeometry
 				Select Case .Name
 					' Change control is read from attributes only; its child nodes are not
 					' passed on.
-					Case "ChangeControl" : _changeControl.Import(CType(.Attributes, XmlAttributeCollection))
+					Case "ChangeControl" : _changeControl.Import(.Attributes)
 					Case "GridLineList"   : _gridLineList.Import(.Attributes, .ChildNodes)
 					Case "ColumnList"   : _columnList.Import(.Attributes, .ChildNodes)
 					Case "RafterList"   : _rafterList.Import(.Attributes, .ChildNodes)

@@ -91,7 +91,7 @@ Public Class General
 		For Each sourceNode As XmlNode In sourceNodes
 			With sourceNode
 				Select Case .Name
-					Case "ChangeControl" : _changeControl.Import(CType(.Attributes, XmlAttributeCollection))
+					Case "ChangeControl" : _changeControl.Import(.Attributes)
 					' Apart from change control, each section is read from its child nodes
 					' only, and its attributes are not passed on.
 					Case "References" : _projectReferences.Import(.ChildNodes)
