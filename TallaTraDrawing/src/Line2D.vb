@@ -40,7 +40,7 @@ Public Structure Line2D
         XLength = endPoint.X - startPoint.X
         YLength = endPoint.Y - startPoint.Y
 
-        Return CInt(System.Math.Atan2(YLength, XLength) * (180 / Math.PI))
+        Return CInt(System.Math.Atan2(YLength, XLength) * RADIANS_TO_DEGREE_CONVERSION_FACTOR)
     End Function
 
     Public Overloads Function Angle() As Integer
@@ -57,7 +57,7 @@ Public Structure Line2D
         XLength = endPoint.X - startPoint.X
         YLength = endPoint.Y - startPoint.Y
 
-        Return CSng(System.Math.Atan2(YLength, XLength) * (180 / Math.PI))
+        Return CSng(System.Math.Atan2(YLength, XLength) * RADIANS_TO_DEGREE_CONVERSION_FACTOR)
     End Function
 
     Public Overloads Function AngleF() As Single
@@ -74,7 +74,7 @@ Public Structure Line2D
         XLength = endPoint.X - startPoint.X
         YLength = endPoint.Y - startPoint.Y
 
-        Return System.Math.Atan2(YLength, XLength) * (180 / Math.PI)
+        Return System.Math.Atan2(YLength, XLength) * RADIANS_TO_DEGREE_CONVERSION_FACTOR
     End Function
 
     Public Overloads Function AngleR() As Double

@@ -156,7 +156,7 @@ Public Structure Line3DR
         Dim retVal As Double
         Dim radVal As Double
         radVal = YXSlope_radiansR(startPoint, endPoint)
-        retVal = radVal * (180 / Math.PI)
+        retVal = radVal * RADIANS_TO_DEGREE_CONVERSION_FACTOR
         Return retVal
     End Function
 
@@ -184,7 +184,7 @@ Public Structure Line3DR
         Dim retVal As Double
         Dim radVal As Double
         radVal = AbsYXSlope_radiansR(startPoint, endPoint)
-        retVal = radVal * (180 / Math.PI)
+        retVal = radVal * RADIANS_TO_DEGREE_CONVERSION_FACTOR
         Return retVal
     End Function
 
@@ -211,7 +211,7 @@ Public Structure Line3DR
         Dim retVal As Double
         Dim radVal As Double
         radVal = XZSlope_radiansR(startPoint, endPoint)
-        retVal = radVal * (180 / Math.PI)
+        retVal = radVal * RADIANS_TO_DEGREE_CONVERSION_FACTOR
         Return retVal
     End Function
 
@@ -236,7 +236,7 @@ Public Structure Line3DR
         Dim retVal As Double
         Dim radVal As Double
         radVal = AbsXZSlope_radiansR(startPoint, endPoint)
-        retVal = radVal * (180 / Math.PI)
+        retVal = radVal * RADIANS_TO_DEGREE_CONVERSION_FACTOR
         Return retVal
     End Function
 
@@ -261,7 +261,7 @@ Public Structure Line3DR
         Dim retVal As Double
         Dim radVal As Double
         radVal = YZSlope_radiansR(startPoint, endPoint)
-        retVal = radVal * (180 / Math.PI)
+        retVal = radVal * RADIANS_TO_DEGREE_CONVERSION_FACTOR
         Return retVal
     End Function
 
@@ -287,7 +287,7 @@ Public Structure Line3DR
         Dim retVal As Double
         Dim radVal As Double
         radVal = AbsYZSlope_radiansR(startPoint, endPoint)
-        retVal = radVal * (180 / Math.PI)
+        retVal = radVal * RADIANS_TO_DEGREE_CONVERSION_FACTOR
         Return retVal
     End Function
 
@@ -314,7 +314,7 @@ Public Structure Line3DR
         Dim retVal As Double
         Dim radVal As Double
         radVal = XYSlope_radiansR(startPoint, endPoint)
-        retVal = radVal * (180 / Math.PI)
+        retVal = radVal * RADIANS_TO_DEGREE_CONVERSION_FACTOR
         Return retVal
     End Function
 
@@ -339,7 +339,7 @@ Public Structure Line3DR
         Dim retVal As Double
         Dim radVal As Double
         radVal = AbsXYSlope_radiansR(startPoint, endPoint)
-        retVal = radVal * (180 / Math.PI)
+        retVal = radVal * RADIANS_TO_DEGREE_CONVERSION_FACTOR
         Return retVal
     End Function
 

@@ -219,7 +219,7 @@ Public Class HipRaker
 
             ' A zero run gives plus or minus 90 degrees, or NaN when the rise is also zero.
             ' Example: rise 1000 and run 1732 give about 30 degrees.
-            pitch_degreesRet = Math.Atan(RiseHeight_mm / RiseLength_mm) * (180 / Math.PI)
+            pitch_degreesRet = Math.Atan(RiseHeight_mm / RiseLength_mm) * RADIANS_TO_DEGREE_CONVERSION_FACTOR
 
             Return pitch_degreesRet
         End Get
@@ -238,7 +238,7 @@ Public Class HipRaker
 
         ' Atan2 keeps the quadrant, so the result lies from -180 to 180. Example: dx -3000 and
         ' dy 3000 give 135 degrees.
-        Return Math.Atan2(rise_mm, run_mm) * (180 / Math.PI)
+        Return Math.Atan2(rise_mm, run_mm) * RADIANS_TO_DEGREE_CONVERSION_FACTOR
     End Function
 
     Public Function AlongSlope_degrees() As Double
@@ -247,7 +247,7 @@ Public Class HipRaker
         Dim rise_mm As Double = _endCoordinates_mm.z - _startCoordinates_mm.z
         Dim run_mm As Double = _endCoordinates_mm.y - _startCoordinates_mm.y
 
-        Return Math.Atan(rise_mm / run_mm) * (180 / Math.PI)
+        Return Math.Atan(rise_mm / run_mm) * RADIANS_TO_DEGREE_CONVERSION_FACTOR
     End Function
 
     Public Function AcrossSlope_degrees() As Double
@@ -255,6 +255,6 @@ Public Class HipRaker
         Dim rise_mm As Double = _endCoordinates_mm.z - _startCoordinates_mm.z
         Dim run_mm As Double = _endCoordinates_mm.x - _startCoordinates_mm.x
 
-        Return Math.Atan(rise_mm / run_mm) * (180 / Math.PI)
+        Return Math.Atan(rise_mm / run_mm) * RADIANS_TO_DEGREE_CONVERSION_FACTOR
     End Function
 End Class

@@ -210,7 +210,7 @@ Public Class JackRafter
 
             ' A zero x run gives plus or minus 90 degrees, or NaN when the rise is also zero.
             ' Example: rise 500 and run 866 give about 30 degrees.
-            pitch_degreesRet = Math.Atan(RiseHeight_mm / RiseLength_mm) * (180 / Math.PI)
+            pitch_degreesRet = Math.Atan(RiseHeight_mm / RiseLength_mm) * RADIANS_TO_DEGREE_CONVERSION_FACTOR
 
             Return pitch_degreesRet
         End Get
@@ -229,7 +229,7 @@ Public Class JackRafter
 
         ' Quadrant-aware, with a result from -180 to 180. Example: dx 0 and dy -2000 give -90
         ' degrees.
-        Return Math.Atan2(rise_mm, run_mm) * (180 / Math.PI)
+        Return Math.Atan2(rise_mm, run_mm) * RADIANS_TO_DEGREE_CONVERSION_FACTOR
     End Function
 
     Public Function AlongSlope_degrees() As Double
@@ -238,7 +238,7 @@ Public Class JackRafter
         Dim rise_mm As Double = _endCoordinates_mm.z - _startCoordinates_mm.z
         Dim run_mm As Double = _endCoordinates_mm.y - _startCoordinates_mm.y
 
-        Return Math.Atan(rise_mm / run_mm) * (180 / Math.PI)
+        Return Math.Atan(rise_mm / run_mm) * RADIANS_TO_DEGREE_CONVERSION_FACTOR
     End Function
 
     Public Function AcrossSlope_degrees() As Double
@@ -246,6 +246,6 @@ Public Class JackRafter
         Dim rise_mm As Double = _endCoordinates_mm.z - _startCoordinates_mm.z
         Dim run_mm As Double = _endCoordinates_mm.x - _startCoordinates_mm.x
 
-        Return Math.Atan(rise_mm / run_mm) * (180 / Math.PI)
+        Return Math.Atan(rise_mm / run_mm) * RADIANS_TO_DEGREE_CONVERSION_FACTOR
     End Function
 End Class

@@ -316,7 +316,7 @@ Public Class Rafter
         Get
             ' Example: a rise of 1000 over a run of 1732 gives about 30. A zero run gives plus or
             ' minus 90, or NaN when the rise is also zero.
-            Return Math.Atan(RiseHeight_mm / RiseLength_mm) * (180 / PI)
+            Return Math.Atan(RiseHeight_mm / RiseLength_mm) * RADIANS_TO_DEGREE_CONVERSION_FACTOR
         End Get
     End Property
     Public Function PlanSlope_degrees() As Double
@@ -328,27 +328,27 @@ Public Class Rafter
         Dim planYLength As Double = _endCoordinates_mm.y - _startCoordinates_mm.y
         ' The result runs from -180 to 180, measured from +x towards +y. Example: dx 1000 and dy
         ' -1000 give -45.
-        Return Math.Atan2(planYLength, planXLength) * (180 / PI)
+        Return Math.Atan2(planYLength, planXLength) * RADIANS_TO_DEGREE_CONVERSION_FACTOR
     End Function
     Public Function AlongSlope_degrees() As Double
         Dim lengthZ As Double = _endCoordinates_mm.z - _startCoordinates_mm.z
         Dim lengthY As Double = _endCoordinates_mm.y - _startCoordinates_mm.y
         ' Uses the signed y difference, so unlike Pitch_degrees the sign flips when the rafter
         ' runs towards -y. A zero y difference gives plus or minus 90, or NaN.
-        Return Math.Atan(lengthZ / lengthY) * (180 / PI)
+        Return Math.Atan(lengthZ / lengthY) * RADIANS_TO_DEGREE_CONVERSION_FACTOR
     End Function
     Public Function AlongAngle_degrees() As Double
         Dim lengthY As Double = _endCoordinates_mm.y - _startCoordinates_mm.y
         Dim lengthZ As Double = _endCoordinates_mm.z - _startCoordinates_mm.z
         ' Atan2 keeps the quadrant, so the result runs from -180 to 180. AlongSlope_degrees stays
         ' within -90 to 90.
-        Return Math.Atan2(lengthZ, lengthY) * (180 / PI)
+        Return Math.Atan2(lengthZ, lengthY) * RADIANS_TO_DEGREE_CONVERSION_FACTOR
     End Function
     Public Function AcrossSlope_degrees() As Double
         Dim lengthZ As Double = _endCoordinates_mm.z - _startCoordinates_mm.z
         Dim lengthX As Double = _endCoordinates_mm.x - _startCoordinates_mm.x
         ' Has the same zero-length cases as AlongSlope_degrees, measured against x instead of y.
-        Return Math.Atan(lengthZ / lengthX) * (180 / PI)
+        Return Math.Atan(lengthZ / lengthX) * RADIANS_TO_DEGREE_CONVERSION_FACTOR
     End Function
 
 #End Region
