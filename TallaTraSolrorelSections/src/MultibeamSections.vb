@@ -63,16 +63,16 @@ Inherits CollectionBase
 
   Default Public ReadOnly Property Item(ByVal sectionReference As String) As MultibeamSection
     Get
-      Dim breturnValue As MultibeamSection = Nothing
+      Dim returnValue As MultibeamSection = Nothing
       For Each multibeamSection As MultibeamSection In Me
         ' This is an exact match and the first hit wins. Nothing is returned when no section
         ' matches.
         If multibeamSection.SectionReference = sectionReference Then
-          breturnValue = multibeamSection
+          returnValue = multibeamSection
           Exit For
         End If
       Next multibeamSection
-      Return breturnValue
+      Return returnValue
     End Get
   End Property
 

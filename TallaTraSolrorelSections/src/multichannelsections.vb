@@ -39,9 +39,9 @@ Public Class MultichannelSections
     Default Public ReadOnly Property Item(ByVal sectionReference As String) As MultichannelSection
         Get
 
-            For Each MultichannelSectionsection As MultichannelSection In Me
-                If MultichannelSectionsection.SectionReference = sectionReference Then
-                    Return MultichannelSectionsection
+            For Each multichannelSection As MultichannelSection In Me
+                If multichannelSection.SectionReference = sectionReference Then
+                    Return multichannelSection
                 End If
             Next
 
@@ -60,9 +60,9 @@ Public Class MultichannelSections
         Dim sourceNode As XmlNode
         For Each sourceNode In sourceNodes
             With sourceNode
-                Dim MultichannelSectionsection As New MultichannelSection()
-                MultichannelSectionsection.Import(.ChildNodes)
-                Me.Add(MultichannelSectionsection)
+                Dim multichannelSection As New MultichannelSection()
+                multichannelSection.Import(.ChildNodes)
+                Me.Add(multichannelSection)
             End With
         Next
     End Sub
@@ -72,8 +72,8 @@ Public Class MultichannelSections
         If Count > 0 Then
             With writer
                 .WriteStartElement("MultichannelSections")
-                For Each MultichannelSectionsection As MultichannelSection In Me
-                    MultichannelSectionsection.Export(writer)
+                For Each multichannelSection As MultichannelSection In Me
+                    multichannelSection.Export(writer)
                 Next
                 .WriteEndElement()
             End With

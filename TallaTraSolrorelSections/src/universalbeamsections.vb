@@ -44,9 +44,9 @@ Private _parent As Object = Nothing
     Default Public ReadOnly Property Item(ByVal sectionReference As String) As UniversalBeamSection
         Get
 
-            For Each UniversalBeamSectionsection As UniversalBeamSection In Me
-                If UniversalBeamSectionsection.SectionReference = sectionReference Then
-                    Return UniversalBeamSectionsection
+            For Each universalBeamSection As UniversalBeamSection In Me
+                If universalBeamSection.SectionReference = sectionReference Then
+                    Return universalBeamSection
                 End If
             Next
 
@@ -66,9 +66,9 @@ Private _parent As Object = Nothing
         Dim sourceNode As XmlNode
         For Each sourceNode In sourceNodes
             With sourceNode
-                Dim UniversalBeamSectionsection As New UniversalBeamSection()
-                UniversalBeamSectionsection.Import(.ChildNodes)
-                Me.Add(UniversalBeamSectionsection)
+                Dim universalBeamSection As New UniversalBeamSection()
+                universalBeamSection.Import(.ChildNodes)
+                Me.Add(universalBeamSection)
             End With
         Next
     End Sub
@@ -79,8 +79,8 @@ Private _parent As Object = Nothing
         If Count > 0 Then
             With writer
                 .WriteStartElement("UniversalBeamSections")
-                For Each UniversalBeamSectionsection As UniversalBeamSection In Me
-                    UniversalBeamSectionsection.Export(writer)
+                For Each universalBeamSection As UniversalBeamSection In Me
+                    universalBeamSection.Export(writer)
                 Next
                 .WriteEndElement()
             End With
