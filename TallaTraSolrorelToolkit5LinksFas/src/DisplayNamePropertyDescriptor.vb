@@ -58,18 +58,18 @@ Public Class DisplayNamePropertyDescriptor
         Get
             ' Falls back to the wrapped caption, normally the property name, when no label
             ' attribute is present.
-            Dim relNode As String = basePropertyDescriptor.DisplayName
+            Dim displayNameText As String = basePropertyDescriptor.DisplayName
             With basePropertyDescriptor
                 For Each att As Attribute In .Attributes
                     ' Matches this namespace's attribute by exact type, so a subclass of it is
                     ' not recognised.
                     If att.GetType.Equals(GetType(DisplayNameAttribute)) Then
-                        relNode = CType(att, DisplayNameAttribute).DisplayName
+                        displayNameText = CType(att, DisplayNameAttribute).DisplayName
                         Exit For
                     End If
                 Next
             End With
-            Return relNode
+            Return displayNameText
         End Get
     End Property
 

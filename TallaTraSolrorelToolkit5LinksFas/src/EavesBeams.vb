@@ -300,8 +300,8 @@ Public Class EavesBeamList
                 ' The stamp is written before the member lists, inside the same EavesBeamList
                 ' element.
                 _changeControl.Export(xmlTextWriter)
-                For Each billofmaterial As MemberBeamList In Me
-                    billofmaterial.Export(xmlTextWriter)
+                For Each memberBeamList As MemberBeamList In Me
+                    memberBeamList.Export(xmlTextWriter)
                 Next
                 .WriteEndElement()
             End With

@@ -326,13 +326,13 @@ Public Class SupportMembers
 		' An empty collection writes no element at all. Ids are joined with a trailing space,
 		' which Import trims off.
 		If Count > 0 Then
-			Dim holdArray As String
-			holdArray = ""
+			Dim supportMemberIds As String
+			supportMemberIds = ""
 			Dim memberItem As SupportMember
 			For Each memberItem In Me
-				holdArray = holdArray & memberItem.MemberId & " "
+				supportMemberIds = supportMemberIds & memberItem.MemberId & " "
 			Next
-			xmlTextWriter.WriteElementString("SupportMemberId", holdArray)
+			xmlTextWriter.WriteElementString("SupportMemberId", supportMemberIds)
 		End If
 
 	End Sub
