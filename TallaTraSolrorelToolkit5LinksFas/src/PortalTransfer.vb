@@ -1430,8 +1430,7 @@ Public Class PortalTransfer
           ' ascending pass adds LHS runs and stops at the first RHS position, so every LHS
           ' position must lie below every RHS one for all of them to be laid out.
           If importedPurlinLayoutOverride AndAlso topPurlinLB_mmList.Count > 0 Then
-            Dim sortingList As New ArrayList
-            sortingList = CType(topPurlinLB_mmList.Clone, ArrayList)
+            Dim sortingList As ArrayList = CType(topPurlinLB_mmList.Clone, ArrayList)
             topPurlinLB_mmList.Sort()
             Dim sortedIndex As Integer = 0
             For spanIndex As Integer = 0 To topPurlinLB_mmList.Count - 1
@@ -1516,8 +1515,7 @@ Public Class PortalTransfer
           ' layout override on, portalPurlinsImported is never set, so purlin positions and
           ' restraint positions are both laid out for the frame.
           If Not portalPurlinsImported AndAlso bottomPurlinLB_mmList.Count > 0 Then
-            Dim sortingList As New ArrayList
-            sortingList = CType(bottomPurlinLB_mmList.Clone, ArrayList)
+            Dim sortingList As ArrayList = CType(bottomPurlinLB_mmList.Clone, ArrayList)
 
             bottomPurlinLB_mmList.Sort()
             Dim sortedIndex As Integer = 0
