@@ -40,7 +40,7 @@ Public Structure Line2D
         XLength = endPoint.X - startPoint.X
         YLength = endPoint.Y - startPoint.Y
 
-        Return CInt(System.Math.Atan2(YLength, XLength) * (180 / Math.PI))
+        Return CInt(System.Math.Atan2(YLength, XLength) * RADIANS_TO_DEGREE_CONVERSION_FACTOR)
     End Function
 
     Public Overloads Function Angle() As Integer
@@ -57,7 +57,7 @@ Public Structure Line2D
         XLength = endPoint.X - startPoint.X
         YLength = endPoint.Y - startPoint.Y
 
-        Return CSng(System.Math.Atan2(YLength, XLength) * (180 / Math.PI))
+        Return CSng(System.Math.Atan2(YLength, XLength) * RADIANS_TO_DEGREE_CONVERSION_FACTOR)
     End Function
 
     Public Overloads Function AngleF() As Single
@@ -74,7 +74,7 @@ Public Structure Line2D
         XLength = endPoint.X - startPoint.X
         YLength = endPoint.Y - startPoint.Y
 
-        Return System.Math.Atan2(YLength, XLength) * (180 / Math.PI)
+        Return System.Math.Atan2(YLength, XLength) * RADIANS_TO_DEGREE_CONVERSION_FACTOR
     End Function
 
     Public Overloads Function AngleR() As Double
@@ -107,8 +107,8 @@ Public Structure Line2D
     End Function
 
     Public Overloads Shared Function LengthR(ByVal startPoint As Point, ByVal endPoint As Point) As Double
-        Return CDbl(Math.Sqrt(Math.Pow(CDbl(System.Math.Abs(endPoint.X - startPoint.X)), CDbl(2)) + _
-        Math.Pow(CDbl(System.Math.Abs(endPoint.Y - startPoint.Y)), CDbl(2))))
+        Return Math.Sqrt(Math.Pow(CDbl(System.Math.Abs(endPoint.X - startPoint.X)), CDbl(2)) + _
+        Math.Pow(CDbl(System.Math.Abs(endPoint.Y - startPoint.Y)), CDbl(2)))
     End Function
 
     Public Overloads Function LengthR() As Double
