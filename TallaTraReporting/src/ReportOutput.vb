@@ -120,12 +120,8 @@ Public NotInheritable Class ReportOutput
         _psd.PrinterSettings = CType(_report, PrintDocument).PrinterSettings
 
         If pd.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            Try
-                ' Print errors are passed on to the caller.
-                CType(_report, PrintDocument).Print()
-            Catch ex As Exception
-                Throw
-            End Try
+            ' Print errors are passed on to the caller.
+            CType(_report, PrintDocument).Print()
         End If
 
     End Sub
