@@ -10,7 +10,6 @@ Partial Public Class WordOutput
     Private m_strPathToWordTemplates As String
     Private bStayOpen As Boolean = False
     Private blnCreated As Boolean = False
-    Private m_strTemplateReport As String
 
     Public Property Report() As String
         Get
@@ -124,8 +123,7 @@ Partial Public Class WordOutput
         If _objreports Is Nothing Then Exit Sub
         Dim strTemplate As String = _objreports.GetTemplateLocation(ReportName, Cancel)
         If Cancel = True Then Exit Sub
-        m_strTemplateReport = ReportName
-        If TemplateAvailable(strTemplate) = True Then
+        If TemplateAvailable(strTemplate, ReportName) = True Then
             m_objword.Documents.Add(strTemplate)
             m_objword.ActiveDocument.Repaginate()
             ' Runs after the new document is created from the template, so the implementer's code
@@ -156,16 +154,16 @@ Partial Public Class WordOutput
     ''' An existing template file is used unchanged. Otherwise it is written out, and False is
     ''' returned if the implementer cancels.
     ''' </summary>
-    Private Function TemplateAvailable(ByVal TemplateLocation As String) As Boolean
+    Private Function TemplateAvailable(ByVal TemplateLocation As String, ByVal ReportName As String) As Boolean
         If File.Exists(TemplateLocation) = True Then
             Return True
         End If
-        If TemplateCreated(TemplateLocation) = True Then
+        If TemplateCreated(TemplateLocation, ReportName) = True Then
             Return True
         End If
     End Function
 
-    Private Function TemplateCreated(ByVal TemplateLocation As String) As Boolean
+    Private Function TemplateCreated(ByVal TemplateLocation As String, ByVal ReportName As String) As Boolean
         ' Creating the folder first lets the FileStream below open a path whose folder is missing.
         If Directory.Exists(Path.GetDirectoryName(TemplateLocation)) = False Then
             Directory.CreateDirectory(Path.GetDirectoryName(TemplateLocation))
@@ -177,7 +175,7 @@ Partial Public Class WordOutput
 
         Dim blnCancel As Boolean
         ' The data is requested for the name passed to ExecuteReport.
-        bytData = _objreports.GetTemplateData(m_strTemplateReport, blnCancel)
+        bytData = _objreports.GetTemplateData(ReportName, blnCancel)
         If blnCancel = False Then
 
             intFile = FreeFile()
