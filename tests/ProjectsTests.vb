@@ -163,6 +163,19 @@ Public Class ProjectsTests
   End Sub
 
   ''' <summary>
+  ''' Face 1 of an 18 m long frame loses zone B (18 m less b) once a 10 m apex makes b the whole 18 m.
+  ''' </summary>
+  <Fact>
+  Public Sub RecalculatedZoneWithNoSizeLeftIsRemoved()
+    Dim p As Project = Designed(BuildingDimensions.RoofTypes.DuoPitched, 1, 3)
+    Dim zones As ExternalPressureCoefficientZones = p.ExternalPressureCoefficients.RoofExternalPressureCoefficientFrames(0).ExternalPressureCoefficientFaces(0).ExternalPressureCoefficientZones
+    Assert.NotNull(zones("B"))
+    p.BuildingDimensions.BuildingDimensionsFrames(0).ApexHeight_mm = 10000
+    p.ExternalPressureCoefficients.Calculate()
+    Assert.Null(zones("B"))
+  End Sub
+
+  ''' <summary>
   ''' A building of 6 m bays, 15 m wide a frame, three across a hipped one, calculated as the program calculates it.
   ''' </summary>
   Private Shared Function Designed(roofType As BuildingDimensions.RoofTypes, frames As Integer, bays As Integer) As Project

@@ -181,10 +181,10 @@ Public Class ExternalPressureCoefficientZones
 
             Dim vCP As ExternalPressureCoefficientZone
             ' Every existing zone is first marked for purging. AddZone clears the mark on each
-            ' zone the control still reports as valid, and the reverse loop below removes whatever
-            ' is still marked. The collection therefore ends up holding exactly the zones valid
-            ' for this frame, face and roof shape, and zones that survive keep their object
-            ' identity.
+            ' zone the control still reports as valid and whose ZoneDimensions are valid, and the
+            ' reverse loop below removes whatever is still marked. The collection therefore ends
+            ' up holding exactly the zones valid for this frame, face and roof shape, and zones
+            ' that survive keep their object identity.
             For Each vCP In Me
                 vCP.PurgeZone = True
             Next
@@ -764,9 +764,9 @@ Public Class ExternalPressureCoefficientZones
                     ezvar = New ExternalPressureCoefficientZone(Me)
                 End If
 
-                ezvar.PurgeZone = False
                 Dim zd As New ZoneDimensions(ezvar, breCpControl, frame, buildingDimensions)
                 If zd.Valid Then
+                    ezvar.PurgeZone = False
                     ezvar.ZoneIndex = zoneIndex
                     ezvar.ZoneString = .ZoneString
                     ' Both strings are reset on every calculation, so a "+ve"/"-ve" label added by
