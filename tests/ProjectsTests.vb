@@ -175,6 +175,17 @@ Public Class ProjectsTests
     Assert.Null(zones("B"))
   End Sub
 
+  <Fact>
+  Public Sub CopiedProjectTakesTheTitleButNotTheSourcesSections()
+    Dim source As Project = Designed(BuildingDimensions.RoofTypes.DuoPitched, 1, 1)
+    source.Title = "Shed"
+    Dim copy As New Project()
+    source.CopyTo(copy)
+    Assert.Equal("Shed", copy.Title)
+    Assert.NotSame(source.Site, copy.Site)
+    Assert.Same(source, source.Site.Parent)
+  End Sub
+
   ''' <summary>
   ''' A building of 6 m bays, 15 m wide a frame, three across a hipped one, calculated as the program calculates it.
   ''' </summary>

@@ -499,7 +499,9 @@ Public NotInheritable Class Project
 
   ''' <summary>
   ''' Properties are matched by position. Each destination property is first set to Nothing and then
-  ''' given the source value when the names at that index agree.
+  ''' given the source value when the names at that index agree. Only String and value properties
+  ''' are copied: the sections (BuildingDimensions, Site and the rest) cannot be set to Nothing and
+  ''' are not shared, so the destination keeps its own.
   ''' </summary>
   Public Sub CopyTo(ByVal destinationObject As Project)
     ' Get the properties
@@ -508,6 +510,7 @@ Public NotInheritable Class Project
 
     ' Loop through each of the properties updating nothing items and string items
     For i As Integer = 0 To sourceProperties.Count - 1
+      If Not destinationProperties.Item(i).PropertyType.IsValueType AndAlso destinationProperties.Item(i).PropertyType IsNot GetType(String) Then Continue For
       destinationProperties.Item(i).SetValue(destinationObject, Nothing)
 
       If destinationProperties.Item(i).Name = sourceProperties.Item(i).Name Then
