@@ -187,6 +187,27 @@ Public Class ProjectsTests
   End Sub
 
   ''' <summary>
+  ''' Along the building a drift's length runs on X and its width on Y, in its plan polygon and in
+  ''' its position text alike.
+  ''' </summary>
+  <Fact>
+  Public Sub DriftAlongTheBuildingReportsTheCornersOfItsPolygon()
+    Designed(BuildingDimensions.RoofTypes.DuoPitched, 1, 3)
+    Dim drift As New SnowLoadCase(Project.SharedInstance.SnowLoadCases)
+    drift.DriftScenario = SnowLoadCase.DriftScenarios.SignificantObstructionOnFlatRoof
+    drift.DriftType = SnowLoadCase.DriftTypes.DriftAlongBuilding
+    drift.HorizontalDimension_b1_mm = 10000
+    drift.HorizontalDimension_b2_mm = 10000
+    drift.ObstructionVerticalHeights_ho1_mm = 1200
+    drift.ObstructionVerticalHeights_ho2_mm = 1200
+    drift.Drift1_Origin_mm = New TallaTra.Drawing.Point3D(100, 200, 0)
+    drift.Drift2_Origin_mm = New TallaTra.Drawing.Point3D(300, 400, 0)
+    Dim corners As String = "({0}, {1}), ({0}, {2}), ({3}, {2}), ({3}, {1})"
+    Assert.Equal(String.Format(corners, 100, 200, 200 + drift.DriftWidth_Ws1_mm, 100 + drift.DriftLength_Ls1_mm), drift.FormattedDrift1_Position_mm)
+    Assert.Equal(String.Format(corners, 300, 400, 400 + drift.DriftWidth_Ws2_mm, 300 + drift.DriftLength_Ls2_mm), drift.FormattedDrift2_Position_mm)
+  End Sub
+
+  ''' <summary>
   ''' A building of 6 m bays, 15 m wide a frame, three across a hipped one, calculated as the program calculates it.
   ''' </summary>
   Private Shared Function Designed(roofType As BuildingDimensions.RoofTypes, frames As Integer, bays As Integer) As Project

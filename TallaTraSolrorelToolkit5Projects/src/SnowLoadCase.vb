@@ -556,18 +556,20 @@ Public Class SnowLoadCase
     ' The delimited polygon string
     Public ReadOnly Property FormattedDrift1_Position_mm() As String
         Get
-            ' Corners run from the origin, up Y by the length, across X by the width, then back
-            ' down. This string always puts the length on Y and the width on X, whatever DriftType
-            ' is.
+            ' Corners run from the origin, up Y, across X, then back down, as in
+            ' Drift1_PlanToPolygon2DF: across the building the length is on Y and the width on X,
+            ' along it the two swap.
+            Dim extentY_mm As Integer = If(_driftType = DriftTypes.DriftAcrossBuilding, DriftLength_Ls1_mm, DriftWidth_Ws1_mm)
+            Dim extentX_mm As Integer = If(_driftType = DriftTypes.DriftAcrossBuilding, DriftWidth_Ws1_mm, DriftLength_Ls1_mm)
             Dim formatString As String = "({0}, {1}), ({2}, {3}), ({4}, {5}), ({6}, {7})"
             Dim formattedCoordinate1a_mm As String = String.Format(formatString, _
                                                   _drift1_Origin_mm.X, _
                                                   _drift1_Origin_mm.Y, _
                                                   _drift1_Origin_mm.X, _
-                                                  _drift1_Origin_mm.Y + DriftLength_Ls1_mm, _
-                                                  _drift1_Origin_mm.X + DriftWidth_Ws1_mm, _
-                                                  _drift1_Origin_mm.Y + DriftLength_Ls1_mm, _
-                                                  _drift1_Origin_mm.X + DriftWidth_Ws1_mm, _
+                                                  _drift1_Origin_mm.Y + extentY_mm, _
+                                                  _drift1_Origin_mm.X + extentX_mm, _
+                                                  _drift1_Origin_mm.Y + extentY_mm, _
+                                                  _drift1_Origin_mm.X + extentX_mm, _
                                                   _drift1_Origin_mm.Y)
             Return formattedCoordinate1a_mm
         End Get
@@ -575,15 +577,17 @@ Public Class SnowLoadCase
     Public ReadOnly Property FormattedDrift2_Position_mm() As String
         Get
             If Drift2Applicable Then
+                Dim extentY_mm As Integer = If(_driftType = DriftTypes.DriftAcrossBuilding, DriftLength_Ls2_mm, DriftWidth_Ws2_mm)
+                Dim extentX_mm As Integer = If(_driftType = DriftTypes.DriftAcrossBuilding, DriftWidth_Ws2_mm, DriftLength_Ls2_mm)
                 Dim formatString As String = "({0}, {1}), ({2}, {3}), ({4}, {5}), ({6}, {7})"
                 Dim formattedCoordinate2a_mm As String = String.Format(formatString, _
                                                       _drift2_Origin_mm.X, _
                                                       _drift2_Origin_mm.Y, _
                                                       _drift2_Origin_mm.X, _
-                                                      _drift2_Origin_mm.Y + DriftLength_Ls2_mm, _
-                                                      _drift2_Origin_mm.X + DriftWidth_Ws2_mm, _
-                                                      _drift2_Origin_mm.Y + DriftLength_Ls2_mm, _
-                                                      _drift2_Origin_mm.X + DriftWidth_Ws2_mm, _
+                                                      _drift2_Origin_mm.Y + extentY_mm, _
+                                                      _drift2_Origin_mm.X + extentX_mm, _
+                                                      _drift2_Origin_mm.Y + extentY_mm, _
+                                                      _drift2_Origin_mm.X + extentX_mm, _
                                                       _drift2_Origin_mm.Y)
                 Return formattedCoordinate2a_mm
             Else
