@@ -84,6 +84,43 @@ Public Class SectionsTests
   End Sub
 
   <Fact>
+  Public Sub SectionsFileReadsTheSameUnderEitherDecimalSeparator()
+    ' An eaves beam written under a decimal comma is read under a decimal point, and an uplift
+    ' row in the shipped files' decimal points is read under a decimal comma.
+    Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+    Dim written As String = Path.GetTempFileName()
+    Dim uplift As String = Path.GetTempFileName()
+    Try
+      Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+      Dim eavesBeams As New EavesBeamSections
+      Dim eavesBeam As New EavesBeamSection
+      eavesBeam.SectionReference = "EB 212.5"
+      eavesBeam.SectionDepth_mm = 212.5F
+      eavesBeams.Add(eavesBeam)
+      Using writer As New XmlTextWriter(written, Text.Encoding.UTF8)
+        writer.WriteStartElement("Sections")
+        eavesBeams.Export(writer)
+        writer.WriteEndElement()
+      End Using
+      Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+      _catalogue.Import(written, "", written, "")
+      Assert.Equal(212.5F, _catalogue.EavesBeamSections("EB 212.5").SectionDepth_mm)
+
+      File.WriteAllText(uplift, "<WindUpliftLookUp><WindUpliftModificationFactor><NumberOfRestraints>1</NumberOfRestraints>" & _
+        "<OuterFibre><SectionReference>M 8.2</SectionReference><Breakpoint><BreakpointSpan_m>8.2</BreakpointSpan_m>" & _
+        "<SectionModification_factor>0.9</SectionModification_factor><SpecificCentresRequirement_m>2.0</SpecificCentresRequirement_m>" & _
+        "</Breakpoint></OuterFibre></WindUpliftModificationFactor></WindUpliftLookUp>")
+      Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+      _catalogue.Import(uplift, "", uplift, "")
+      Assert.Equal(0.9, _catalogue.WindUpliftModificationFactors(1, "M 8.2", 8.2).SectionModification_factor)
+    Finally
+      Threading.Thread.CurrentThread.CurrentCulture = culture
+      File.Delete(written)
+      File.Delete(uplift)
+    End Try
+  End Sub
+
+  <Fact>
   Public Sub ShippedTransferSchemaValidatesAnExportedTransfer()
     Dim transfer As New PortalTransfer
     Dim rafter As New Rafter

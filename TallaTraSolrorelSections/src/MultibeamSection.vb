@@ -371,10 +371,9 @@ Public Class MultibeamSection
 
 	''' <summary>
 	''' Reads one section from its child elements by name. Unknown names are skipped, absent
-	''' ones keep their current value, and a repeated name keeps the last value. CSng and CInt
-	''' parse with the current culture and throw on non-numeric text. A file written by Export
-	''' may therefore not read back correctly under a culture with a different decimal
-	''' separator.
+	''' ones keep their current value, and a repeated name keeps the last value. Single.Parse
+	''' reads the invariant culture's decimal point, as Export writes it, whatever the machine's
+	''' culture; it and CInt throw on non-numeric text.
 	''' </summary>
 	Friend Sub Import(ByVal sourceNodes As XmlNodeList)
 
@@ -387,72 +386,72 @@ Public Class MultibeamSection
                    Case "SleeveReference"
                        _sleeveReference = c.InnerText
                    Case "SelfWeight_W_kgm"
-                       _selfWeight_W_kgm = CSng(c.InnerText)
+                       _selfWeight_W_kgm = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                        ' The stored value is in kN per metre: 10 kg/m gives 0.0981. Every load
                        ' sum below adds it directly to loads in kN.
                        _totalWeight_kgm = _selfWeight_W_kgm * 0.00981F
                    Case "SectionDepth_mm"
                        _sectionDepth_mm = CInt(c.InnerText)
                    Case "FlangeWidth_mm"
-                       _flangeWidth_mm = CSng(c.InnerText)
+                       _flangeWidth_mm = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                    Case "MiddleWebHeight_mm"
-                       _middleWebHeight_mm = CSng(c.InnerText)
+                       _middleWebHeight_mm = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                    Case "OverallGaugeThickness_mm"
-                       _overallGaugeThickness_mm = CSng(c.InnerText)
+                       _overallGaugeThickness_mm = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                        ' Core gauge is the overall gauge less 0.04 mm: 1.60 gives 1.56. Every
                        ' capacity formula divides by it, so the overall gauge must exceed 0.04.
                        _coreGaugeThickness_mm = _overallGaugeThickness_mm - 0.04F
                    Case "LipWidth_mm"
-                       _lipWidth_mm = CSng(c.InnerText)
+                       _lipWidth_mm = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                    Case "LipHeight_mm"
-                       _lipHeight_mm = CSng(c.InnerText)
+                       _lipHeight_mm = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                    Case "WebArcRadiusOuter_mm"
-                       _webArcRadiusOuter_mm = CSng(c.InnerText)
+                       _webArcRadiusOuter_mm = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                    Case "WebArcRadiusInner_mm"
-                       _webArcRadiusInner_mm = CSng(c.InnerText)
+                       _webArcRadiusInner_mm = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                    Case "FlangeArcRadiusOuter_mm"
-                       _flangeArcRadiusOuter_mm = CSng(c.InnerText)
+                       _flangeArcRadiusOuter_mm = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                    Case "FlangeArcRadiusInner_mm"
-                       _flangeArcRadiusInner_mm = CSng(c.InnerText)
+                       _flangeArcRadiusInner_mm = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                    Case "WebIndent_mm"
-                       _webIndent_mm = CSng(c.InnerText)
+                       _webIndent_mm = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                    Case "OuterWebHeight_mm"
-                       _outerWebHeight_mm = CSng(c.InnerText)
+                       _outerWebHeight_mm = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                    Case "SectionModulus_Zxx_cm3"
-                       _sectionModulus_Zxx_cm3 = CSng(c.InnerText)
+                       _sectionModulus_Zxx_cm3 = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                    Case "YieldStress_Y_Nmm2"
                        _yieldStress_Y_Nmm2 = CInt(c.InnerText)
                    Case "Download_AdjustmentFactor"
-                       _download_AdjustmentFactor = CSng(c.InnerText)
+                       _download_AdjustmentFactor = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                    Case "Download_SleeveFactor"
-                       _download_SleeveFactor = CSng(c.InnerText)
+                       _download_SleeveFactor = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                    Case "SingleSpanUplift_AdjustmentFactor"
-                       _singleSpanUplift_AdjustmentFactor = CSng(c.InnerText)
+                       _singleSpanUplift_AdjustmentFactor = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                    Case "Uplift_AdjustmentFactor"
-                       _uplift_AdjustmentFactor = CSng(c.InnerText)
+                       _uplift_AdjustmentFactor = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                    Case "Uplift_SleeveFactor"
-                       _uplift_SleeveFactor = CSng(c.InnerText)
+                       _uplift_SleeveFactor = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                    Case "YoungsModulus_E_kNcm2"
-                       _youngsModulus_E_kNcm2 = CSng(c.InnerText)
+                       _youngsModulus_E_kNcm2 = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                        ' This scales the kN/cm² input by 100: 21000 gives 2100000.
                        ' UpliftCapacityRatio uses this scaled value as E.
                        _youngsModulus_E_kNmm2 = _youngsModulus_E_kNcm2 * 100.0F
                    Case "SectionInertia_Ixx_cm4"
-                       _sectionInertia_Ixx_cm4 = CSng(c.InnerText)
+                       _sectionInertia_Ixx_cm4 = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                    Case "SectionInertia_Iyy_cm4"
-                       _sectionInertia_Iyy_cm4 = CSng(c.InnerText)
+                       _sectionInertia_Iyy_cm4 = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                        ' 1 cm⁴ is 10,000 mm⁴, so 100 cm⁴ gives 1,000,000 mm⁴.
                        _sectionInertia_Iyy_mm4 = _sectionInertia_Iyy_cm4 * 10000.0F
                    Case "HorizontalCladdingSectionModulus_Zxx_cm3"
-                       _horizontalCladdingSectionModulus_Zxx_cm3 = CSng(c.InnerText)
+                       _horizontalCladdingSectionModulus_Zxx_cm3 = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                    Case "Area_A_cm2"
-                       _area_A_cm2 = CSng(c.InnerText)
+                       _area_A_cm2 = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                        ' 1 cm² is 100 mm², so 5 cm² gives 500 mm².
                        _area_A_mm2 = _area_A_cm2 * 100.0F
                    Case "MinimumRecommendedSpan_m"
-                       _minimumRecommendedSpan_m = CSng(c.InnerText)
+                       _minimumRecommendedSpan_m = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                    Case "MaximumRecommendedSpan_m"
-                       _maximumRecommendedSpan_m = CSng(c.InnerText)
+                       _maximumRecommendedSpan_m = Single.Parse(c.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                End Select
                c = Nothing
            Next
@@ -478,33 +477,33 @@ Public Class MultibeamSection
                .WriteStartElement("Section")
                .WriteElementString("SectionReference", _sectionReference)
                .WriteElementString("SleeveReference", _sleeveReference)
-               .WriteElementString("SelfWeight_W_kgm", _selfWeight_W_kgm.ToString)
+               .WriteElementString("SelfWeight_W_kgm", _selfWeight_W_kgm.ToString(System.Globalization.CultureInfo.InvariantCulture))
                .WriteElementString("SectionDepth_mm", _sectionDepth_mm.ToString)
-               .WriteElementString("FlangeWidth_mm", _flangeWidth_mm.ToString)
-               .WriteElementString("MiddleWebHeight_mm", _middleWebHeight_mm.ToString)
-               .WriteElementString("OverallGaugeThickness_mm", _overallGaugeThickness_mm.ToString)
-               .WriteElementString("LipWidth_mm", _lipWidth_mm.ToString)
-               .WriteElementString("LipHeight_mm", _lipHeight_mm.ToString)
-               .WriteElementString("WebArcRadiusOuter_mm", _webArcRadiusOuter_mm.ToString)
-               .WriteElementString("WebArcRadiusInner_mm", _webArcRadiusInner_mm.ToString)
-               .WriteElementString("FlangeArcRadiusOuter_mm", _flangeArcRadiusOuter_mm.ToString)
-               .WriteElementString("FlangeArcRadiusInner_mm", _flangeArcRadiusInner_mm.ToString)
-               .WriteElementString("WebIndent_mm", _webIndent_mm.ToString)
-               .WriteElementString("OuterWebHeight_mm", _outerWebHeight_mm.ToString)
-               .WriteElementString("SectionModulus_Zxx_cm3", _sectionModulus_Zxx_cm3.ToString)
+               .WriteElementString("FlangeWidth_mm", _flangeWidth_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("MiddleWebHeight_mm", _middleWebHeight_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("OverallGaugeThickness_mm", _overallGaugeThickness_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("LipWidth_mm", _lipWidth_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("LipHeight_mm", _lipHeight_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("WebArcRadiusOuter_mm", _webArcRadiusOuter_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("WebArcRadiusInner_mm", _webArcRadiusInner_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("FlangeArcRadiusOuter_mm", _flangeArcRadiusOuter_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("FlangeArcRadiusInner_mm", _flangeArcRadiusInner_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("WebIndent_mm", _webIndent_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("OuterWebHeight_mm", _outerWebHeight_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("SectionModulus_Zxx_cm3", _sectionModulus_Zxx_cm3.ToString(System.Globalization.CultureInfo.InvariantCulture))
                .WriteElementString("YieldStress_Y_Nmm2", _yieldStress_Y_Nmm2.ToString)
-               .WriteElementString("Download_AdjustmentFactor", _download_AdjustmentFactor.ToString)
-               .WriteElementString("Download_SleeveFactor", _download_SleeveFactor.ToString)
-               .WriteElementString("SingleSpanUplift_AdjustmentFactor", _singleSpanUplift_AdjustmentFactor.ToString)
-               .WriteElementString("Uplift_AdjustmentFactor", _uplift_AdjustmentFactor.ToString)
-               .WriteElementString("Uplift_SleeveFactor", _uplift_SleeveFactor.ToString)
-               .WriteElementString("YoungsModulus_E_kNcm2", _youngsModulus_E_kNcm2.ToString)
-               .WriteElementString("SectionInertia_Ixx_cm4", _sectionInertia_Ixx_cm4.ToString)
-               .WriteElementString("SectionInertia_Iyy_cm4", _sectionInertia_Iyy_cm4.ToString)
-               .WriteElementString("HorizontalCladdingSectionModulus_Zxx_cm3", _horizontalCladdingSectionModulus_Zxx_cm3.ToString)
-               .WriteElementString("Area_A_cm2", _area_A_cm2.ToString)
-               .WriteElementString("MinimumRecommendedSpan_m", _minimumRecommendedSpan_m.ToString)
-               .WriteElementString("MaximumRecommendedSpan_m", _maximumRecommendedSpan_m.ToString)
+               .WriteElementString("Download_AdjustmentFactor", _download_AdjustmentFactor.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("Download_SleeveFactor", _download_SleeveFactor.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("SingleSpanUplift_AdjustmentFactor", _singleSpanUplift_AdjustmentFactor.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("Uplift_AdjustmentFactor", _uplift_AdjustmentFactor.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("Uplift_SleeveFactor", _uplift_SleeveFactor.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("YoungsModulus_E_kNcm2", _youngsModulus_E_kNcm2.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("SectionInertia_Ixx_cm4", _sectionInertia_Ixx_cm4.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("SectionInertia_Iyy_cm4", _sectionInertia_Iyy_cm4.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("HorizontalCladdingSectionModulus_Zxx_cm3", _horizontalCladdingSectionModulus_Zxx_cm3.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("Area_A_cm2", _area_A_cm2.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("MinimumRecommendedSpan_m", _minimumRecommendedSpan_m.ToString(System.Globalization.CultureInfo.InvariantCulture))
+               .WriteElementString("MaximumRecommendedSpan_m", _maximumRecommendedSpan_m.ToString(System.Globalization.CultureInfo.InvariantCulture))
                .WriteEndElement()
            End With
 

@@ -578,37 +578,36 @@ Public Class EavesBeamSection
         Case "SectionReference"
           _sectionReference = tempNode.InnerText
         Case "SectionDepth_mm"
-          ' CSng parses using the current culture and throws InvalidCastException on an empty or
-          ' non-numeric element. Export writes with ToString(), which also uses the current
-          ' culture. A file must therefore be read under the same decimal separator it was
-          ' written with: 12.5 is written as "12,5" under a comma culture.
-          _sectionDepth_mm = CSng(tempNode.InnerText)
+          ' Numbers are read and written with the invariant culture (a decimal point, as
+          ' xs:double has it), whatever the machine's culture. An empty or non-numeric element
+          ' throws FormatException.
+          _sectionDepth_mm = Single.Parse(tempNode.InnerText, System.Globalization.CultureInfo.InvariantCulture)
         Case "Thickness_mm"
-          _thickness_mm = CSng(tempNode.InnerText)
+          _thickness_mm = Single.Parse(tempNode.InnerText, System.Globalization.CultureInfo.InvariantCulture)
         Case "TopFlangeWidth_mm"
-          _topFlangeWidth_mm = CSng(tempNode.InnerText)
+          _topFlangeWidth_mm = Single.Parse(tempNode.InnerText, System.Globalization.CultureInfo.InvariantCulture)
         Case "TopFlangeLipHeight_mm"
-          _topFlangeLipHeight_mm = CSng(tempNode.InnerText)
+          _topFlangeLipHeight_mm = Single.Parse(tempNode.InnerText, System.Globalization.CultureInfo.InvariantCulture)
         Case "BottomFlangeWidth_mm"
-          _bottomFlangeWidth_mm = CSng(tempNode.InnerText)
+          _bottomFlangeWidth_mm = Single.Parse(tempNode.InnerText, System.Globalization.CultureInfo.InvariantCulture)
         Case "BottomFlangeLipHeight_mm"
-          _bottomFlangeLipHeight_mm = CSng(tempNode.InnerText)
+          _bottomFlangeLipHeight_mm = Single.Parse(tempNode.InnerText, System.Globalization.CultureInfo.InvariantCulture)
         Case "WebHeight_mm"
-          _webHeight_mm = CSng(tempNode.InnerText)
+          _webHeight_mm = Single.Parse(tempNode.InnerText, System.Globalization.CultureInfo.InvariantCulture)
         Case "WebCentre_mm"
-          _webCentre_mm = CSng(tempNode.InnerText)
+          _webCentre_mm = Single.Parse(tempNode.InnerText, System.Globalization.CultureInfo.InvariantCulture)
         Case "BottomOuterWebHeight_mm"
-          _bottomOuterWebHeight_mm = CSng(tempNode.InnerText)
+          _bottomOuterWebHeight_mm = Single.Parse(tempNode.InnerText, System.Globalization.CultureInfo.InvariantCulture)
         Case "ArcRadiusOuter_mm"
-          _arcRadiusOuter_mm = CSng(tempNode.InnerText)
+          _arcRadiusOuter_mm = Single.Parse(tempNode.InnerText, System.Globalization.CultureInfo.InvariantCulture)
         Case "ArcRadiusInner_mm"
-          _arcRadiusInner_mm = CSng(tempNode.InnerText)
+          _arcRadiusInner_mm = Single.Parse(tempNode.InnerText, System.Globalization.CultureInfo.InvariantCulture)
         Case "WebIndent_mm"
-          _webIndent_mm = CSng(tempNode.InnerText)
+          _webIndent_mm = Single.Parse(tempNode.InnerText, System.Globalization.CultureInfo.InvariantCulture)
         Case "TopOuterWebHeight_mm"
-          _topOuterWebHeight_mm = CSng(tempNode.InnerText)
+          _topOuterWebHeight_mm = Single.Parse(tempNode.InnerText, System.Globalization.CultureInfo.InvariantCulture)
         Case "WebIndentHeight_mm"
-          _webIndentHeight_mm = CSng(tempNode.InnerText)
+          _webIndentHeight_mm = Single.Parse(tempNode.InnerText, System.Globalization.CultureInfo.InvariantCulture)
       End Select
 
       tempNode = Nothing
@@ -627,20 +626,20 @@ Public Class EavesBeamSection
       .WriteStartElement("Section")
 
       .WriteElementString("SectionReference", _sectionReference)
-      .WriteElementString("SectionDepth_mm", _sectionDepth_mm.ToString())
-      .WriteElementString("Thickness_mm", _thickness_mm.ToString())
-      .WriteElementString("TopFlangeWidth_mm", _topFlangeWidth_mm.ToString())
-      .WriteElementString("TopFlangeLipHeight_mm", _topFlangeLipHeight_mm.ToString())
-      .WriteElementString("BottomFlangeWidth_mm", _bottomFlangeWidth_mm.ToString())
-      .WriteElementString("BottomFlangeLipHeight_mm", _bottomFlangeLipHeight_mm.ToString())
-      .WriteElementString("WebHeight_mm", _webHeight_mm.ToString())
-      .WriteElementString("WebCentre_mm", _webCentre_mm.ToString())
-      .WriteElementString("BottomOuterWebHeight_mm", _bottomOuterWebHeight_mm.ToString())
-      .WriteElementString("ArcRadiusOuter_mm", _arcRadiusOuter_mm.ToString())
-      .WriteElementString("ArcRadiusInner_mm", _arcRadiusInner_mm.ToString())
-      .WriteElementString("WebIndent_mm", _webIndent_mm.ToString())
-      .WriteElementString("TopOuterWebHeight_mm", _topOuterWebHeight_mm.ToString())
-      .WriteElementString("WebIndentHeight_mm", _webIndentHeight_mm.ToString())
+      .WriteElementString("SectionDepth_mm", _sectionDepth_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+      .WriteElementString("Thickness_mm", _thickness_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+      .WriteElementString("TopFlangeWidth_mm", _topFlangeWidth_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+      .WriteElementString("TopFlangeLipHeight_mm", _topFlangeLipHeight_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+      .WriteElementString("BottomFlangeWidth_mm", _bottomFlangeWidth_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+      .WriteElementString("BottomFlangeLipHeight_mm", _bottomFlangeLipHeight_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+      .WriteElementString("WebHeight_mm", _webHeight_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+      .WriteElementString("WebCentre_mm", _webCentre_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+      .WriteElementString("BottomOuterWebHeight_mm", _bottomOuterWebHeight_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+      .WriteElementString("ArcRadiusOuter_mm", _arcRadiusOuter_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+      .WriteElementString("ArcRadiusInner_mm", _arcRadiusInner_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+      .WriteElementString("WebIndent_mm", _webIndent_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+      .WriteElementString("TopOuterWebHeight_mm", _topOuterWebHeight_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+      .WriteElementString("WebIndentHeight_mm", _webIndentHeight_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
 
       .WriteEndElement()
 

@@ -79,8 +79,8 @@ Public Class UniversalSection
 
     ''' <summary>
     ''' Matches child elements by name, so their order does not matter. Unknown names are
-    ''' ignored, and a missing element leaves its field unchanged (0 on a new section). CSng
-    ''' parses with the current culture's decimal separator.
+    ''' ignored, and a missing element leaves its field unchanged (0 on a new section). Numbers
+    ''' are parsed with the invariant culture's decimal point, whatever the machine's culture.
     ''' </summary>
     Friend Sub Import(ByVal sourceNodes As XmlNodeList)
         For Each thisNode As XmlNode In sourceNodes
@@ -89,32 +89,32 @@ Public Class UniversalSection
                     Case "SectionReference"
                         _sectionReference = .InnerText
                     Case "SectionDepth_mm"
-                        _sectionDepth_mm = CSng(.InnerText)
+                        _sectionDepth_mm = Single.Parse(.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                     Case "FlangeWidth_mm"
-                        _flangeWidth_mm = CSng(.InnerText)
+                        _flangeWidth_mm = Single.Parse(.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                     Case "FlangeThickness_mm"
-                        _flangeThickness_mm = CSng(.InnerText)
+                        _flangeThickness_mm = Single.Parse(.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                     Case "WebThickness_mm"
-                        _webThickness_mm = CSng(.InnerText)
+                        _webThickness_mm = Single.Parse(.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                     Case "RootRadius_mm"
-                        _rootRadius_mm = CSng(.InnerText)
+                        _rootRadius_mm = Single.Parse(.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                 End Select
             End With
         Next
     End Sub
     ''' <summary>
-    ''' Single.ToString() also uses the current culture, so a file written under one decimal
-    ''' separator reads back correctly only under the same one.
+    ''' Numbers are written with the invariant culture, so a file written under one decimal
+    ''' separator reads back correctly under any other.
     ''' </summary>
     Public Sub Export(ByVal xmlTextWriter As XmlTextWriter)
         With xmlTextWriter
             .WriteStartElement("Section")
             .WriteElementString("SectionReference", _sectionReference)
-            .WriteElementString("SectionDepth_mm", _sectionDepth_mm.ToString())
-            .WriteElementString("FlangeWidth_mm", _flangeWidth_mm.ToString())
-            .WriteElementString("FlangeThickness_mm", _flangeThickness_mm.ToString())
-            .WriteElementString("WebThickness_mm", _webThickness_mm.ToString())
-            .WriteElementString("RootRadius_mm", _rootRadius_mm.ToString())
+            .WriteElementString("SectionDepth_mm", _sectionDepth_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+            .WriteElementString("FlangeWidth_mm", _flangeWidth_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+            .WriteElementString("FlangeThickness_mm", _flangeThickness_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+            .WriteElementString("WebThickness_mm", _webThickness_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+            .WriteElementString("RootRadius_mm", _rootRadius_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
             .WriteEndElement()
         End With
     End Sub

@@ -145,9 +145,9 @@ Public Class WindUpliftModificationFactor
         'Sectional modification factor -> sub-node 1
         'Specific centre requirement -> Sub-node 2
         Dim uiLTBreakpointNode As XmlNode = outerFibreNode.ChildNodes(1)
-        _breakpointSpan_m = CDbl(uiLTBreakpointNode.ChildNodes(0).InnerText)
-        _sectionModification_factor = CDbl(uiLTBreakpointNode.ChildNodes(1).InnerText)
-        _specificCentresRequirement_m = CDbl(uiLTBreakpointNode.ChildNodes(2).InnerText)
+        _breakpointSpan_m = Double.Parse(uiLTBreakpointNode.ChildNodes(0).InnerText, System.Globalization.CultureInfo.InvariantCulture)
+        _sectionModification_factor = Double.Parse(uiLTBreakpointNode.ChildNodes(1).InnerText, System.Globalization.CultureInfo.InvariantCulture)
+        _specificCentresRequirement_m = Double.Parse(uiLTBreakpointNode.ChildNodes(2).InnerText, System.Globalization.CultureInfo.InvariantCulture)
         uiLTBreakpointNode = Nothing
         outerFibreNode = Nothing
 

@@ -185,20 +185,21 @@ Public Class MultichannelSection
                     Case "SectionReference"
                         _sectionReference = .InnerText
                     Case "SectionDepth_mm"
-                        ' The text is converted to Single implicitly, using the current
-                        ' culture. Empty or non-numeric text throws. Sections imported before
-                        ' the failing node stay in the list, and the failing one is not added.
-                        _sectionDepth_mm = .InnerText
+                        ' The text is parsed with the invariant culture, whatever the
+                        ' machine's culture. Empty or non-numeric text throws. Sections
+                        ' imported before the failing node stay in the list, and the failing
+                        ' one is not added.
+                        _sectionDepth_mm = Single.Parse(.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                     Case "FlangeWidth_mm"
-                        _flangeWidth_mm = .InnerText
+                        _flangeWidth_mm = Single.Parse(.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                     Case "Thickness_mm"
-                        _thickness_mm = .InnerText
+                        _thickness_mm = Single.Parse(.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                     Case "LipHeight_mm"
-                        _lipHeight_mm = .InnerText
+                        _lipHeight_mm = Single.Parse(.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                     Case "ArcRadiusOuter_mm"
-                        _arcRadiusOuter_mm = .InnerText
+                        _arcRadiusOuter_mm = Single.Parse(.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                     Case "ArcRadiusInner_mm"
-                        _arcRadiusInner_mm = .InnerText
+                        _arcRadiusInner_mm = Single.Parse(.InnerText, System.Globalization.CultureInfo.InvariantCulture)
                 End Select
             End With
         Next
@@ -206,8 +207,8 @@ Public Class MultichannelSection
 
     ''' <summary>
     ''' Element names here must match the Case labels in Import, or the value is skipped on
-    ''' reading. ToString follows the current culture, so a file reads back as written only
-    ''' under the same number format.
+    ''' reading. ToString uses the invariant culture, so a file reads back as written under
+    ''' any number format.
     ''' </summary>
     Public Sub Export(ByVal writer As XmlTextWriter)
         With writer
@@ -215,12 +216,12 @@ Public Class MultichannelSection
             ' A Nothing reference is written as an empty element and is read back as an empty
             ' string.
             .WriteElementString("SectionReference", _sectionReference)
-            .WriteElementString("SectionDepth_mm", _sectionDepth_mm.ToString())
-            .WriteElementString("FlangeWidth_mm", _flangeWidth_mm.ToString())
-            .WriteElementString("Thickness_mm", _thickness_mm.ToString())
-            .WriteElementString("LipHeight_mm", _lipHeight_mm.ToString())
-            .WriteElementString("ArcRadiusOuter_mm", _arcRadiusOuter_mm.ToString())
-            .WriteElementString("ArcRadiusInner_mm", _arcRadiusInner_mm.ToString())
+            .WriteElementString("SectionDepth_mm", _sectionDepth_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+            .WriteElementString("FlangeWidth_mm", _flangeWidth_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+            .WriteElementString("Thickness_mm", _thickness_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+            .WriteElementString("LipHeight_mm", _lipHeight_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+            .WriteElementString("ArcRadiusOuter_mm", _arcRadiusOuter_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
+            .WriteElementString("ArcRadiusInner_mm", _arcRadiusInner_mm.ToString(System.Globalization.CultureInfo.InvariantCulture))
             .WriteEndElement()
         End With
     End Sub
