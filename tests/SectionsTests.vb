@@ -149,4 +149,30 @@ Public Class SectionsTests
     Assert.Empty(messages)
   End Sub
 
+  <Fact>
+  Public Sub ExportedPurlinsOfABayWithoutItsRafterStayOffTheRafterBefore()
+    ' The left-hand rafter on the second grid line (id 12) is gone from the transfer when the
+    ' project's purlins go back into it: the first bay's left-hand purlins stay alone on rafter
+    ' 10, with no support recorded where their end rafter was not found.
+    BreComponents.StandInLicence.Register()
+    Dim transferFile As String = MainWindowTests.TransferFile()
+    Try
+      Dim transfer As New PortalTransfer
+      transfer.Import(transferFile, Path.Combine(DataFolder, "PortalTransfer.xsd"))
+      AddHandler transfer.RequestingImportedPurlinSettings, Sub(sender, e) e.Handled = True
+      Dim p As New TallaTra.Solrorel.Toolkit5.Projects.Project
+      TallaTra.Solrorel.Toolkit5.Projects.Project.SharedInstance = p
+      Assert.Equal("", transfer.CopyToProject(p))
+      CType(transfer.FrameGeometry.RafterList, Collections.IList).Remove(transfer.FrameGeometry.RafterList("12"))
+      transfer.CopyFromProject(p, "Test")
+      Dim purlins As Purlins = transfer.PurlinList("10").Purlins
+      Assert.Equal(3, purlins.Count)
+      For Each purlin As Purlin In purlins
+        Assert.Null(purlin.SupportMembers(0).MemberId)
+      Next
+    Finally
+      File.Delete(transferFile)
+    End Try
+  End Sub
+
 End Class

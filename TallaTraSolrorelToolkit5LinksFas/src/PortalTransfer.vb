@@ -1899,7 +1899,10 @@ Public Class PortalTransfer
           Dim bayIndex As Integer = sourceBay.Index
 
           ' A bay's supports are looked up at the bay origin, first as a rafter and then as a hip
-          ' raker, once for each side.
+          ' raker, once for each side. A side whose support is not found keeps no id or purlin
+          ' list from the bay before.
+          lhsSupportMemberId = Nothing
+          lhsPurlinList = Nothing
           Dim lhsSupportMember As Object = _frameGeometry.RafterList.Item(sourceFrame.Origin_mm, sourceFrame.Width_mm, sourceBay.BayOrigin_mm, BayPurlin.BayPositions.LeftHand)
           If lhsSupportMember Is Nothing Then
             lhsSupportMember = _frameGeometry.HipRakerList.Item(sourceFrame.Origin_mm, sourceFrame.Width_mm, sourceBay.BayOrigin_mm, BayPurlin.BayPositions.LeftHand, True)
@@ -1918,6 +1921,8 @@ Public Class PortalTransfer
             End If
           End If
 
+          rhsSupportMemberId = Nothing
+          rhsPurlinList = Nothing
           Dim rhsSupportMember As Object = _frameGeometry.RafterList.Item(sourceFrame.Origin_mm, sourceFrame.Width_mm, sourceBay.BayOrigin_mm, BayPurlin.BayPositions.RightHand)
           If rhsSupportMember Is Nothing Then
             rhsSupportMember = _frameGeometry.HipRakerList.Item(sourceFrame.Origin_mm, sourceFrame.Width_mm, sourceBay.BayOrigin_mm, BayPurlin.BayPositions.RightHand, True)
@@ -1981,6 +1986,7 @@ Public Class PortalTransfer
               .SectionSize.Manufacturer = "Ward"
               .SectionSize.RangeName = "MultiBeam"
               For supportIndex As Integer = bayIndex To lastSupportIndex
+                endSupportMemberId = Nothing
                 ' Indices past the last bay stand for the support at the far end of the frame, at
                 ' origin x plus length. In a frame of 5 bays, bay 3 with a Double span reaches
                 ' indices 4 and 5, and 5 is that end support.
