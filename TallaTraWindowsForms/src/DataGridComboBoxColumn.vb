@@ -262,7 +262,8 @@ Public Class DataGridComboBoxColumn
                         _comboBox.SelectedIndex = 0 'set to 1st item
                     Else
                         ' Items are matched by their string form against the cell's string
-                        ' form. With no match, the list keeps its previous selection.
+                        ' form. With no match, nothing is selected and the cell keeps its value.
+                        _comboBox.SelectedIndex = -1
                         For Each item As Object In _comboBox.Items
 
                             Dim tcChild As TypeConverter
@@ -483,8 +484,7 @@ Public Class DataGridComboBoxColumn
 
     ''' <summary>
     ''' Turns the list selection into a value for the bound property. When nothing is selected,
-    ''' or no conversion applies, the function ends without a Return and yields Nothing, which
-    ''' callers write into the cell.
+    ''' or no conversion applies, it returns the value the cell held when editing started.
     ''' </summary>
     Private Function ConvertType(ByVal source As CurrencyManager, ByVal rowNum As Integer) As Object
 
@@ -541,6 +541,8 @@ Public Class DataGridComboBoxColumn
             End If
 
         End If
+
+        Return _oldValue
 
     End Function
 
