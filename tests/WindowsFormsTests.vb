@@ -126,6 +126,22 @@ Public Class WindowsFormsTests
   End Sub
 
   <Fact>
+  Public Sub ComboCellWithDisplayMemberKeepsItsValue()
+    Dim rows As New List(Of Purlin) From {New Purlin With {.Kind = "Y"}, New Purlin With {.Kind = "Q"}}
+    Dim combo As New DataGridComboBoxColumn With {.MappingName = "Kind"}
+    combo.ComboBox.Items.AddRange(New Object() {New Purlin With {.Kind = "X"}, New Purlin With {.Kind = "Y"}})
+    combo.ComboBox.DisplayMember = "Kind"
+    Using form As New Form With {.Size = New Size(300, 200)}
+      Dim grid As DataGrid = ShowGrid(form, rows, combo, New DataGridLabelColumn With {.MappingName = "Reference"})
+      grid.CurrentCell = New DataGridCell(0, 0)
+      grid.CurrentCell = New DataGridCell(1, 0)
+      grid.CurrentCell = New DataGridCell(1, 1)
+    End Using
+    Assert.Equal("Y", rows(0).Kind)
+    Assert.Equal("Q", rows(1).Kind)
+  End Sub
+
+  <Fact>
   Public Sub PropertyViewAndOutputListFillTheirPanel()
     Dim purlin As New Purlin With {.Reference = "P170/120"}
     Using form As New Form, view As New PropertyView(), output As New OutputList()

@@ -256,10 +256,9 @@ Public Class DataGridComboBoxColumn
                     End If
                     'If the item in question, (the column for display mamber) is not used
                     If (_comboBox.DisplayMember <> "") Then
-                        ' With a DisplayMember set, the cell value is not matched and the
-                        ' first item is always selected. Items must hold at least one entry
-                        ' here.
-                        _comboBox.SelectedIndex = 0 'set to 1st item
+                        ' With a DisplayMember set, the item whose display text matches the
+                        ' cell's string form is selected, or none when no item matches.
+                        _comboBox.SelectedIndex = _comboBox.FindStringExact(result)
                     Else
                         ' Items are matched by their string form against the cell's string
                         ' form. With no match, nothing is selected and the cell keeps its value.
@@ -491,7 +490,7 @@ Public Class DataGridComboBoxColumn
         Dim tc As TypeConverter
 
         ' Set the new value, depending on whether a ComboBox.DisplayMember is set, and/or the PropertyDescriptor.PropertyType is the same type as the ComboBox.SelectedItem type
-        If _comboBox.DisplayMember <> "" Then
+        If _comboBox.DisplayMember <> "" AndAlso _comboBox.SelectedItem IsNot Nothing Then
             ' Get the ComboBox.DisplayMember PropertyDescriptor from the underlying data type
             Dim pdc As PropertyDescriptorCollection = TypeDescriptor.GetProperties(_comboBox.SelectedItem)
             ' The DisplayMember name must match a property of the selected item's type.
