@@ -234,9 +234,23 @@ Public Module ThemeControlPaint
            ByVal gfx As System.Drawing.Graphics, ByVal rect As System.Drawing.Rectangle, _
            ByVal button As ScrollButton, ByVal state As ButtonState, ByVal contentRect As System.Drawing.Rectangle)
         Dim ts As ThemeScrollButton
-        ' Only Down and Left with Normal or Pushed get a themed state. Every other combination
-        ' leaves ts at its zero default, while the fallback still handles all of them.
+        ' Normal, Pushed, Inactive and Checked map to the normal, pressed, disabled and hot
+        ' themed states, as DrawButton maps hot to Checked.
         Select Case button
+            Case ScrollButton.Up
+
+                If state = ButtonState.Normal Then
+                    ts = ThemeScrollButton.ABS_UPNORMAL
+                End If
+                If state = ButtonState.Pushed Then
+                    ts = ThemeScrollButton.ABS_UPPRESSED
+                End If
+                If state = ButtonState.Inactive Then
+                    ts = ThemeScrollButton.ABS_UPDISABLED
+                End If
+                If state = ButtonState.Checked Then
+                    ts = ThemeScrollButton.ABS_UPHOT
+                End If
             Case ScrollButton.Down
 
                 If state = ButtonState.Normal Then
@@ -245,6 +259,12 @@ Public Module ThemeControlPaint
                 If state = ButtonState.Pushed Then
                     ts = ThemeScrollButton.ABS_DOWNPRESSED
                 End If
+                If state = ButtonState.Inactive Then
+                    ts = ThemeScrollButton.ABS_DOWNDISABLED
+                End If
+                If state = ButtonState.Checked Then
+                    ts = ThemeScrollButton.ABS_DOWNHOT
+                End If
             Case ScrollButton.Left
 
                 If state = ButtonState.Normal Then
@@ -252,6 +272,26 @@ Public Module ThemeControlPaint
                 End If
                 If state = ButtonState.Pushed Then
                     ts = ThemeScrollButton.ABS_LEFTPRESSED
+                End If
+                If state = ButtonState.Inactive Then
+                    ts = ThemeScrollButton.ABS_LEFTDISABLED
+                End If
+                If state = ButtonState.Checked Then
+                    ts = ThemeScrollButton.ABS_LEFTHOT
+                End If
+            Case ScrollButton.Right
+
+                If state = ButtonState.Normal Then
+                    ts = ThemeScrollButton.ABS_RIGHTNORMAL
+                End If
+                If state = ButtonState.Pushed Then
+                    ts = ThemeScrollButton.ABS_RIGHTPRESSED
+                End If
+                If state = ButtonState.Inactive Then
+                    ts = ThemeScrollButton.ABS_RIGHTDISABLED
+                End If
+                If state = ButtonState.Checked Then
+                    ts = ThemeScrollButton.ABS_RIGHTHOT
                 End If
         End Select
 
