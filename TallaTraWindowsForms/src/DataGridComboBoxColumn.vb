@@ -256,13 +256,13 @@ Public Class DataGridComboBoxColumn
                     End If
                     'If the item in question, (the column for display mamber) is not used
                     If (_comboBox.DisplayMember <> "") Then
-                        ' With a DisplayMember set, the cell value is not matched and the
-                        ' first item is always selected. Items must hold at least one entry
-                        ' here.
-                        _comboBox.SelectedIndex = 0 'set to 1st item
+                        ' With a DisplayMember set, the item whose display text matches the
+                        ' cell's string form is selected, or none when no item matches.
+                        _comboBox.SelectedIndex = _comboBox.FindStringExact(result)
                     Else
                         ' Items are matched by their string form against the cell's string
-                        ' form. With no match, the list keeps its previous selection.
+                        ' form. With no match, nothing is selected and the cell keeps its value.
+                        _comboBox.SelectedIndex = -1
                         For Each item As Object In _comboBox.Items
 
                             Dim tcChild As TypeConverter
@@ -483,15 +483,14 @@ Public Class DataGridComboBoxColumn
 
     ''' <summary>
     ''' Turns the list selection into a value for the bound property. When nothing is selected,
-    ''' or no conversion applies, the function ends without a Return and yields Nothing, which
-    ''' callers write into the cell.
+    ''' or no conversion applies, it returns the value the cell held when editing started.
     ''' </summary>
     Private Function ConvertType(ByVal source As CurrencyManager, ByVal rowNum As Integer) As Object
 
         Dim tc As TypeConverter
 
         ' Set the new value, depending on whether a ComboBox.DisplayMember is set, and/or the PropertyDescriptor.PropertyType is the same type as the ComboBox.SelectedItem type
-        If _comboBox.DisplayMember <> "" Then
+        If _comboBox.DisplayMember <> "" AndAlso _comboBox.SelectedItem IsNot Nothing Then
             ' Get the ComboBox.DisplayMember PropertyDescriptor from the underlying data type
             Dim pdc As PropertyDescriptorCollection = TypeDescriptor.GetProperties(_comboBox.SelectedItem)
             ' The DisplayMember name must match a property of the selected item's type.
@@ -541,6 +540,8 @@ Public Class DataGridComboBoxColumn
             End If
 
         End If
+
+        Return _oldValue
 
     End Function
 
