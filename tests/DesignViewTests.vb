@@ -102,6 +102,15 @@ Public Class DesignViewTests
   End Sub
 
   <Fact>
+  Public Sub DeleteAllObjectsEmptiesTheSelection()
+    _view.SelectedObject = _purlin1
+    _view.DeleteAllObjects()
+    Assert.Equal(0, _view.SelectedObjects.Count)
+    Assert.True(Key(Keys.Right))
+    Assert.Equal(New Point(6000, 4000), _purlin1.Position)
+  End Sub
+
+  <Fact>
   Public Sub CoverZoneOfATurnedPurlinIsDrawnWhereItLies()
     ' A selected purlin down the page (90 degrees), its cover zone given 1 m either side of it.
     Dim p As New PurlinPlanGraphic(New TallaTra.Drawing.Point3DR(36000, 2000, 0), New TallaTra.Drawing.Point3DR(36000, 14000, 0))

@@ -944,6 +944,7 @@ Partial Public Class DesignSurface
     Public Sub DeleteAllObjects(ByVal invalidateDesignSurface As Boolean)
         Me.m_drawingObjects.Clear()
         Me.m_SelectedObject = Nothing
+        Me.m_selectedObjects.Clear()
         If (invalidateDesignSurface) Then
             Me.Invalidate()
         End If
