@@ -102,6 +102,17 @@ Public Class DesignViewTests
   End Sub
 
   <Fact>
+  Public Sub ShapesFoundByTagKeepTheirContainer()
+    Dim tag1 As New Object, tag2 As New Object
+    _purlin1.Tag = tag1
+    _purlin2.Tag = tag2
+    Assert.Same(_purlin1, _view.FindAnyObjectsWithTags(New Object() {tag1})(0))
+    Assert.Same(_purlin2, _view.FindVisibleObjectsWithTags(New Object() {tag2})(0))
+    Assert.Same(_view.DrawingObjects, _purlin1.Container)
+    Assert.Same(_view.DrawingObjects, _purlin2.Container)
+  End Sub
+
+  <Fact>
   Public Sub DeleteAllObjectsEmptiesTheSelection()
     _view.SelectedObject = _purlin1
     _view.DeleteAllObjects()

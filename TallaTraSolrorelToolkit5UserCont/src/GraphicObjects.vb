@@ -336,9 +336,9 @@ Public Class GraphicObjects
         For Each tag In tags
             obj = Me.FindAnyObjectWithTag(tag)
             If Not obj Is Nothing Then
-                ' Going through Add sets each found shape's Container to newcol. A tag repeated in
-                ' tags, or two tags on one shape, adds that shape twice.
-                newcol.Add(obj)
+                ' Added straight to the list, so each found shape keeps its Container. A tag
+                ' repeated in tags, or two tags on one shape, adds that shape twice.
+                newcol.List.Add(obj)
             End If
         Next
         Return newcol
@@ -350,7 +350,7 @@ Public Class GraphicObjects
         For Each tag In tags
             obj = Me.FindVisibleObjectWithTag(tag)
             If Not obj Is Nothing Then
-                newcol.Add(obj)
+                newcol.List.Add(obj)
             End If
         Next
         Return newcol
