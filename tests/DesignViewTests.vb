@@ -102,6 +102,15 @@ Public Class DesignViewTests
   End Sub
 
   <Fact>
+  Public Sub ArrowKeyMovesOnlyTheSelectionSetAfterAClick()
+    Drag(New Point(9000, 3970), New Point(9000, 3970))
+    _view.SelectedObject = _purlin2
+    Assert.True(Key(Keys.Right))
+    Assert.Equal(New Point(6000, 4000), _purlin1.Position)
+    Assert.Equal(New Point(6001, 8000), _purlin2.Position)
+  End Sub
+
+  <Fact>
   Public Sub ShapesFoundByTagKeepTheirContainer()
     Dim tag1 As New Object, tag2 As New Object
     _purlin1.Tag = tag1

@@ -544,11 +544,11 @@ Partial Public Class DesignSurface
         End If
     End Sub
     ''' <summary>
-    ''' With no clicked object, the first selected object becomes the anchor, so the selection must
-    ''' not be empty then.
+    ''' With no clicked object, or one no longer selected, the first selected object becomes the
+    ''' anchor, so the selection must not be empty then.
     ''' </summary>
     Public Sub MoveObjects(ByVal xShift As Integer, ByVal yShift As Integer)
-        If m_objGO Is Nothing Then
+        If m_objGO Is Nothing OrElse Not Me.m_selectedObjects.Contains(m_objGO) Then
             m_objGO = Me.m_selectedObjects(0)
         End If
         Dim xLastShift As Integer = Me.m_objGO.Position.X + xShift
