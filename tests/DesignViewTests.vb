@@ -102,6 +102,15 @@ Public Class DesignViewTests
   End Sub
 
   <Fact>
+  Public Sub ArrowKeyOnTheFocusedSurfaceKeepsTheFocus()
+    _view.SelectedObject = _purlin1
+    _surface.Focus()
+    Assert.True(_surface.PreProcessMessage(Message.Create(_surface.Handle, &H100, New IntPtr(Keys.Right), IntPtr.Zero)))
+    Assert.Equal(New Point(6001, 4000), _purlin1.Position)
+    Assert.True(_surface.Focused)
+  End Sub
+
+  <Fact>
   Public Sub ArrowKeyMovesOnlyTheSelectionSetAfterAClick()
     Drag(New Point(9000, 3970), New Point(9000, 3970))
     _view.SelectedObject = _purlin2

@@ -956,7 +956,7 @@ Partial Public Class DesignSurface
         If (keyData = (keyData Or Keys.Control)) Then
             Me.bControlOn = True
         End If
-        MyBase.ProcessCmdKey(msg, keyData)
+        Return MyBase.ProcessCmdKey(msg, keyData)
 
     End Function
     Protected Overrides Sub OnKeyUp(ByVal e As System.Windows.Forms.KeyEventArgs)
