@@ -102,6 +102,44 @@ Public Class DesignViewTests
   End Sub
 
   <Fact>
+  Public Sub ArrowKeyOnTheFocusedSurfaceKeepsTheFocus()
+    _view.SelectedObject = _purlin1
+    _surface.Focus()
+    Assert.True(_surface.PreProcessMessage(Message.Create(_surface.Handle, &H100, New IntPtr(Keys.Right), IntPtr.Zero)))
+    Assert.Equal(New Point(6001, 4000), _purlin1.Position)
+    Assert.True(_surface.Focused)
+  End Sub
+
+  <Fact>
+  Public Sub ArrowKeyMovesOnlyTheSelectionSetAfterAClick()
+    Drag(New Point(9000, 3970), New Point(9000, 3970))
+    _view.SelectedObject = _purlin2
+    Assert.True(Key(Keys.Right))
+    Assert.Equal(New Point(6000, 4000), _purlin1.Position)
+    Assert.Equal(New Point(6001, 8000), _purlin2.Position)
+  End Sub
+
+  <Fact>
+  Public Sub ShapesFoundByTagKeepTheirContainer()
+    Dim tag1 As New Object, tag2 As New Object
+    _purlin1.Tag = tag1
+    _purlin2.Tag = tag2
+    Assert.Same(_purlin1, _view.FindAnyObjectsWithTags(New Object() {tag1})(0))
+    Assert.Same(_purlin2, _view.FindVisibleObjectsWithTags(New Object() {tag2})(0))
+    Assert.Same(_view.DrawingObjects, _purlin1.Container)
+    Assert.Same(_view.DrawingObjects, _purlin2.Container)
+  End Sub
+
+  <Fact>
+  Public Sub DeleteAllObjectsEmptiesTheSelection()
+    _view.SelectedObject = _purlin1
+    _view.DeleteAllObjects()
+    Assert.Equal(0, _view.SelectedObjects.Count)
+    Assert.True(Key(Keys.Right))
+    Assert.Equal(New Point(6000, 4000), _purlin1.Position)
+  End Sub
+
+  <Fact>
   Public Sub CoverZoneOfATurnedPurlinIsDrawnWhereItLies()
     ' A selected purlin down the page (90 degrees), its cover zone given 1 m either side of it.
     Dim p As New PurlinPlanGraphic(New TallaTra.Drawing.Point3DR(36000, 2000, 0), New TallaTra.Drawing.Point3DR(36000, 14000, 0))

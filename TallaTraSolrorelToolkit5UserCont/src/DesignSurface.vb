@@ -544,11 +544,11 @@ Partial Public Class DesignSurface
         End If
     End Sub
     ''' <summary>
-    ''' With no clicked object, the first selected object becomes the anchor, so the selection must
-    ''' not be empty then.
+    ''' With no clicked object, or one no longer selected, the first selected object becomes the
+    ''' anchor, so the selection must not be empty then.
     ''' </summary>
     Public Sub MoveObjects(ByVal xShift As Integer, ByVal yShift As Integer)
-        If m_objGO Is Nothing Then
+        If m_objGO Is Nothing OrElse Not Me.m_selectedObjects.Contains(m_objGO) Then
             m_objGO = Me.m_selectedObjects(0)
         End If
         Dim xLastShift As Integer = Me.m_objGO.Position.X + xShift
@@ -944,6 +944,7 @@ Partial Public Class DesignSurface
     Public Sub DeleteAllObjects(ByVal invalidateDesignSurface As Boolean)
         Me.m_drawingObjects.Clear()
         Me.m_SelectedObject = Nothing
+        Me.m_selectedObjects.Clear()
         If (invalidateDesignSurface) Then
             Me.Invalidate()
         End If
@@ -955,7 +956,7 @@ Partial Public Class DesignSurface
         If (keyData = (keyData Or Keys.Control)) Then
             Me.bControlOn = True
         End If
-        MyBase.ProcessCmdKey(msg, keyData)
+        Return MyBase.ProcessCmdKey(msg, keyData)
 
     End Function
     Protected Overrides Sub OnKeyUp(ByVal e As System.Windows.Forms.KeyEventArgs)
