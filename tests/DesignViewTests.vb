@@ -207,4 +207,15 @@ Public Class DesignViewTests
     Assert.Equal(Color.Red.ToArgb(), bmp.GetPixel(20, 20).ToArgb())
   End Sub
 
+  <Fact>
+  Public Sub LineGraphicDrawsInTheGivenWidthAndColour()
+    Dim bmp As New Bitmap(40, 40)
+    Using g As Graphics = Graphics.FromImage(bmp)
+      Call New LineGraphic(New Point(5, 20), New Point(35, 20), 6, Color.Red).Draw(g)
+    End Using
+    ' A 6 pixel red line along y = 20 covers y = 18 as well.
+    Assert.Equal(Color.Red.ToArgb(), bmp.GetPixel(20, 20).ToArgb())
+    Assert.Equal(Color.Red.ToArgb(), bmp.GetPixel(20, 18).ToArgb())
+  End Sub
+
 End Class

@@ -25,6 +25,7 @@ Public Class LineGraphic
     Public Sub New(ByVal startPosition As Point, ByVal endPosition As Point, ByVal lineWidth As Single, ByVal lineColor As Color)
         Me.New(startPosition)
         Me.EndPosition = endPosition
+        Me._defaultDrawPen = New Pen(lineColor, lineWidth)
     End Sub
 
     Public Property StartPosition() As Point
