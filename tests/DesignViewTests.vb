@@ -218,4 +218,16 @@ Public Class DesignViewTests
     Assert.Equal(Color.Red.ToArgb(), bmp.GetPixel(20, 18).ToArgb())
   End Sub
 
+  <Fact>
+  Public Sub FlatRoofPlanIsDrawn()
+    _building.RoofType = BuildingDimensions.RoofTypes.FlatWithSharpEaves
+    Dim bmp As New Bitmap(800, 400)
+    Using g As Graphics = Graphics.FromImage(bmp)
+      g.ScaleTransform(0.02F, 0.02F)
+      Plan(_building).Draw(g)
+    End Using
+    ' The plan, 30 m by 12 m from y = 600 mm, is filled at x = 10000, y = 3000 mm.
+    Assert.Equal(Color.PowderBlue.ToArgb(), bmp.GetPixel(200, 60).ToArgb())
+  End Sub
+
 End Class

@@ -324,7 +324,8 @@ Public Class BayGraphic
                     g.DrawLine(rooflnepen, count1 - _scalingFactor / 3, _LengthOfFaces2and4 + _scalingFactor * 2 - _scalingFactor / 3, count1 + _scalingFactor / 3, _LengthOfFaces2and4 + _scalingFactor * 2 + _scalingFactor / 3)
                 End If
 
-            Case Toolkit5.Projects.BuildingDimensions.RoofTypes.Mansard
+            Case Toolkit5.Projects.BuildingDimensions.RoofTypes.Mansard, Toolkit5.Projects.BuildingDimensions.RoofTypes.FlatWithCurvedEaves, Toolkit5.Projects.BuildingDimensions.RoofTypes.FlatWithMansardEaves, _
+                Toolkit5.Projects.BuildingDimensions.RoofTypes.FlatWithParapets, Toolkit5.Projects.BuildingDimensions.RoofTypes.FlatWithSharpEaves
                 _p = New Rectangle(0, _scalingFactor, _LengthOfFaces1and3 _
                  , _LengthOfFaces2and4)
                 g.DrawRectangle(Pens.PowderBlue, _p)
